@@ -1,0 +1,60 @@
+using System.Windows.Forms;
+
+using PrilavelEngClass;
+
+namespace PrinoRix
+{
+    /// <summary>
+    /// Log dump of one substrate and its location history.
+    /// </summary>
+    class disp_substrate_info
+    {
+        private static void OutLog(string str)
+        {
+            formMain.fm.OutLog(str + "\n");
+        }
+
+        public static void disp_PrilavelSubst(ref PrilavelEngClass.PrilavelSubst info)
+        {
+            OutLog("----- PrilavelSubst Class Information ----");
+            OutLog("   state           = " + info.state.ToString());
+            OutLog("   name            = " + info.name);
+            OutLog("   acquired_id     = " + info.acquired_id);
+            OutLog("   lot_id          = " + info.lot_id);
+            OutLog("   location        = " + info.location);
+            OutLog("   source          = " + info.source);
+            OutLog("   destination     = " + info.destination);
+            OutLog("   batch_location  = " + info.batch_location);
+            OutLog("   pos_in_batch    = " + info.pos_in_batch);
+            OutLog("   id_status       = " + info.id_status.ToString());
+            OutLog("   material_status = " + info.material_status.ToString());
+            OutLog("   proc_state      = " + info.proc_state.ToString());
+            OutLog("   loc_state       = " + info.loc_state.ToString());
+            OutLog("   usage           = " + info.usage.ToString());
+            OutLog("   type            = " + info.type.ToString());
+            OutLog("   hist_count      = " + info.hist_count.ToString());
+            // The history is printed after the main fields, repeating hist_count in its own
+            // header.
+            disp_PrilavelLocHist(ref info);
+        }
+
+        /// <summary>
+        /// Takes the whole substrate because the history lives in its hist_list; hist_count entries
+        /// of that list are read.
+        /// </summary>
+        public static void disp_PrilavelLocHist(ref PrilavelEngClass.PrilavelSubst info)
+        {
+            OutLog("----- PrilavelSubst - LocHist information -----");
+            OutLog("  hist count = " + info.hist_count.ToString());
+            if (info.hist_count > 0)
+            {
+                for (int i = 0; i < info.hist_count; i++)
+                {
+                    OutLog("    " + i.ToString() + ". Location = " + info.hist_list[i].location);
+                    OutLog("       TimeIn     = " + info.hist_list[i].time_in);
+                    OutLog("       TimeOut    = " + info.hist_list[i].time_out);
+                }
+            }
+        }
+    }
+}

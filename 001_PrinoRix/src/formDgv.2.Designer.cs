@@ -1,0 +1,149 @@
+namespace PrinoRix {
+  partial class formDgv {
+    private System.ComponentModel.IContainer components = null;
+
+    protected override void Dispose(bool disposing) {
+      if(disposing && (components != null)) {
+        components.Dispose();
+      }
+      base.Dispose(disposing);
+    }
+
+    private void InitializeComponent() {
+      this.components = new System.ComponentModel.Container();
+      System.ComponentModel.ComponentResourceManager resources = new System.ComponentModel.ComponentResourceManager(typeof(formDgv));
+      this.dgv = new System.Windows.Forms.DataGridView();
+      this.menuMain = new System.Windows.Forms.MenuStrip();
+      this.menuFile = new System.Windows.Forms.ToolStripMenuItem();
+      this.menuExit = new System.Windows.Forms.ToolStripMenuItem();
+      this.menuView = new System.Windows.Forms.ToolStripMenuItem();
+      this.mrenuRefresh = new System.Windows.Forms.ToolStripMenuItem();
+      this.menuTimerOn = new System.Windows.Forms.ToolStripMenuItem();
+      this.menuTimerOff = new System.Windows.Forms.ToolStripMenuItem();
+      this.menuTimerInterval = new System.Windows.Forms.ToolStripMenuItem();
+      this.menuHtml = new System.Windows.Forms.ToolStripMenuItem();
+      this.timer1 = new System.Windows.Forms.Timer(this.components);
+      ((System.ComponentModel.ISupportInitialize)(this.dgv)).BeginInit();
+      this.menuMain.SuspendLayout();
+      this.SuspendLayout();
+      // 
+      // dgv
+      // 
+      this.dgv.AllowUserToResizeRows = false;
+      this.dgv.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize;
+      this.dgv.Location = new System.Drawing.Point(12, 27);
+      this.dgv.Name = "dgv";
+      this.dgv.RowTemplate.Height = 21;
+      this.dgv.Size = new System.Drawing.Size(152, 90);
+      this.dgv.TabIndex = 1;
+      // 
+      // menuMain
+      // 
+      this.menuMain.Items.AddRange(new System.Windows.Forms.ToolStripItem[] {
+            this.menuFile,
+            this.menuView,
+            this.menuHtml});
+      this.menuMain.Location = new System.Drawing.Point(0, 0);
+      this.menuMain.Name = "menuMain";
+      this.menuMain.Size = new System.Drawing.Size(292, 24);
+      this.menuMain.TabIndex = 2;
+      this.menuMain.Text = "menuStrip1";
+      // 
+      // menuFile
+      // 
+      this.menuFile.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] {
+            this.menuExit});
+      this.menuFile.Name = "menuFile";
+      this.menuFile.Size = new System.Drawing.Size(57, 20);
+      this.menuFile.Text = "ﾌｧｲﾙ(&F)";
+      // 
+      // menuExit
+      // 
+      this.menuExit.Name = "menuExit";
+      this.menuExit.Size = new System.Drawing.Size(113, 22);
+      this.menuExit.Text = "終了(&X)";
+      this.menuExit.Click += new System.EventHandler(this.menuExit_Click);
+      // 
+      // menuView
+      // 
+      this.menuView.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] {
+            this.mrenuRefresh,
+            this.menuTimerOn,
+            this.menuTimerOff,
+            this.menuTimerInterval});
+      this.menuView.Name = "menuView";
+      this.menuView.Size = new System.Drawing.Size(58, 20);
+      this.menuView.Text = "表示(&V)";
+      // 
+      // mrenuRefresh
+      // 
+      this.mrenuRefresh.Name = "mrenuRefresh";
+      this.mrenuRefresh.Size = new System.Drawing.Size(161, 22);
+      this.mrenuRefresh.Text = "表示更新(&R)";
+      this.mrenuRefresh.Click += new System.EventHandler(this.mrenuRefresh_Click);
+      // 
+      // menuTimerOn
+      // 
+      this.menuTimerOn.Name = "menuTimerOn";
+      this.menuTimerOn.Size = new System.Drawing.Size(161, 22);
+      this.menuTimerOn.Text = "周期更新On(&N)";
+      this.menuTimerOn.Click += new System.EventHandler(this.menuTimerOn_Click);
+      // 
+      // menuTimerOff
+      // 
+      this.menuTimerOff.Name = "menuTimerOff";
+      this.menuTimerOff.Size = new System.Drawing.Size(161, 22);
+      this.menuTimerOff.Text = "周期更新Off(&F)";
+      this.menuTimerOff.Click += new System.EventHandler(this.menuTimerOff_Click);
+      // 
+      // menuTimerInterval
+      // 
+      this.menuTimerInterval.Name = "menuTimerInterval";
+      this.menuTimerInterval.Size = new System.Drawing.Size(161, 22);
+      this.menuTimerInterval.Text = "周期時間設定(P)";
+      this.menuTimerInterval.Click += new System.EventHandler(this.menuTimerInterval_Click);
+      // 
+      // menuHtml
+      // 
+      this.menuHtml.Name = "menuHtml";
+      this.menuHtml.Size = new System.Drawing.Size(92, 20);
+      this.menuHtml.Text = "HTML表示(&H)";
+      this.menuHtml.Click += new System.EventHandler(this.menuHtml_Click);
+      // 
+      // timer1
+      // 
+      this.timer1.Tick += new System.EventHandler(this.timer1_Tick);
+      // 
+      // formDgv
+      // 
+      this.AutoScaleDimensions = new System.Drawing.SizeF(6F, 12F);
+      this.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font;
+      this.ClientSize = new System.Drawing.Size(292, 266);
+      this.Controls.Add(this.dgv);
+      this.Controls.Add(this.menuMain);
+      this.Icon = ((System.Drawing.Icon)(resources.GetObject("$this.Icon")));
+      this.MainMenuStrip = this.menuMain;
+      this.Name = "formDgv";
+      this.Text = "formDgv";
+      this.FormClosing += new System.Windows.Forms.FormClosingEventHandler(this.formDgv_FormClosing);
+      this.Load += new System.EventHandler(this.formDgv_Load);
+      ((System.ComponentModel.ISupportInitialize)(this.dgv)).EndInit();
+      this.menuMain.ResumeLayout(false);
+      this.menuMain.PerformLayout();
+      this.ResumeLayout(false);
+      this.PerformLayout();
+    }
+
+    private System.Windows.Forms.DataGridView dgv;
+    private System.Windows.Forms.MenuStrip menuMain;
+    private System.Windows.Forms.ToolStripMenuItem menuFile;
+    private System.Windows.Forms.ToolStripMenuItem menuExit;
+    private System.Windows.Forms.ToolStripMenuItem menuView;
+    private System.Windows.Forms.ToolStripMenuItem mrenuRefresh;
+    private System.Windows.Forms.ToolStripMenuItem menuTimerOn;
+    private System.Windows.Forms.Timer timer1;
+    private System.Windows.Forms.ToolStripMenuItem menuTimerOff;
+    private System.Windows.Forms.ToolStripMenuItem menuTimerInterval;
+    private System.Windows.Forms.ToolStripMenuItem menuHtml;
+  }
+}

@@ -1,0 +1,57 @@
+using System;
+
+namespace PrinoRix
+{
+  class s3f23_proc 
+  {
+    private static void OutLog(string str)
+    {
+      formMain.fm.OutLog(str + "\n");
+    }
+
+    public static void s3f23(UInt32 trid, ref DshEngClass.DSHMSG smsg)
+    {
+      OutLog (" S3F23 : Port Group Action  Received");
+
+      int result = 0;
+      int err_count = 0;
+      DshEngClass.DshPortActionRsp err_info;
+
+      DshEngClass.DshPortGroupAction recive_tx = new DshEngClass.DshPortGroupAction();
+
+      int ei = recive_tx.decode(ref smsg);
+      if (ei == 0)
+      {
+        disp_port.disp_DshPortGroupAction(ref recive_tx);
+
+        result = formAckSet.get_ack_data(8);
+        if (result != 0)
+        {
+          // A nonzero operator code always gives exactly one error entry, numbered 3.
+          err_count = 1;
+        }
+        err_info = new DshEngClass.DshPortActionRsp(result);
+        for (int i = 0; i < err_count; i++)
+        {
+          err_info.add_error(i + 3, "ErrText-" + i);
+        }
+      }
+      else
+      {
+        OutLog("  !! S3F23 decode error");
+        // A failed decode replies with code 5 and one "DecodeError" entry numbered 3.
+        result = 5;
+        err_count = 1;
+        err_info = new DshEngClass.DshPortActionRsp(result);
+        for (int i = 0; i < err_count; i++)
+        {
+          err_info.add_error(i + 3,"DecodeError");
+        }
+      }
+
+      // Secondary Message Sending
+      DshEngClass.DshS3F24Response s3f24_sender = new DshEngClass.DshS3F24Response();
+      s3f24_sender.response(trid, ref err_info);
+    }
+  }
+}

@@ -1,0 +1,457 @@
+Imports System.ComponentModel
+Imports System.Runtime.Remoting
+
+
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class formMain
+    Inherits System.Windows.Forms.Form
+
+    '''<summary>
+    '''Required designer variable.
+    '''</summary>
+    Private components As System.ComponentModel.IContainer = Nothing
+
+    '''<summary>
+    '''Clean up any resources being used.
+    '''</summary>
+    '''<param name="disposing">true if managed resources should be disposed; otherwise, false.</param>
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    '''<summary>
+    '''Required method for Designer support - do not modify
+    '''the contents of this method with the code editor.
+    '''</summary>
+	<System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+		Me.components = New System.ComponentModel.Container()
+		Me.grpS6F11 = New System.Windows.Forms.GroupBox()
+		Me.btnLink = New System.Windows.Forms.Button()
+		Me.btnCEList = New System.Windows.Forms.Button()
+		Me.btnS6F11 = New System.Windows.Forms.Button()
+		Me.cbCE = New System.Windows.Forms.ComboBox()
+		Me.label4 = New System.Windows.Forms.Label()
+		Me.label5 = New System.Windows.Forms.Label()
+		Me.txtLog = New System.Windows.Forms.TextBox()
+		Me.btnGetInfo = New System.Windows.Forms.Button()
+		Me.label7 = New System.Windows.Forms.Label()
+		Me.cbVSel = New System.Windows.Forms.ComboBox()
+		Me.btnALList = New System.Windows.Forms.Button()
+		Me.btnS5F1 = New System.Windows.Forms.Button()
+		Me.cbAL = New System.Windows.Forms.ComboBox()
+		Me.grpS5F1 = New System.Windows.Forms.GroupBox()
+		Me.label6 = New System.Windows.Forms.Label()
+		Me.txtVVal = New System.Windows.Forms.TextBox()
+		Me.label8 = New System.Windows.Forms.Label()
+		Me.cbSendMode = New System.Windows.Forms.ComboBox()
+		Me.btnVSet = New System.Windows.Forms.Button()
+		Me.lampComm = New System.Windows.Forms.Panel()
+		Me.label2 = New System.Windows.Forms.Label()
+		Me.lampHSMS = New System.Windows.Forms.Panel()
+		Me.btnErase = New System.Windows.Forms.Button()
+		Me.grpState = New System.Windows.Forms.GroupBox()
+		Me.label1 = New System.Windows.Forms.Label()
+		Me.btnVGet = New System.Windows.Forms.Button()
+		Me.cbV = New System.Windows.Forms.ComboBox()
+		Me.btnVList = New System.Windows.Forms.Button()
+		Me.btnStart = New System.Windows.Forms.Button()
+		Me.grpV = New System.Windows.Forms.GroupBox()
+		Me.label3 = New System.Windows.Forms.Label()
+		Me.timer_monitor = New System.Windows.Forms.Timer(Me.components)
+		Me.btnStop = New System.Windows.Forms.Button()
+		Me.grpS6F11.SuspendLayout()
+		Me.grpS5F1.SuspendLayout()
+		Me.grpState.SuspendLayout()
+		Me.grpV.SuspendLayout()
+		Me.SuspendLayout()
+		'
+		'grpS6F11
+		'
+		Me.grpS6F11.Controls.Add(Me.btnLink)
+		Me.grpS6F11.Controls.Add(Me.btnCEList)
+		Me.grpS6F11.Controls.Add(Me.btnS6F11)
+		Me.grpS6F11.Controls.Add(Me.cbCE)
+		Me.grpS6F11.Controls.Add(Me.label4)
+		Me.grpS6F11.Location = New System.Drawing.Point(217, 218)
+		Me.grpS6F11.Name = "grpS6F11"
+		Me.grpS6F11.Size = New System.Drawing.Size(248, 100)
+		Me.grpS6F11.TabIndex = 13
+		Me.grpS6F11.TabStop = False
+		Me.grpS6F11.Text = "S6F11送信"
+		'
+		'btnLink
+		'
+		Me.btnLink.Location = New System.Drawing.Point(87, 65)
+		Me.btnLink.Name = "btnLink"
+		Me.btnLink.Size = New System.Drawing.Size(75, 23)
+		Me.btnLink.TabIndex = 7
+		Me.btnLink.Text = "ﾘﾝｸ情報"
+		Me.btnLink.UseVisualStyleBackColor = True
+		'
+		'btnCEList
+		'
+		Me.btnCEList.Location = New System.Drawing.Point(6, 65)
+		Me.btnCEList.Name = "btnCEList"
+		Me.btnCEList.Size = New System.Drawing.Size(75, 23)
+		Me.btnCEList.TabIndex = 6
+		Me.btnCEList.Text = "一覧表示"
+		Me.btnCEList.UseVisualStyleBackColor = True
+		'
+		'btnS6F11
+		'
+		Me.btnS6F11.Location = New System.Drawing.Point(168, 65)
+		Me.btnS6F11.Name = "btnS6F11"
+		Me.btnS6F11.Size = New System.Drawing.Size(75, 23)
+		Me.btnS6F11.TabIndex = 5
+		Me.btnS6F11.Text = "S6F11送信"
+		Me.btnS6F11.UseVisualStyleBackColor = True
+		'
+		'cbCE
+		'
+		Me.cbCE.FormattingEnabled = True
+		Me.cbCE.Location = New System.Drawing.Point(21, 36)
+		Me.cbCE.Name = "cbCE"
+		Me.cbCE.Size = New System.Drawing.Size(158, 20)
+		Me.cbCE.TabIndex = 4
+		'
+		'label4
+		'
+		Me.label4.AutoSize = True
+		Me.label4.Location = New System.Drawing.Point(20, 21)
+		Me.label4.Name = "label4"
+		Me.label4.Size = New System.Drawing.Size(31, 12)
+		Me.label4.TabIndex = 3
+		Me.label4.Text = "CEID"
+		'
+		'label5
+		'
+		Me.label5.AutoSize = True
+		Me.label5.Location = New System.Drawing.Point(16, 21)
+		Me.label5.Name = "label5"
+		Me.label5.Size = New System.Drawing.Size(30, 12)
+		Me.label5.TabIndex = 3
+		Me.label5.Text = "ALID"
+		'
+		'txtLog
+		'
+		Me.txtLog.Font = New System.Drawing.Font("ＭＳ 明朝", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
+		Me.txtLog.Location = New System.Drawing.Point(471, 6)
+		Me.txtLog.Multiline = True
+		Me.txtLog.Name = "txtLog"
+		Me.txtLog.ScrollBars = System.Windows.Forms.ScrollBars.Both
+		Me.txtLog.Size = New System.Drawing.Size(367, 383)
+		Me.txtLog.TabIndex = 8
+		'
+		'btnGetInfo
+		'
+		Me.btnGetInfo.Location = New System.Drawing.Point(105, 68)
+		Me.btnGetInfo.Name = "btnGetInfo"
+		Me.btnGetInfo.Size = New System.Drawing.Size(75, 23)
+		Me.btnGetInfo.TabIndex = 10
+		Me.btnGetInfo.Text = "ID情報取得"
+		Me.btnGetInfo.UseVisualStyleBackColor = True
+		'
+		'label7
+		'
+		Me.label7.AutoSize = True
+		Me.label7.Location = New System.Drawing.Point(10, 23)
+		Me.label7.Name = "label7"
+		Me.label7.Size = New System.Drawing.Size(37, 12)
+		Me.label7.TabIndex = 9
+		Me.label7.Text = "V選択"
+		'
+		'cbVSel
+		'
+		Me.cbVSel.FormattingEnabled = True
+		Me.cbVSel.Items.AddRange(New Object() {"EC", "SV", "DVVAL", "V (all)"})
+		Me.cbVSel.Location = New System.Drawing.Point(12, 38)
+		Me.cbVSel.Name = "cbVSel"
+		Me.cbVSel.Size = New System.Drawing.Size(54, 20)
+		Me.cbVSel.TabIndex = 8
+		'
+		'btnALList
+		'
+		Me.btnALList.Location = New System.Drawing.Point(16, 65)
+		Me.btnALList.Name = "btnALList"
+		Me.btnALList.Size = New System.Drawing.Size(75, 23)
+		Me.btnALList.TabIndex = 6
+		Me.btnALList.Text = "一覧表示"
+		Me.btnALList.UseVisualStyleBackColor = True
+		'
+		'btnS5F1
+		'
+		Me.btnS5F1.Location = New System.Drawing.Point(99, 65)
+		Me.btnS5F1.Name = "btnS5F1"
+		Me.btnS5F1.Size = New System.Drawing.Size(75, 23)
+		Me.btnS5F1.TabIndex = 5
+		Me.btnS5F1.Text = "S5F1送信"
+		Me.btnS5F1.UseVisualStyleBackColor = True
+		'
+		'cbAL
+		'
+		Me.cbAL.FormattingEnabled = True
+		Me.cbAL.Location = New System.Drawing.Point(16, 36)
+		Me.cbAL.Name = "cbAL"
+		Me.cbAL.Size = New System.Drawing.Size(158, 20)
+		Me.cbAL.TabIndex = 4
+		'
+		'grpS5F1
+		'
+		Me.grpS5F1.Controls.Add(Me.btnALList)
+		Me.grpS5F1.Controls.Add(Me.btnS5F1)
+		Me.grpS5F1.Controls.Add(Me.cbAL)
+		Me.grpS5F1.Controls.Add(Me.label5)
+		Me.grpS5F1.Location = New System.Drawing.Point(6, 218)
+		Me.grpS5F1.Name = "grpS5F1"
+		Me.grpS5F1.Size = New System.Drawing.Size(194, 100)
+		Me.grpS5F1.TabIndex = 14
+		Me.grpS5F1.TabStop = False
+		Me.grpS5F1.Text = "S5F1送信"
+		'
+		'label6
+		'
+		Me.label6.AutoSize = True
+		Me.label6.Location = New System.Drawing.Point(273, 23)
+		Me.label6.Name = "label6"
+		Me.label6.Size = New System.Drawing.Size(41, 12)
+		Me.label6.TabIndex = 7
+		Me.label6.Text = "設定値"
+		'
+		'txtVVal
+		'
+		Me.txtVVal.Location = New System.Drawing.Point(274, 38)
+		Me.txtVVal.Name = "txtVVal"
+		Me.txtVVal.Size = New System.Drawing.Size(168, 19)
+		Me.txtVVal.TabIndex = 5
+		'
+		'label8
+		'
+		Me.label8.AutoSize = True
+		Me.label8.Location = New System.Drawing.Point(166, 19)
+		Me.label8.Name = "label8"
+		Me.label8.Size = New System.Drawing.Size(53, 12)
+		Me.label8.TabIndex = 10
+		Me.label8.Text = "送信ﾓｰﾄﾞ"
+		'
+		'cbSendMode
+		'
+		Me.cbSendMode.FormattingEnabled = True
+		Me.cbSendMode.Items.AddRange(New Object() {"non-block", "block(wait)"})
+		Me.cbSendMode.Location = New System.Drawing.Point(220, 14)
+		Me.cbSendMode.Name = "cbSendMode"
+		Me.cbSendMode.Size = New System.Drawing.Size(88, 20)
+		Me.cbSendMode.TabIndex = 9
+		'
+		'btnVSet
+		'
+		Me.btnVSet.Location = New System.Drawing.Point(367, 68)
+		Me.btnVSet.Name = "btnVSet"
+		Me.btnVSet.Size = New System.Drawing.Size(75, 23)
+		Me.btnVSet.TabIndex = 4
+		Me.btnVSet.Text = "値設定"
+		Me.btnVSet.UseVisualStyleBackColor = True
+		'
+		'lampComm
+		'
+		Me.lampComm.BackColor = System.Drawing.SystemColors.ControlDarkDark
+		Me.lampComm.Location = New System.Drawing.Point(85, 17)
+		Me.lampComm.Name = "lampComm"
+		Me.lampComm.Size = New System.Drawing.Size(15, 13)
+		Me.lampComm.TabIndex = 4
+		'
+		'label2
+		'
+		Me.label2.AutoSize = True
+		Me.label2.Location = New System.Drawing.Point(103, 19)
+		Me.label2.Name = "label2"
+		Me.label2.Size = New System.Drawing.Size(53, 12)
+		Me.label2.TabIndex = 3
+		Me.label2.Text = "通信確立"
+		'
+		'lampHSMS
+		'
+		Me.lampHSMS.BackColor = System.Drawing.SystemColors.ControlDarkDark
+		Me.lampHSMS.Location = New System.Drawing.Point(12, 18)
+		Me.lampHSMS.Name = "lampHSMS"
+		Me.lampHSMS.Size = New System.Drawing.Size(15, 13)
+		Me.lampHSMS.TabIndex = 2
+		'
+		'btnErase
+		'
+		Me.btnErase.Location = New System.Drawing.Point(373, 361)
+		Me.btnErase.Name = "btnErase"
+		Me.btnErase.Size = New System.Drawing.Size(92, 23)
+		Me.btnErase.TabIndex = 15
+		Me.btnErase.Text = "ﾛｸﾞ画面消去"
+		Me.btnErase.UseVisualStyleBackColor = True
+		'
+		'grpState
+		'
+		Me.grpState.Controls.Add(Me.label8)
+		Me.grpState.Controls.Add(Me.cbSendMode)
+		Me.grpState.Controls.Add(Me.lampComm)
+		Me.grpState.Controls.Add(Me.label2)
+		Me.grpState.Controls.Add(Me.lampHSMS)
+		Me.grpState.Controls.Add(Me.label1)
+		Me.grpState.Location = New System.Drawing.Point(6, 14)
+		Me.grpState.Name = "grpState"
+		Me.grpState.Size = New System.Drawing.Size(314, 40)
+		Me.grpState.TabIndex = 9
+		Me.grpState.TabStop = False
+		Me.grpState.Text = "通信状態　通信ﾓｰﾄﾞ"
+		'
+		'label1
+		'
+		Me.label1.AutoSize = True
+		Me.label1.Location = New System.Drawing.Point(30, 20)
+		Me.label1.Name = "label1"
+		Me.label1.Size = New System.Drawing.Size(36, 12)
+		Me.label1.TabIndex = 1
+		Me.label1.Text = "HSMS"
+		'
+		'btnVGet
+		'
+		Me.btnVGet.Location = New System.Drawing.Point(274, 68)
+		Me.btnVGet.Name = "btnVGet"
+		Me.btnVGet.Size = New System.Drawing.Size(75, 23)
+		Me.btnVGet.TabIndex = 3
+		Me.btnVGet.Text = "値取得"
+		Me.btnVGet.UseVisualStyleBackColor = True
+		'
+		'cbV
+		'
+		Me.cbV.FormattingEnabled = True
+		Me.cbV.Location = New System.Drawing.Point(72, 38)
+		Me.cbV.Name = "cbV"
+		Me.cbV.Size = New System.Drawing.Size(158, 20)
+		Me.cbV.TabIndex = 1
+		'
+		'btnVList
+		'
+		Me.btnVList.Location = New System.Drawing.Point(12, 68)
+		Me.btnVList.Name = "btnVList"
+		Me.btnVList.Size = New System.Drawing.Size(75, 23)
+		Me.btnVList.TabIndex = 2
+		Me.btnVList.Text = "一覧表示"
+		Me.btnVList.UseVisualStyleBackColor = True
+		'
+		'btnStart
+		'
+		Me.btnStart.Location = New System.Drawing.Point(358, 14)
+		Me.btnStart.Name = "btnStart"
+		Me.btnStart.Size = New System.Drawing.Size(75, 23)
+		Me.btnStart.TabIndex = 10
+		Me.btnStart.Text = "ｴﾝｼﾞﾝ開始"
+		Me.btnStart.UseVisualStyleBackColor = True
+		'
+		'grpV
+		'
+		Me.grpV.Controls.Add(Me.btnGetInfo)
+		Me.grpV.Controls.Add(Me.label7)
+		Me.grpV.Controls.Add(Me.cbVSel)
+		Me.grpV.Controls.Add(Me.label6)
+		Me.grpV.Controls.Add(Me.txtVVal)
+		Me.grpV.Controls.Add(Me.btnVSet)
+		Me.grpV.Controls.Add(Me.btnVGet)
+		Me.grpV.Controls.Add(Me.btnVList)
+		Me.grpV.Controls.Add(Me.cbV)
+		Me.grpV.Controls.Add(Me.label3)
+		Me.grpV.Location = New System.Drawing.Point(6, 72)
+		Me.grpV.Name = "grpV"
+		Me.grpV.Size = New System.Drawing.Size(448, 102)
+		Me.grpV.TabIndex = 12
+		Me.grpV.TabStop = False
+		Me.grpV.Text = "変数値設定"
+		'
+		'label3
+		'
+		Me.label3.AutoSize = True
+		Me.label3.Location = New System.Drawing.Point(72, 23)
+		Me.label3.Name = "label3"
+		Me.label3.Size = New System.Drawing.Size(16, 12)
+		Me.label3.TabIndex = 0
+		Me.label3.Text = "ID"
+		'
+		'timer_monitor
+		'
+		Me.timer_monitor.Interval = 1000
+		'
+		'btnStop
+		'
+		Me.btnStop.Location = New System.Drawing.Point(358, 43)
+		Me.btnStop.Name = "btnStop"
+		Me.btnStop.Size = New System.Drawing.Size(75, 23)
+		Me.btnStop.TabIndex = 11
+		Me.btnStop.Text = "ｴﾝｼﾞﾝ停止"
+		Me.btnStop.UseVisualStyleBackColor = True
+		'
+		'Form1
+		'
+		Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 12.0!)
+		Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+		Me.ClientSize = New System.Drawing.Size(845, 394)
+		Me.Controls.Add(Me.grpS6F11)
+		Me.Controls.Add(Me.txtLog)
+		Me.Controls.Add(Me.grpS5F1)
+		Me.Controls.Add(Me.btnErase)
+		Me.Controls.Add(Me.grpState)
+		Me.Controls.Add(Me.btnStart)
+		Me.Controls.Add(Me.grpV)
+		Me.Controls.Add(Me.btnStop)
+		Me.Name = "Form1"
+		Me.Text = "Form1"
+		Me.grpS6F11.ResumeLayout(False)
+		Me.grpS6F11.PerformLayout()
+		Me.grpS5F1.ResumeLayout(False)
+		Me.grpS5F1.PerformLayout()
+		Me.grpState.ResumeLayout(False)
+		Me.grpState.PerformLayout()
+		Me.grpV.ResumeLayout(False)
+		Me.grpV.PerformLayout()
+		Me.ResumeLayout(False)
+		Me.PerformLayout()
+
+	End Sub
+    Private WithEvents grpS6F11 As System.Windows.Forms.GroupBox
+    Private WithEvents btnLink As System.Windows.Forms.Button
+    Private WithEvents btnCEList As System.Windows.Forms.Button
+    Private WithEvents btnS6F11 As System.Windows.Forms.Button
+    Private WithEvents cbCE As System.Windows.Forms.ComboBox
+    Private WithEvents label4 As System.Windows.Forms.Label
+    Private WithEvents label5 As System.Windows.Forms.Label
+    Private WithEvents txtLog As System.Windows.Forms.TextBox
+    Private WithEvents btnGetInfo As System.Windows.Forms.Button
+    Private WithEvents label7 As System.Windows.Forms.Label
+    Private WithEvents cbVSel As System.Windows.Forms.ComboBox
+    Private WithEvents btnALList As System.Windows.Forms.Button
+    Private WithEvents btnS5F1 As System.Windows.Forms.Button
+    Private WithEvents cbAL As System.Windows.Forms.ComboBox
+    Private WithEvents grpS5F1 As System.Windows.Forms.GroupBox
+    Private WithEvents label6 As System.Windows.Forms.Label
+    Private WithEvents txtVVal As System.Windows.Forms.TextBox
+    Private WithEvents label8 As System.Windows.Forms.Label
+    Private WithEvents cbSendMode As System.Windows.Forms.ComboBox
+    Private WithEvents btnVSet As System.Windows.Forms.Button
+    Private WithEvents lampComm As System.Windows.Forms.Panel
+    Private WithEvents label2 As System.Windows.Forms.Label
+    Private WithEvents lampHSMS As System.Windows.Forms.Panel
+    Private WithEvents btnErase As System.Windows.Forms.Button
+    Private WithEvents grpState As System.Windows.Forms.GroupBox
+    Private WithEvents label1 As System.Windows.Forms.Label
+    Private WithEvents btnVGet As System.Windows.Forms.Button
+    Private WithEvents cbV As System.Windows.Forms.ComboBox
+    Private WithEvents btnVList As System.Windows.Forms.Button
+    Private WithEvents btnStart As System.Windows.Forms.Button
+    Private WithEvents grpV As System.Windows.Forms.GroupBox
+    Private WithEvents label3 As System.Windows.Forms.Label
+    Private WithEvents timer_monitor As System.Windows.Forms.Timer
+    Private WithEvents btnStop As System.Windows.Forms.Button
+End Class
