@@ -18,7 +18,7 @@ namespace DshEngClass
         public IntPtr buffer;
     }
 
-    public class DshCallback
+    public partial class DshCallback
     {
         public delegate void DshMsgPollEventHandler(uint trid, ref DSHMSG msg);
         public delegate int callback_enable(int end_status, uint upara);
@@ -27,7 +27,7 @@ namespace DshEngClass
         public delegate int callback_s6f11(int end_status, uint ceid, uint upara);
     }
 
-    public class DshEngine
+    public partial class DshEngine
     {
         public const int EC_OK = 0;
         public const int EC_COMPLETE = 0;
@@ -266,12 +266,19 @@ namespace DshEngClass
         internal int send_primary(int s, int f, SecsItem body, out HsmsMessage reply)
         {
             reply = null;
-            var h = hsms;
-            if (h == null || !h.Selected) return E_NOT_SELECTED;
-            if (comm_state != 2) return E_NOT_COMMUNICATING;
-            try { reply = h.Send(s, f, true, body); }
+            int ei = sendable();
+            if (ei < 0) return ei;
+            try { reply = hsms.Send(s, f, true, body); }
             catch (IOException) { return E_NOT_SELECTED; }
             return reply == null || reply.Function == 0 ? E_T3_TIMEOUT : 0;
+        }
+
+        /// <summary>0 when an equipment primary can go out: selected and communicating.</summary>
+        internal int sendable()
+        {
+            var h = hsms;
+            if (h == null || !h.Selected) return E_NOT_SELECTED;
+            return comm_state == 2 ? 0 : E_NOT_COMMUNICATING;
         }
 
         /// <summary>Sends the reply of a transaction handed to the poll handler.</summary>

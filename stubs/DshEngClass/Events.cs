@@ -7,7 +7,7 @@ using System.Threading;
 
 namespace DshEngClass
 {
-    public class DshCE : IDisposable
+    public partial class DshCE : IDisposable
     {
         public const int EC_OK = 0;
         CeDef def;
@@ -51,7 +51,7 @@ namespace DshEngClass
     }
 
     /// <summary>A value of a report: list values hold their elements in v_L_list.</summary>
-    public class DshV_Value
+    public partial class DshV_Value
     {
         public uint vid;
         public int format;
@@ -61,16 +61,16 @@ namespace DshEngClass
         public DshV_ValueList v_L_list = new DshV_ValueList();
     }
 
-    public class DshV_ValueList { public DshV_Value[] list = new DshV_Value[0]; }
+    public partial class DshV_ValueList { public DshV_Value[] list = new DshV_Value[0]; }
 
-    public class DshRpContent
+    public partial class DshRpContent
     {
         public uint rpid;
         public int count;
         public DshV_Value[] v_list = new DshV_Value[0];
     }
 
-    public class DshCeContent : IDisposable
+    public partial class DshCeContent : IDisposable
     {
         public uint ceid;
         public int count;
@@ -119,7 +119,7 @@ namespace DshEngClass
         }
     }
 
-    public class DshReport : IDisposable
+    public partial class DshReport : IDisposable
     {
         RpDef def;
         public DshReport() { }
@@ -128,7 +128,7 @@ namespace DshEngClass
         public string name { get { return def == null ? "" : def.Name; } }
     }
 
-    public class DshAlarm : IDisposable
+    public partial class DshAlarm : IDisposable
     {
         public const int ALCD_SET = 1;
         AlDef def;
@@ -152,7 +152,7 @@ namespace DshEngClass
         }
     }
 
-    public class DshS6F11Send : IDisposable
+    public partial class DshS6F11Send : IDisposable
     {
         readonly uint ceid;
         public DshS6F11Send(uint ceid) { this.ceid = ceid; }
@@ -184,7 +184,7 @@ namespace DshEngClass
             var eng = DshEngine.current;
             var ce = eng == null ? null : eng.cfg.Ces.FirstOrDefault(c => c.Id == ceid);
             if (ce == null) return DshEngine.E_PARAM;
-            return ce.Enabled ? 0 : DshEngine.E_DISABLED;
+            return ce.Enabled ? eng.sendable() : DshEngine.E_DISABLED;
         }
 
         internal static int ack_of(HsmsMessage r)
@@ -193,7 +193,7 @@ namespace DshEngClass
         }
     }
 
-    public class DshS5F1Send : IDisposable
+    public partial class DshS5F1Send : IDisposable
     {
         readonly uint alid;
         public DshS5F1Send(uint alid) { this.alid = alid; }
@@ -228,7 +228,7 @@ namespace DshEngClass
             var eng = DshEngine.current;
             var al = eng == null ? null : eng.cfg.Als.FirstOrDefault(a => a.Id == alid);
             if (al == null) return DshEngine.E_PARAM;
-            return al.Enabled ? 0 : DshEngine.E_DISABLED;
+            return al.Enabled ? eng.sendable() : DshEngine.E_DISABLED;
         }
     }
 }

@@ -64,6 +64,7 @@ namespace DshEngClass
             if (passive)
             {
                 listener = new TcpListener(IPAddress.Parse(ip), port);
+                listener.Server.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, true);
                 listener.Start();
             }
             new Thread(ConnectLoop) { IsBackground = true, Name = "hsms" }.Start();
@@ -168,7 +169,11 @@ namespace DshEngClass
                         if (m.Function % 2 == 0 || m.Function == 0)
                             lock (pending) if (pending.TryGetValue(m.SystemBytes, out p)) pending.Remove(m.SystemBytes);
                         if (p != null) { p.Reply = m; p.Done.Set(); }
-                        else if (m.Function % 2 == 1 && PrimaryReceived != null) PrimaryReceived(m);
+                        else if (m.Function % 2 == 1 && PrimaryReceived != null)
+                        {
+                            // A handler's failure must not drop the connection.
+                            try { PrimaryReceived(m); } catch (Exception) { }
+                        }
                         break;
                 }
             }
@@ -182,7 +187,7 @@ namespace DshEngClass
 
         uint NewSystemBytes() { return (uint)Interlocked.Increment(ref nextSystemBytes); }
 
-        void Write(byte[] header, byte[] body)
+        void Write(byte[] header, byte[] body, HsmsMessage data = null)
         {
             int len = 10 + body.Length;
             var frame = new byte[4 + len];
@@ -192,6 +197,7 @@ namespace DshEngClass
             lock (writeLock)
             {
                 if (stream == null) throw new IOException("not connected");
+                if (data != null && DataMessage != null) DataMessage(data, true);
                 stream.Write(frame, 0, frame.Length);
             }
         }
@@ -204,8 +210,7 @@ namespace DshEngClass
         void SendData(HsmsMessage m)
         {
             Write(new byte[] { (byte)(m.SessionId >> 8), (byte)m.SessionId, (byte)((m.WBit ? 0x80 : 0) | m.Stream), (byte)m.Function,
-                               0, ST_DATA, (byte)(m.SystemBytes >> 24), (byte)(m.SystemBytes >> 16), (byte)(m.SystemBytes >> 8), (byte)m.SystemBytes }, m.Body);
-            if (DataMessage != null) DataMessage(m, true);
+                               0, ST_DATA, (byte)(m.SystemBytes >> 24), (byte)(m.SystemBytes >> 16), (byte)(m.SystemBytes >> 8), (byte)m.SystemBytes }, m.Body, m);
         }
 
         /// <summary>Sends a primary. With the W-bit it blocks until the reply and returns it, or null after T3 or
@@ -217,7 +222,8 @@ namespace DshEngClass
             if (!wbit) { SendData(m); return null; }
             var p = new Pending();
             lock (pending) pending[m.SystemBytes] = p;
-            SendData(m);
+            try { SendData(m); }
+            catch (IOException) { lock (pending) pending.Remove(m.SystemBytes); throw; }
             p.Done.WaitOne(T3 * 1000);
             lock (pending) pending.Remove(m.SystemBytes);
             return p.Reply;

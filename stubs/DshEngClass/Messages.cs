@@ -4,7 +4,7 @@ using System.Runtime.InteropServices;
 
 namespace DshEngClass
 {
-    public static class DshLib
+    public static partial class DshLib
     {
         /// <summary>One value (an A string whole, a list as its member count) as text.</summary>
         public static string ptr_to_string(IntPtr data, int format)
@@ -46,14 +46,14 @@ namespace DshEngClass
         public static void DshFreeMessage(ref DSHMSG m) { DshEngine.free_message(ref m); }
     }
 
-    public static class HSMS
+    public static partial class HSMS
     {
         public const int SECS2_FMT_LIST = SecsItem.L;
         public static string get_ic_name(int format) { return SecsItem.FormatName(format); }
     }
 
     /// <summary>SECS-II format codes and the reserved-id slots of set_reserved_*.</summary>
-    public static class DV
+    public static partial class DV
     {
         public const int BO = SecsItem.BOOLEAN, A = SecsItem.A, I1 = SecsItem.I1, I2 = SecsItem.I2, I4 = SecsItem.I4, I8 = SecsItem.I8,
                          U1 = SecsItem.U1, U2 = SecsItem.U2, U4 = SecsItem.U4, U8 = SecsItem.U8, F4 = SecsItem.F4, F8 = SecsItem.F8;
@@ -64,7 +64,7 @@ namespace DshEngClass
     }
 
     /// <summary>A process program: S7F3 (PPID, PPBODY) decoded and kept by the engine.</summary>
-    public class DshPP : IDisposable
+    public partial class DshPP : IDisposable
     {
         public string ppid = "";
         public string ppbody = "";
@@ -90,13 +90,13 @@ namespace DshEngClass
         }
     }
 
-    public class DshS7F4Response
+    public partial class DshS7F4Response
     {
         public int response(uint trid, int ackc7) { return DshEngine.current.reply(trid, 4, SecsItem.Binary((byte)ackc7)); }
     }
 
     /// <summary>A terminal message: S10F3 (TID, TEXT).</summary>
-    public class DshTermMsg
+    public partial class DshTermMsg
     {
         public int tid;
         public string text = "";
@@ -111,7 +111,7 @@ namespace DshEngClass
         }
     }
 
-    public class DshS10F4Response
+    public partial class DshS10F4Response
     {
         public int response(uint trid, int ackc10) { return DshEngine.current.reply(trid, 4, SecsItem.Binary((byte)ackc10)); }
     }

@@ -7,7 +7,7 @@ namespace DshEngClass
 {
     /// <summary>One variable as the application sees it: value, nominal, min and max are engine-owned copies made
     /// at construction, set_id and refresh; the typed get_value reads the current value.</summary>
-    public abstract class DshVariable : IDisposable
+    public abstract partial class DshVariable : IDisposable
     {
         readonly string kind;
         VarDef def;
@@ -166,8 +166,8 @@ namespace DshEngClass
         public int get_value(out bool v) { return read(out v, (d, o) => d[o] != 0, SecsItem.BOOLEAN); }
     }
 
-    public class DshEC : DshVariable { public DshEC() : base("EC") { } public DshEC(uint id) : base("EC", id) { } }
-    public class DshSV : DshVariable { public DshSV() : base("SV") { } public DshSV(uint id) : base("SV", id) { } }
-    public class DshDV : DshVariable { public DshDV() : base("DV") { } public DshDV(uint id) : base("DV", id) { } }
-    public class DshV : DshVariable { public DshV() : base("V") { } public DshV(uint id) : base("V", id) { } }
+    public partial class DshEC : DshVariable { public DshEC() : base("EC") { } public DshEC(uint id) : base("EC", id) { } }
+    public partial class DshSV : DshVariable { public DshSV() : base("SV") { } public DshSV(uint id) : base("SV", id) { } }
+    public partial class DshDV : DshVariable { public DshDV() : base("DV") { } public DshDV(uint id) : base("DV", id) { } }
+    public partial class DshV : DshVariable { public DshV() : base("V") { } public DshV(uint id) : base("V", id) { } }
 }

@@ -1,0 +1,8 @@
+#!/usr/bin/env bash
+# Builds everything and runs all tests under Mono in a virtual display (the README's test command).
+set -euo pipefail
+cd "$(dirname "$0")"
+dotnet build PrinoRix.slnx -nologo -v quiet
+runner="${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe"
+cd DshEng4/bin
+MONO_IOMAP=all xvfb-run -a -s "-screen 0 1600x1000x24" mono "$runner" Eng4VbSmallDemo.Tests.dll -noshadow -parallel none
