@@ -88,6 +88,8 @@ namespace DshEngClass
                 hsms.T5 = int.Parse(cfg.CommValue("t5", "10"));
                 hsms.PrimaryReceived += on_primary;
                 hsms.Start();
+                debug_hook();
+                write_backups();
                 return 0;
             }
             catch (Exception)

@@ -15,7 +15,7 @@ namespace DshEngClass
 
         public DshCE() { }
         public DshCE(uint ceid) { set_ceid(ceid); }
-        public void Dispose() { }
+        public void Dispose() { DshDebug.on_dispose(GetType()); }
 
         static DshEngine eng { get { return DshEngine.current; } }
 
@@ -23,6 +23,7 @@ namespace DshEngClass
         {
             def = eng == null ? null : eng.cfg.Ces.FirstOrDefault(c => c.Id == ceid);
             this.ceid = def == null ? 0 : ceid;
+            sync_fields();
         }
         public bool valid { get { return def != null; } }
         public string name { get { return def == null ? "" : def.Name; } }
@@ -77,8 +78,8 @@ namespace DshEngClass
         public DshRpContent[] rp_list = new DshRpContent[0];
         readonly List<IntPtr> memory = new List<IntPtr>();
 
-        ~DshCeContent() { free(); }
-        public void Dispose() { free(); GC.SuppressFinalize(this); }
+        ~DshCeContent() { DshDebug.on_free(GetType()); free(); }
+        public void Dispose() { DshDebug.on_dispose(GetType()); free(); GC.SuppressFinalize(this); }
 
         void free()
         {
@@ -124,7 +125,7 @@ namespace DshEngClass
         RpDef def;
         public DshReport() { }
         public DshReport(uint rpid) { def = DshEngine.current == null ? null : DshEngine.current.cfg.Rps.FirstOrDefault(r => r.Id == rpid); }
-        public void Dispose() { }
+        public void Dispose() { DshDebug.on_dispose(GetType()); }
         public string name { get { return def == null ? "" : def.Name; } }
     }
 
@@ -134,8 +135,8 @@ namespace DshEngClass
         AlDef def;
 
         public DshAlarm() { }
-        public DshAlarm(uint alid) { def = DshEngine.current == null ? null : DshEngine.current.cfg.Als.FirstOrDefault(a => a.Id == alid); }
-        public void Dispose() { }
+        public DshAlarm(uint alid) { set_alid(alid); }
+        public void Dispose() { DshDebug.on_dispose(GetType()); }
 
         public string name { get { return def == null ? "" : def.Name; } }
 
@@ -156,7 +157,7 @@ namespace DshEngClass
     {
         readonly uint ceid;
         public DshS6F11Send(uint ceid) { this.ceid = ceid; }
-        public void Dispose() { }
+        public void Dispose() { DshDebug.on_dispose(GetType()); }
 
         /// <summary>Checks the event, then sends it on an engine thread and calls cb with the end status
         /// (0, the host's ACKC6, or a negative error). Returns 0 or a negative error at once.</summary>
@@ -197,7 +198,7 @@ namespace DshEngClass
     {
         readonly uint alid;
         public DshS5F1Send(uint alid) { this.alid = alid; }
-        public void Dispose() { }
+        public void Dispose() { DshDebug.on_dispose(GetType()); }
 
         /// <summary>alcd 1 sets the alarm, 0 clears it; the end status reaches cb on an engine thread.</summary>
         public int send(int alcd, DshCallback.callback_s5f1 cb, uint upara)

@@ -69,7 +69,7 @@ namespace DshEngClass
         public string ppid = "";
         public string ppbody = "";
 
-        public void Dispose() { }
+        public void Dispose() { DshDebug.on_dispose(GetType()); }
 
         /// <summary>0, or -1 when the body is not L[2] of PPID and PPBODY.</summary>
         public int decode(ref DSHMSG msg)
@@ -86,6 +86,7 @@ namespace DshEngClass
         {
             if (DshEngine.current == null || ppid == "") return DshEngine.E_PARAM;
             lock (DshEngine.current.sync) DshEngine.current.pp_store[ppid] = ppbody;
+            DshEngine.current.write_backup("PP");
             return 0;
         }
     }

@@ -20,9 +20,9 @@ namespace DshEngClass
         protected DshVariable(string kind) { this.kind = kind; }
         protected DshVariable(string kind, uint id) : this(kind) { set_id(id); }
 
-        ~DshVariable() { free(); }
+        ~DshVariable() { DshDebug.on_free(GetType()); free(); }
 
-        public void Dispose() { free(); GC.SuppressFinalize(this); }
+        public void Dispose() { DshDebug.on_dispose(GetType()); free(); GC.SuppressFinalize(this); }
 
         static DshEngine eng { get { return DshEngine.current; } }
 
@@ -122,7 +122,9 @@ namespace DshEngClass
             byte[] b;
             int ei = check(data, out b);
             if (ei < 0) return ei;
-            lock (eng.sync) def.Data = b;
+            byte[] old;
+            lock (eng.sync) { old = def.Data; def.Data = b; }
+            eng.value_changed(def, old);
             return 0;
         }
 
