@@ -3,7 +3,7 @@ using System.Collections.Generic;
 using System.ComponentModel;
 using System.Drawing;
 using System.Runtime.InteropServices;
-using PrilavelEngClass;
+using DshEngClass;
 
 namespace PrinoRix
 {
@@ -41,7 +41,7 @@ namespace PrinoRix
 		string [] name_list = new string[MAX_ID];
 		formMain fm;
 		int id_count = 0;
-		PrilavelEngClass.PrilavelDV dv_class;
+		DshEngClass.DshDV dv_class;
 		formDgv f_dgv;
 		internal System.Windows.Forms.Button btnShowDgv;
 		internal System.Windows.Forms.Button btnChangeSize;
@@ -460,7 +460,7 @@ namespace PrinoRix
 			fm = (PrinoRix.formMain)Owner;
 			this.Top = 0;
 			this.Left = fm.Left + fm.Width;
-			dv_class = new PrilavelDV();
+			dv_class = new DshDV();
 			id_count = dv_class.get_id_list(id_list, name_list, MAX_ID);
 			cbId.Items.Clear();
 			if(id_count > 0)
@@ -483,7 +483,7 @@ namespace PrinoRix
 			post_closing();
 			dv_class.Dispose();
 			fm.btnDv.Enabled = true;
-			class_form_info.reset_form_info((int)formMain.FormNum.FORM_DV);
+			class_form_info.reset_form_info(class_form_info.FX_DV);
 		}
 
 		private void btnQuit_Click(object sender, System.EventArgs e)
@@ -529,9 +529,9 @@ namespace PrinoRix
 			{
 				OutLog(
 					"   "
-					+PrilavelLib.LeftPad(i.ToString(), 3)
+					+DshLib.LeftPad(i.ToString(), 3)
 					+". = "
-					+PrilavelLib.LeftPad(id_list[i].ToString(), 5)
+					+DshLib.LeftPad(id_list[i].ToString(), 5)
 					+" "+name_list[i]
 					+"\n");
 			}
@@ -540,7 +540,7 @@ namespace PrinoRix
 		private void btnGetAll_Click(object sender, System.EventArgs e)
 		{
 			get_id();
-			disp_v_info.disp_PrilavelDV(ref dv_class);
+			disp_v_info.disp_DshDV(ref dv_class);
 		}
 
 		private void btnGetName_Click(object sender, System.EventArgs e)
@@ -565,8 +565,8 @@ namespace PrinoRix
 			s = txtVal.Text;
 			// The text is converted to the variable's format and then back, so the log shows the
 			// value as the engine receives it.
-			v_ptr = PrilavelLib.StringToFormatData(s, dv_class.format);
-			s = PrilavelLib.ptr_to_string(v_ptr, dv_class.format);
+			v_ptr = DshLib.StringToFormatData(s, dv_class.format);
+			s = DshLib.ptr_to_string(v_ptr, dv_class.format);
 			OutLog("   val="+s);
 			if(dv_class.set_value(v_ptr) < 0)
 			{
@@ -589,7 +589,7 @@ namespace PrinoRix
 				return;
 			}
 			string s;
-			s = PrilavelLib.ptr_to_string(dv_class.value, dv_class.format);
+			s = DshLib.ptr_to_string(dv_class.value, dv_class.format);
 			OutLog("    value   = "+s);
 			if(dv_class.list_vcount > 0)
 			{
@@ -624,75 +624,75 @@ namespace PrinoRix
 			sts = 0;
 			switch(dv_class.format)
 			{
-				case (int)eHsmsItemType.A:	// ASCII string
+				case DshLib.DSJD_STRING:	// ASCII string
 					data_format_name = "A";
-					sts = dv_class.get_value(ref data_value_str);
+					sts = dv_class.get_value(out data_value_str);
 					break;
-				case (int)eHsmsItemType.U1:	// UNSIGNED 1-byte int
+				case DshLib.DSJD_U1:	// UNSIGNED 1-byte int
 					data_format_name = "U1";
-					sts = dv_class.get_value(ref val_U1);
+					sts = dv_class.get_value(out val_U1);
 					data_value_str = val_U1.ToString();
 					break;
-				case (int)eHsmsItemType.I1:	// SIGNED 1-byte int
+				case DshLib.DSJD_I1:	// SIGNED 1-byte int
 					data_format_name = "I1";
-					sts = dv_class.get_value(ref val_I1);
+					sts = dv_class.get_value(out val_I1);
 					data_value_str = val_I1.ToString();
 					break;
-				case (int)eHsmsItemType.U2:	// UNSIGNED 2-byte int
+				case DshLib.DSJD_U2:	// UNSIGNED 2-byte int
 					data_format_name = "U2";
-					sts = dv_class.get_value(ref val_U2);
+					sts = dv_class.get_value(out val_U2);
 					data_value_str = val_U2.ToString();
 					break;
-				case (int)eHsmsItemType.I2:	// SIGNED 2-byte int
+				case DshLib.DSJD_I2:	// SIGNED 2-byte int
 					data_format_name = "I2";
-					sts = dv_class.get_value(ref val_I2);
+					sts = dv_class.get_value(out val_I2);
 					data_value_str = val_I2.ToString();
 					break;
-				case (int)eHsmsItemType.U4:	// UNSIGNED 4-byte int
+				case DshLib.DSJD_U4:	// UNSIGNED 4-byte int
 					data_format_name = "U4";
-					sts = dv_class.get_value(ref val_U4);
+					sts = dv_class.get_value(out val_U4);
 					data_value_str = val_U4.ToString();
 					break;
-				case (int)eHsmsItemType.I4:	// SIGNED	4-byte int
+				case DshLib.DSJD_I4:	// SIGNED	4-byte int
 					data_format_name = "I4";
-					sts = dv_class.get_value(ref val_I4);
+					sts = dv_class.get_value(out val_I4);
 					data_value_str = val_I4.ToString();
 					break;
-				case (int)eHsmsItemType.U8:	// UNSIGNED 8-byte int
+				case DshLib.DSJD_U8:	// UNSIGNED 8-byte int
 					data_format_name = "U8";
-					sts = dv_class.get_value(ref val_U8);
+					sts = dv_class.get_value(out val_U8);
 					data_value_str = val_U8.ToString();
 					break;
-				case (int)eHsmsItemType.I8:	// SIGNED	8-byte int
+				case DshLib.DSJD_I8:	// SIGNED	8-byte int
 					data_format_name = "I8";
-					sts = dv_class.get_value(ref val_I8);
+					sts = dv_class.get_value(out val_I8);
 					data_value_str = val_I8.ToString();
 					break;
-				case (int)eHsmsItemType.F4:	// 4 byte float
+				case DshLib.DSJD_F4:	// 4 byte float
 					data_format_name = "F4";
-					sts = dv_class.get_value(ref val_F4);
+					sts = dv_class.get_value(out val_F4);
 					data_value_str = val_F4.ToString();
 					break;
-				case (int)eHsmsItemType.F8:	// 8 byte float
+				case DshLib.DSJD_F8:	// 8 byte float
 					data_format_name = "F8";
-					sts = dv_class.get_value(ref val_F8);
+					sts = dv_class.get_value(out val_F8);
 					data_value_str = val_F8.ToString();
 					break;
-				case (int)eHsmsItemType.B:	// BINARY
+				case DshLib.DSJD_BYTE:	// BINARY
 					data_format_name = "B";
 					// B is read as a single unsigned byte, the same way as U1.
-					sts = dv_class.get_value(ref val_U1);
+					sts = dv_class.get_value(out val_U1);
 					data_value_str = val_U1.ToString();
 					break;
-				case (int)eHsmsItemType.BOOLEAN:	// BOOLEAN
+				case DshLib.DSJD_BOOLEAN:	// BOOLEAN
 					data_format_name = "BOOLEAN";
-					sts = dv_class.get_value(ref val_B);
+					sts = dv_class.get_value(out val_B);
 					data_value_str = val_B.ToString();
 					break;
-				case (int)eHsmsItemType.L:	// LIST,
+				case DshLib.DSJD_LONG:	// LIST,
 					data_format_name = "L";
 					// L is read into a 4-byte signed int.
-					sts = dv_class.get_value(ref val_I4);
+					sts = dv_class.get_value(out val_I4);
 					data_value_str = val_I4.ToString();
 					break;
 				default:
@@ -723,7 +723,7 @@ namespace PrinoRix
 				return;
 			}
 			string s;
-			s = PrilavelLib.ptr_to_string(dv_class.nominal, dv_class.format);
+			s = DshLib.ptr_to_string(dv_class.nominal, dv_class.format);
 			OutLog("    nominal = "+s);
 		}
 
@@ -735,7 +735,7 @@ namespace PrinoRix
 				return;
 			}
 			string s;
-			s = PrilavelLib.ptr_to_string(dv_class.min_value, dv_class.format);
+			s = DshLib.ptr_to_string(dv_class.min_value, dv_class.format);
 			OutLog("    min     = "+s);
 		}
 
@@ -747,7 +747,7 @@ namespace PrinoRix
 				return;
 			}
 			string s;
-			s = PrilavelLib.ptr_to_string(dv_class.max_value, dv_class.format);
+			s = DshLib.ptr_to_string(dv_class.max_value, dv_class.format);
 			OutLog("    max     = "+s);
 		}
 
@@ -783,7 +783,7 @@ namespace PrinoRix
 			string s;
 			IntPtr v_ptr;
 			s = txtVal.Text;
-			v_ptr = PrilavelLib.StringToFormatData(s, dv_class.format);
+			v_ptr = DshLib.StringToFormatData(s, dv_class.format);
 			int sts;
 			sts = dv_class.check_value(v_ptr);
 			// Status 0 is in range, -2 is below min and -3 is above max. Every other status is
@@ -831,14 +831,14 @@ namespace PrinoRix
 			}
 			// Shows the current value of the newly selected ID, in its own format, in the input
 			// box.
-			txtVal.Text = PrilavelLib.ptr_to_string(dv_class.value, dv_class.format);
+			txtVal.Text = DshLib.ptr_to_string(dv_class.value, dv_class.format);
 		}
 
 		private void btnShowDgv_Click(object sender, System.EventArgs e)
 		{
 			f_dgv = new formDgv();
 			f_dgv.f_caller = this;
-			f_dgv.set_XDGV((int)formDgv.fnum_dgv.X_DVID);
+			f_dgv.set_XDGV(formDgv.XDGV_DV);
 			btnShowDgv.Enabled = false;
 			f_dgv.Show();
 		}
@@ -859,7 +859,7 @@ namespace PrinoRix
 			msg = m.Msg;
 			// Message 3019 marks the table view as gone: the button is re-enabled and the
 			// reference dropped, so post_closing no longer flags it.
-			if(msg == 3019)
+			if(msg == formDgv.WM_DGV_CLOSED)
 			{
 				btnShowDgv.Enabled = true;
 				f_dgv = null;
@@ -956,9 +956,9 @@ namespace PrinoRix
 			size = dv_class.size;
 			// L and A variables are not fixed-size item arrays, so they are not read through the
 			// raw buffer.
-			if( (dv_class.format == (int)eHsmsItemType.L)
+			if( (dv_class.format == DshLib.DSJD_LONG)
 				||
-				(dv_class.format == (int)eHsmsItemType.A))
+				(dv_class.format == DshLib.DSJD_STRING))
 			{
 				OutLog("!! this variable : L or A , no operation");
 				return;
@@ -1020,9 +1020,9 @@ namespace PrinoRix
 			list_vid[6] = 8602;
 			list_vid[7] = 8601;
 
-			// A separate PrilavelDV writes U4 values to the eight linked IDs, so the ID selected
+			// A separate DshDV writes U4 values to the eight linked IDs, so the ID selected
 			// on dv_class is left as it was.
-			PrilavelEngClass.PrilavelDV dvc = new PrilavelDV();
+			DshEngClass.DshDV dvc = new DshDV();
 			dvc.set_id(8601);
 			dvc.set_value((UInt32)201);
 			dvc.set_id(8602);

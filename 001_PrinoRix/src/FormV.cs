@@ -4,7 +4,7 @@ using System.Runtime.InteropServices;
 using System.Windows.Forms;
 using System.Drawing;
 
-using PrilavelEngClass;		// dll 用
+using DshEngClass;		// dll 用
 
 
 
@@ -29,7 +29,7 @@ namespace PrinoRix
 		// ----------------
 		private formMain	fm;
 		private int			id_count;
-		private PrilavelV		v_class;
+		private DshV		v_class;
 
 		private                   formDgv f_dgv;
 
@@ -108,7 +108,7 @@ namespace PrinoRix
 			// The window opens at the top of the screen, just to the right of the main window.
 			this.Left = fm.Left + fm.Width;
 
-			v_class = new PrilavelV();		// in C# implemented for this class
+			v_class = new DshV();		// in C# implemented for this class
 
 			id_count = v_class.get_id_list( id_list, name_list, MAX_ID );
 
@@ -142,7 +142,7 @@ namespace PrinoRix
 			// Re-enables the owner's btnV now that this window is closing.
 			fm.btnV.Enabled = true;
 
-			class_form_info.reset_form_info( (int)enum_mem_class.V );
+			class_form_info.reset_form_info( class_form_info.FX_V );
 		}
 
 		// -------------------------
@@ -196,8 +196,8 @@ namespace PrinoRix
 			rcount = v_class.get_id_list( id_list, name_list, MAX_ID );
 
 			for( int i=0; i<rcount; i++ ) {
-				OutLog( "   " + PrilavelLib.LeftPad(i.ToString(),3) + ". = " +
-					PrilavelLib.LeftPad( id_list[i].ToString(),5) + " " +
+				OutLog( "   " + DshLib.LeftPad(i.ToString(),3) + ". = " +
+					DshLib.LeftPad( id_list[i].ToString(),5) + " " +
 					name_list[i] + "\n" );
 			}
 		}
@@ -207,7 +207,7 @@ namespace PrinoRix
 		{
 			get_id();		//  一度ＩＤ読込みして for Batch-mode API		
 
-			disp_v_info.disp_PrilavelV( ref v_class );
+			disp_v_info.disp_DshV( ref v_class );
 		}
 
 
@@ -235,7 +235,7 @@ namespace PrinoRix
 
 				// The text is converted to the variable's own format before set_value. The buffer
 				// is freed below on both the OK and the error path.
-				IntPtr ptr_to_data = PrilavelLib.StringToFormatData( val_str, v_class.format );
+				IntPtr ptr_to_data = DshLib.StringToFormatData( val_str, v_class.format );
 
 				if( v_class.set_value( ptr_to_data ) < 0 ) {
 					OutLog( "  !! set error" );
@@ -256,14 +256,14 @@ namespace PrinoRix
 				return;
 			}
 			else {
-				string s = PrilavelLib.ptr_to_string( v_class.value, v_class.format );
+				string s = DshLib.ptr_to_string( v_class.value, v_class.format );
 				OutLog( "    value   = " + s );
 			}
 			// ----------------------
 			if( v_class.list_vcount > 0 ) {
 				OutLog( "      - LIST items - v count = " + 
 							v_class.list_vcount.ToString() );
-				int rcount = disp_v_info.disp_linked_var( v_class.list_vcount, 
+				disp_v_info.disp_linked_var( v_class.list_vcount, 
 									       v_class.list_vid_list, 0 );
 			}
 			// ----------------------
@@ -296,74 +296,74 @@ namespace PrinoRix
 
 			switch( format_type ) 
 			{
-				case PrilavelDef.FMT_L:
+				case DshLib.DSJD_LONG:
 					s_type = "L";
-					ires = v_class.get_value( ref long_i );
+					ires = v_class.get_value( out long_i );
 					s_val = long_i.ToString();
 					break;
-				case PrilavelDef.FMT_B:
+				case DshLib.DSJD_BYTE:
 					s_type = "B";
-					ires = v_class.get_value( ref byte_val );
+					ires = v_class.get_value( out byte_val );
 					s_val = byte_val.ToString();
 					break;
-				case PrilavelDef.FMT_S:
+				case DshLib.DSJD_STRING:
 					// String formats write straight into s_val, so no ToString step is needed.
 					s_type = "A";
-					ires = v_class.get_value( ref s_val );
+					ires = v_class.get_value( out s_val );
 					break;
-				case PrilavelDef.FMT_U1:
+				case DshLib.DSJD_U1:
 					s_type = "U1";
-					ires = v_class.get_value( ref byte_val );
+					ires = v_class.get_value( out byte_val );
 					s_val = byte_val.ToString();
 					break;
-				case PrilavelDef.FMT_I1:
+				case DshLib.DSJD_I1:
 					s_type = "I1";
-					ires = v_class.get_value( ref sbyte_val );
+					ires = v_class.get_value( out sbyte_val );
 					s_val = sbyte_val.ToString();
 					break;
-				case PrilavelDef.FMT_U2:
+				case DshLib.DSJD_U2:
 					s_type = "U2";
-					ires = v_class.get_value( ref wu2_val );
+					ires = v_class.get_value( out wu2_val );
 					s_val = wu2_val.ToString();
 					break;
-				case PrilavelDef.FMT_I2:
+				case DshLib.DSJD_I2:
 					s_type = "I2";
-					ires = v_class.get_value( ref wi2_val );
+					ires = v_class.get_value( out wi2_val );
 					s_val = wi2_val.ToString();
 					break;
-				case PrilavelDef.FMT_U4:
+				case DshLib.DSJD_U4:
 					s_type = "U4";
-					ires = v_class.get_value( ref long_u );
+					ires = v_class.get_value( out long_u );
 					s_val = long_u.ToString();
 					break;
-				case PrilavelDef.FMT_I4:
+				case DshLib.DSJD_I4:
 					s_type = "I4";
-					ires = v_class.get_value( ref long_i );
+					ires = v_class.get_value( out long_i );
 					s_val = long_i.ToString();
 					break;
-				case PrilavelDef.FMT_U8:
+				case DshLib.DSJD_U8:
 					s_type = "U8";
-					ires = v_class.get_value( ref wu8_val );
+					ires = v_class.get_value( out wu8_val );
 					s_val = wu8_val.ToString();
 					break;
-				case PrilavelDef.FMT_I8:
+				case DshLib.DSJD_I8:
 					s_type = "I8";
-					ires = v_class.get_value( ref wi8_val );
+					ires = v_class.get_value( out wi8_val );
 					s_val = wi8_val.ToString();
 					break;
-				case PrilavelDef.FMT_F4:
+				case DshLib.DSJD_F4:
 					s_type = "F4";
-					ires = v_class.get_value( ref flot_val );
+					ires = v_class.get_value( out flot_val );
 					s_val = flot_val.ToString();
 					break;
-				case PrilavelDef.FMT_F8:
+				case DshLib.DSJD_F8:
 					s_type = "F8";
-					ires = v_class.get_value( ref dbl_val );
+					ires = v_class.get_value( out dbl_val );
 					s_val = dbl_val.ToString();
 					break;
-				case PrilavelDef.FMT_BOOLEAN:
+				case DshLib.DSJD_BOOLEAN:
 					s_type = "BOOLEAN";
-					ires = v_class.get_value( ref bool_val );
+					ires = v_class.get_value( out bool_val );
 					s_val = bool_val.ToString();
 					break;
 
@@ -398,7 +398,7 @@ namespace PrinoRix
 				return;
 			}
 			else {
-				string s = PrilavelLib.ptr_to_string( v_class.nominal, v_class.format );
+				string s = DshLib.ptr_to_string( v_class.nominal, v_class.format );
 				OutLog( "    nominal = " + s );
 			}
 
@@ -412,7 +412,7 @@ namespace PrinoRix
 				return;
 			}
 			else {
-				string s = PrilavelLib.ptr_to_string( v_class.min_value, v_class.format );
+				string s = DshLib.ptr_to_string( v_class.min_value, v_class.format );
 				OutLog( "    min     = " + s );
 			}
 		}
@@ -425,7 +425,7 @@ namespace PrinoRix
 				return;
 			}
 			else {
-				string s = PrilavelLib.ptr_to_string( v_class.max_value, v_class.format );
+				string s = DshLib.ptr_to_string( v_class.max_value, v_class.format );
 				OutLog( "    max     = " + s );
 			}
 		}
@@ -471,7 +471,7 @@ namespace PrinoRix
 				// fm=1,2ユニットで変数の正当性のチェックの為文字列を該当のデータ
 				// に変換する必要がある
 
-				IntPtr ptr_to_data = PrilavelLib.StringToFormatData( val_str, v_class.format );
+				IntPtr ptr_to_data = DshLib.StringToFormatData( val_str, v_class.format );
 
 				int check_result;
 				check_result = v_class.check_value( ptr_to_data );
@@ -519,7 +519,7 @@ namespace PrinoRix
 				return;
 			}
 
-			txtVal.Text = PrilavelLib.ptr_to_string( v_class.value, v_class.format );
+			txtVal.Text = DshLib.ptr_to_string( v_class.value, v_class.format );
 
 		}
 
@@ -531,7 +531,7 @@ namespace PrinoRix
 			f_dgv = new formDgv();		// 最初で最後のインスタンス生成
 			f_dgv.f_caller = this;		// 邪魔ｳｨﾝﾄﾞｳ processから参照可能
 
-			f_dgv.set_XDGV( (int)enum_mem_class.V );	// X 
+			f_dgv.set_XDGV( formDgv.XDGV_V );	// X 
 
 			btnShowDgv.Enabled = false;	// 2重生成防止
 			f_dgv.Show();
@@ -553,7 +553,7 @@ namespace PrinoRix
 		{
 			switch( m.Msg ) {
 
-				case 3019:	// 邪魔ｳｨﾝﾄﾞｳ終了通知
+				case formDgv.WM_DGV_CLOSED:	// 邪魔ｳｨﾝﾄﾞｳ終了通知
 				{
 					btnShowDgv.Enabled = true;	// 親窓再活性化
 					// Once the reference is cleared, post_closing skips the grid when this window
@@ -675,8 +675,8 @@ namespace PrinoRix
 			int  ires = 0;
 			data_size = v_class.size;
 //---------------------------------------
-			if( (v_class.format == PrilavelDef.FMT_B) ||
-				(v_class.format == PrilavelDef.FMT_S) ) {
+			if( (v_class.format == DshLib.DSJD_BYTE) ||
+				(v_class.format == DshLib.DSJD_STRING) ) {
 
 				OutLog( "!! this variable : L or A , no operation" );
 				return;
@@ -738,7 +738,7 @@ namespace PrinoRix
 
 			// This is a separate instance from v_class, used only to seed the vids with uint
 			// values.
-			PrilavelV v_t = new PrilavelV();
+			DshV v_t = new DshV();
 
 			v_t.set_id( 20000 );
 			v_t.set_value( (uint)201 );

@@ -122,5 +122,41 @@ namespace PrinoRix
             // to.
             return err;
         }
+
+        public DshEngClass.DshEngine eng_class;
+        public SECS2_MsgReg()
+        {
+            //! @fn SECS2_MsgReg
+            //! @brief SECS2_MsgReg class
+
+
+
+        }
+
+        /// <summary>
+        /// eng_class must be set before this call. It returns 0 when both types register, or the
+        /// first nonzero result, and stops at that failure.
+        /// </summary>
+        public int set_SECS2_msg()
+        {
+            //! @fn set_SECS2_msg
+            //! @param none
+            //! @return if Zero, OK otherwise NG
+
+            int ret = 0;
+
+            // The do { } while (false) block lets each break skip the remaining registrations and
+            // keep the failing code.
+            do
+            {
+                // Primary msg
+                if ((ret = eng_class.set_pri_msg(7, 3)) != 0) break;  // S7F3
+                if ((ret = eng_class.set_pri_msg(10, 3)) != 0) break; // S10F3
+
+            } while (false);
+
+            return ret;
+
+        }
     }
 }

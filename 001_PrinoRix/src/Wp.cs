@@ -37,6 +37,10 @@ namespace PrinoRix
         public static extern int GetLastError();
         [DllImport("Kernel32.Dll")]
         public static extern void CopyMemory(IntPtr outDest, IntPtr inSrc, UInt32 inNumOfBytes);
+
+        // S15F18 の OP_YES / OP_NO
+        public const int OP_YES = 1;
+        public const int OP_NO = 0;
     };
 
 
@@ -89,6 +93,39 @@ namespace PrinoRix
         public const int REQ_UNLOAD = 0x8002;
         public const int REQ_STOP = 0xfffe;
         public const int REQ_ERR_STOP = 0xffff;
+        // ホストメッセージから WP へ送るイベント (送り先 STATE_2 = Proc WP)
+        public const int STATE_2 = ATTR_PROC;
+        public const int EV_RCP_SET = REQ_MSG_S15F13;
+        public const int EV_PRJ_REQ = REQ_MSG_S16F11;
+        public const int EV_CJ_WAIT = REQ_MSG_S14F9;
+        public const int EV_CJ_DEL = REQ_MSG_S14F11;
+        // Proc WP の状態 (WpProc, WpUnload)
+        public enum DSH_STATE
+        {
+            DOSE_MAP_WAIT = 1,
+            DOSE_MAP_READY,
+            PRJOB_CREATED,
+            CJOB_SELECTED,
+            EXEC_COMPLETED,
+            PRJOB_COMPLETED,
+            PRJOB_DELETED,
+            CJOB_COMPLETED,
+            LOAD_UNLOCK_REQ,
+            LOAD_UNLOCK_COMPLETED,
+            CARRIER_COMPLETED
+        };
+        // 各イベントを待っている Proc WP の状態
+        public const int PROC_STATE_RCP_CREATING = (int)DSH_STATE.DOSE_MAP_WAIT;
+        public const int PROC_STATE_PRJ_CREATING = (int)DSH_STATE.DOSE_MAP_READY;
+        public const int PROC_STATE_CJ_CREATING = (int)DSH_STATE.PRJOB_CREATED;
+        public const int PROC_STATE_CJ_DEL_READY = (int)DSH_STATE.CJOB_COMPLETED;
+        // 制御ジョブの状態 (SV 8230, E94)
+        public enum DSH_CJOB_STATE
+        {
+            CJOB_QUEUED = 0,
+            CJOB_EXECUTING = 3,
+            CJOB_COMPLETED = 5
+        };
         // WP構造体
         public static WpLoad wp_load;
         public static WpProc wp_proc;

@@ -59,7 +59,7 @@ namespace PrinoRix
 		private DshAlarm al_class = new DshAlarm();
 
 		//　DataGridView操作Class
-    	private DshDgv class_dgv = new DshDgv();
+    	private PrilavelDgv class_dgv = new PrilavelDgv();
 
 		//　フォーム　タイトル
 		private string title = "Alarm - アラーム情報一覧表";

@@ -56,7 +56,7 @@ namespace PrinoRix
 		private DshCE ce_class = new DshCE();			// CE 情報
 
 		//　DataGridView操作Class
-    	private DshDgv class_dgv = new DshDgv();
+    	private PrilavelDgv class_dgv = new PrilavelDgv();
 
 		//　フォーム　タイトル
 		private string title = "CE - 収集イベント一覧表";

@@ -56,7 +56,7 @@ namespace PrinoRix
 		private DshReport rp_class = new DshReport();			// RP 情報
 
 		//　DataGridView操作Class
-    	private DshDgv class_dgv = new DshDgv();
+    	private PrilavelDgv class_dgv = new PrilavelDgv();
 
 		//　フォーム　タイトル
 		private string title = "Report - レポート情報一覧表";

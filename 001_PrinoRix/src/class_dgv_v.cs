@@ -56,7 +56,7 @@ namespace PrinoRix
 		private DshV v_class = new DshV();				// V 情報
 
 		//　DataGridView操作Class
-    	private DshDgv class_dgv = new DshDgv();
+    	private PrilavelDgv class_dgv = new PrilavelDgv();
 
 		//　フォーム　タイトル
 		private string[] title = new string[] {

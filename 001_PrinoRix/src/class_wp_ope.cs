@@ -30,7 +30,7 @@ namespace PrinoRix
                 f_monitor = new formMonitor();
                 fm.set_form_prop(f_monitor);
                 f_monitor.Show(fm);
-                class_form_info.set_form_info(19, f_monitor);
+                class_form_info.set_form_info(class_form_info.FX_WP, f_monitor);
             }
             // Sets control and access modes before any worker starts, so the workers see those
             // states.

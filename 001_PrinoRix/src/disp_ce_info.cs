@@ -27,7 +27,7 @@ namespace PrinoRix
             OutLog("  ceid      = " + info.ceid.ToString() + "  " + dc.name);
             // When disp_ce_mode is 0 only the ceid line is printed, and the method returns before
             // disposing dc.
-            if (formMain.disp_ce_mode == 0)
+            if (formCE.disp_ce_mode == 0)
             {
                 return;
             }

@@ -144,9 +144,7 @@ namespace PrinoRix
             {
                 for (int i = 0; i < info.count; i++)
                 {
-                    // The name shown for each entry is looked up from formMain.fm.ceid_list, not
-                    // from info.ceid_list, which is the list the printed id comes from.
-                    DshEngClass.DshCE dc = new DshEngClass.DshCE(formMain.fm.ceid_list.id_list[i]);
+                    DshEngClass.DshCE dc = new DshEngClass.DshCE(info.ceid_list[i]);
                     OutLog("           " + i.ToString() + ". " + info.ceid_list[i] + "  " + dc.name);
                 }
             }

@@ -2,7 +2,7 @@ using System.Runtime.InteropServices;
 using System;
 using System.Windows.Forms;
 
-using PrilavelEngClass;
+using DshEngClass;
 
 namespace PrinoRix
 {
@@ -163,7 +163,7 @@ namespace PrinoRix
                 Marshal.Copy(info.err_list, ip1, 0, info.err_count);
                 for (int i = 0; i < info.err_count; i++)
                 {
-                    PrilavelEngClass.TERR_INFO info1 = (TERR_INFO)Marshal.PtrToStructure(ip1[i], typeof(TERR_INFO));
+                    DshEngClass.TERR_INFO info1 = (TERR_INFO)Marshal.PtrToStructure(ip1[i], typeof(TERR_INFO));
                     OutLog("   " + i + ".  err_code = " + info1.errcode.ToString());
                     OutLog("       err_text = " + Marshal.PtrToStringAnsi(info1.errtext));
                 }

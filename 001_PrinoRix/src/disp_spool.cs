@@ -1,6 +1,6 @@
 using System.Windows.Forms;
 
-using PrilavelEngClass;
+using DshEngClass;
 
 namespace PrinoRix
 {
@@ -14,9 +14,9 @@ namespace PrinoRix
             formMain.fm.OutLog(str + "\n");
         }
 
-        public static void disp_PrilavelSpool(ref PrilavelEngClass.PrilavelSpool info)
+        public static void disp_DshSpool(ref DshEngClass.DshSpool info)
         {
-            OutLog("----- PrilavelSpool Class Information -----");
+            OutLog("----- DshSpool Class Information -----");
             // The spool holds a fixed table of 128 stream slots; empty or unused slots are
             // skipped, so only configured streams appear.
             for (int i = 0; i < 128; i++)
@@ -37,9 +37,9 @@ namespace PrinoRix
 
         }
 
-        public static void disp_PrilavelSpoolRsp(ref PrilavelEngClass.PrilavelSpoolRsp info)
+        public static void disp_DshSpoolRsp(ref DshEngClass.DshSpoolRsp info)
         {
-            OutLog("----- PrilavelSpoolRsp Class Information -----");
+            OutLog("----- DshSpoolRsp Class Information -----");
             OutLog("    rsack   = " + info.rsack.ToString());
             OutLog("    count   = " + info.count.ToString());
             // Unlike the settings dump, the response walks only count entries and expects each of

@@ -1,6 +1,6 @@
 using System.Windows.Forms;
 
-using PrilavelEngClass;
+using DshEngClass;
 
 namespace PrinoRix
 {
@@ -14,9 +14,9 @@ namespace PrinoRix
             formMain.fm.OutLog(str + "\n");
         }
 
-        public static void disp_PrilavelSubst(ref PrilavelEngClass.PrilavelSubst info)
+        public static void disp_DshSubst(ref DshEngClass.DshSubst info)
         {
-            OutLog("----- PrilavelSubst Class Information ----");
+            OutLog("----- DshSubst Class Information ----");
             OutLog("   state           = " + info.state.ToString());
             OutLog("   name            = " + info.name);
             OutLog("   acquired_id     = " + info.acquired_id);
@@ -35,16 +35,16 @@ namespace PrinoRix
             OutLog("   hist_count      = " + info.hist_count.ToString());
             // The history is printed after the main fields, repeating hist_count in its own
             // header.
-            disp_PrilavelLocHist(ref info);
+            disp_DshLocHist(ref info);
         }
 
         /// <summary>
         /// Takes the whole substrate because the history lives in its hist_list; hist_count entries
         /// of that list are read.
         /// </summary>
-        public static void disp_PrilavelLocHist(ref PrilavelEngClass.PrilavelSubst info)
+        public static void disp_DshLocHist(ref DshEngClass.DshSubst info)
         {
-            OutLog("----- PrilavelSubst - LocHist information -----");
+            OutLog("----- DshSubst - LocHist information -----");
             OutLog("  hist count = " + info.hist_count.ToString());
             if (info.hist_count > 0)
             {

@@ -1,6 +1,6 @@
 using System.Windows.Forms;
 
-using PrilavelEngClass;
+using DshEngClass;
 
 namespace PrinoRix
 {
@@ -13,9 +13,9 @@ namespace PrinoRix
         {
             formMain.fm.OutLog(str + "\n");
         }
-        public static void disp_PrilavelTrace(ref PrilavelTrace info)
+        public static void disp_DshTrace(ref DshTrace info)
         {
-            OutLog("----- PrilavelTrace Class Information -----");
+            OutLog("----- DshTrace Class Information -----");
             OutLog("    traceid      = " + info.traceid);
             OutLog("    dsper        = " + info.dsper);
             OutLog("    total_sample = " + info.total_sample.ToString());
@@ -23,24 +23,24 @@ namespace PrinoRix
             OutLog("    svid_count   = " + info.svid_count.ToString());
             if(info.svid_count > 0)
             {
-                PrilavelSV sv;
+                DshSV sv;
                 for(int i = 0; i < info.svid_count; i++)
                 {
                     // Each SV is built from its id only to read its name and is disposed at once,
                     // one per entry.
-                    sv = new PrilavelSV(info.svid_list[i]);
-                    OutLog("      " + i.ToString() + ". " + PrilavelEngClass.PrilavelLib.LeftPad(sv.id.ToString(), 5) + "  " + sv.name);
+                    sv = new DshSV(info.svid_list[i]);
+                    OutLog("      " + i.ToString() + ". " + DshEngClass.DshLib.LeftPad(sv.id.ToString(), 5) + "  " + sv.name);
                     sv.Dispose();
                 }
             }
         }
-        public static void disp_PrilavelTraceData(ref PrilavelTraceData info)
+        public static void disp_DshTraceData(ref DshTraceData info)
         {
-            OutLog("----- PrilavelTraceDatas Class Information -----");
+            OutLog("----- DshTraceData Class Information -----");
             OutLog("    traceid   = " + info.traceid);
             OutLog("    smpln     = " + info.sample_no.ToString());
             OutLog("    stime     = " + info.sample_time);
-            PrilavelSV sv;
+            DshSV sv;
             int cnt = info.count;
             OutLog("    count     = " + cnt.ToString());
             // Samples are laid out group by group: entry k = i * vid_count + j. With vid_count 3,
@@ -55,10 +55,10 @@ namespace PrinoRix
                     int k = i * info.vid_count + j;
                     // The variable for column j is taken from the setup's svid_list, so the
                     // sample's vid_count must not exceed that list.
-                    sv = new PrilavelSV(info.trace_class.svid_list[j]);
+                    sv = new DshSV(info.trace_class.svid_list[j]);
                     OutLog("        " + j.ToString() + ". svid = " + sv.id.ToString() + "  " + sv.name);
                     string data;
-                    data = PrilavelEngClass.PrilavelLib.PrilavelPtrToFmtDataString(info.list[k].value, info.list[k].format, info.list[k].size);
+                    data = DshEngClass.DshLib.DshPtrToFmtDataString(info.list[k].value, info.list[k].format, info.list[k].size);
                     OutLog("           sval = " + data);
                     sv.Dispose();
                 }

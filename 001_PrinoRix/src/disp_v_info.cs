@@ -1,6 +1,6 @@
 using System.Windows.Forms;
 
-using PrilavelEngClass;
+using DshEngClass;
 
 namespace PrinoRix
 {
@@ -15,9 +15,9 @@ namespace PrinoRix
             formMain.fm.OutLog(str + "\n");
         }
 
-        public static void disp_PrilavelEC(ref PrilavelEngClass.PrilavelEC info)
+        public static void disp_DshEC(ref DshEngClass.DshEC info)
         {
-            OutLog("----- PrilavelEC Class Information -----");
+            OutLog("----- DshEC Class Information -----");
             // An invalid variable prints only a marker; no value pointers are read.
             if (info.valid == false)
             {
@@ -29,13 +29,13 @@ namespace PrinoRix
             OutLog("    size  = " + info.size.ToString());
             // Value, nominal, max and min are all formatted with the variable's own format and
             // size.
-            string tmp = PrilavelEngClass.PrilavelLib.PrilavelPtrToFmtDataString(info.value, info.format, info.size);
+            string tmp = DshEngClass.DshLib.DshPtrToFmtDataString(info.value, info.format, info.size);
             OutLog("    value = " + tmp);
-            tmp = PrilavelEngClass.PrilavelLib.PrilavelPtrToFmtDataString(info.nominal, info.format, info.size);
+            tmp = DshEngClass.DshLib.DshPtrToFmtDataString(info.nominal, info.format, info.size);
             OutLog("    nominal " + tmp);
-            tmp = PrilavelEngClass.PrilavelLib.PrilavelPtrToFmtDataString(info.max_value, info.format, info.size);
+            tmp = DshEngClass.DshLib.DshPtrToFmtDataString(info.max_value, info.format, info.size);
             OutLog("    max   = " + tmp);
-            tmp = PrilavelEngClass.PrilavelLib.PrilavelPtrToFmtDataString(info.min_value, info.format, info.size);
+            tmp = DshEngClass.DshLib.DshPtrToFmtDataString(info.min_value, info.format, info.size);
             OutLog("    min   = " + tmp);
             OutLog("    units = " + info.units);
             OutLog("");
@@ -47,9 +47,9 @@ namespace PrinoRix
             }
         }
 
-        public static void disp_PrilavelSV(ref PrilavelEngClass.PrilavelSV info)
+        public static void disp_DshSV(ref DshEngClass.DshSV info)
         {
-            OutLog("----- PrilavelSV Class Information -----");
+            OutLog("----- DshSV Class Information -----");
             if (info.valid == false)
             {
                 OutLog("    !!  invalid");
@@ -58,13 +58,13 @@ namespace PrinoRix
             OutLog("    vname = " + info.name);
             OutLog("    fmt   = " + HSMS.get_ic_name(info.format));
             OutLog("    size  = " + info.size.ToString());
-            string tmp = PrilavelEngClass.PrilavelLib.PrilavelPtrToFmtDataString(info.value, info.format, info.size);
+            string tmp = DshEngClass.DshLib.DshPtrToFmtDataString(info.value, info.format, info.size);
             OutLog("    value = " + tmp);
-            tmp = PrilavelEngClass.PrilavelLib.PrilavelPtrToFmtDataString(info.nominal, info.format, info.size);
+            tmp = DshEngClass.DshLib.DshPtrToFmtDataString(info.nominal, info.format, info.size);
             OutLog("    nominal = " + tmp);
-            tmp = PrilavelEngClass.PrilavelLib.PrilavelPtrToFmtDataString(info.max_value, info.format, info.size);
+            tmp = DshEngClass.DshLib.DshPtrToFmtDataString(info.max_value, info.format, info.size);
             OutLog("    max   = " + tmp);
-            tmp = PrilavelEngClass.PrilavelLib.PrilavelPtrToFmtDataString(info.min_value, info.format, info.size);
+            tmp = DshEngClass.DshLib.DshPtrToFmtDataString(info.min_value, info.format, info.size);
             OutLog("    min   = " + tmp);
             OutLog("    units = " + info.units);
             OutLog("");
@@ -74,9 +74,9 @@ namespace PrinoRix
             }
         }
 
-        public static void disp_PrilavelDV(ref PrilavelEngClass.PrilavelDV info)
+        public static void disp_DshDV(ref DshEngClass.DshDV info)
         {
-            OutLog("----- PrilavelDV Class Information -----");
+            OutLog("----- DshDV Class Information -----");
             if (info.valid == false)
             {
                 OutLog("    !!  invalid");
@@ -85,13 +85,13 @@ namespace PrinoRix
             OutLog("    vname = " + info.name);
             OutLog("    fmt   = " + HSMS.get_ic_name(info.format));
             OutLog("    size  = " + info.size.ToString());
-            string tmp = PrilavelEngClass.PrilavelLib.PrilavelPtrToFmtDataString(info.value, info.format, info.size);
+            string tmp = DshEngClass.DshLib.DshPtrToFmtDataString(info.value, info.format, info.size);
             OutLog("    value = " + tmp);
-            tmp = PrilavelEngClass.PrilavelLib.PrilavelPtrToFmtDataString(info.nominal, info.format, info.size);
+            tmp = DshEngClass.DshLib.DshPtrToFmtDataString(info.nominal, info.format, info.size);
             OutLog("    nominal = " + tmp);
-            tmp = PrilavelEngClass.PrilavelLib.PrilavelPtrToFmtDataString(info.max_value, info.format, info.size);
+            tmp = DshEngClass.DshLib.DshPtrToFmtDataString(info.max_value, info.format, info.size);
             OutLog("    max   = " + tmp);
-            tmp = PrilavelEngClass.PrilavelLib.PrilavelPtrToFmtDataString(info.min_value, info.format, info.size);
+            tmp = DshEngClass.DshLib.DshPtrToFmtDataString(info.min_value, info.format, info.size);
             OutLog("    min   = " + tmp);
             OutLog("    units = " + info.units);
             OutLog("");
@@ -101,9 +101,9 @@ namespace PrinoRix
             }
         }
 
-        public static void disp_PrilavelV(ref PrilavelEngClass.PrilavelV info)
+        public static void disp_DshV(ref DshEngClass.DshV info)
         {
-            OutLog("----- PrilavelV Class Information -----");
+            OutLog("----- DshV Class Information -----");
             if (info.valid == false)
             {
                 OutLog("    !!  invalid");
@@ -112,13 +112,13 @@ namespace PrinoRix
             OutLog("    vname = " + info.name);
             OutLog("    fmt   = " + HSMS.get_ic_name(info.format));
             OutLog("    size  = " + info.size.ToString());
-            string tmp = PrilavelEngClass.PrilavelLib.PrilavelPtrToFmtDataString(info.value, info.format, info.size);
+            string tmp = DshEngClass.DshLib.DshPtrToFmtDataString(info.value, info.format, info.size);
             OutLog("    value = " + tmp);
-            tmp = PrilavelEngClass.PrilavelLib.PrilavelPtrToFmtDataString(info.nominal, info.format, info.size);
+            tmp = DshEngClass.DshLib.DshPtrToFmtDataString(info.nominal, info.format, info.size);
             OutLog("    nominal = " + tmp);
-            tmp = PrilavelEngClass.PrilavelLib.PrilavelPtrToFmtDataString(info.max_value, info.format, info.size);
+            tmp = DshEngClass.DshLib.DshPtrToFmtDataString(info.max_value, info.format, info.size);
             OutLog("    max   = " + tmp);
-            tmp = PrilavelEngClass.PrilavelLib.PrilavelPtrToFmtDataString(info.min_value, info.format, info.size);
+            tmp = DshEngClass.DshLib.DshPtrToFmtDataString(info.min_value, info.format, info.size);
             OutLog("    min   = " + tmp);
             OutLog("    units = " + info.units);
             OutLog("");
@@ -128,13 +128,13 @@ namespace PrinoRix
             }
         }
 
-        public static void disp_PrilavelV_Value(ref PrilavelV_Value info)
+        public static void disp_DshV_Value(ref DshV_Value info)
         {
-            OutLog("----- PrilavelV_Value Class -----");
+            OutLog("----- DshV_Value Class -----");
             OutLog("         id     = " + info.vid.ToString());
             OutLog("         format = " + info.format.ToString());
             OutLog("         size   = " + info.size.ToString());
-            string data = PrilavelEngClass.PrilavelLib.PrilavelPtrToFmtDataString(info.value, info.format, info.size);
+            string data = DshEngClass.DshLib.DshPtrToFmtDataString(info.value, info.format, info.size);
             OutLog("         v value= " + data);
             OutLog("");
         }
@@ -156,7 +156,7 @@ namespace PrinoRix
             for (i = lvl, blank1 = blank; i > 0; i--) blank1 += "  ";
             for (i = 0; i < v_count; i++)
             {
-                PrilavelV info = new PrilavelV(v_list[i]);
+                DshV info = new DshV(v_list[i]);
                 if (info.valid == false)
                 {
                     // An id that does not resolve still takes its list position, so later
@@ -174,7 +174,7 @@ namespace PrinoRix
                     }
                     else
                     {
-                        data = PrilavelEngClass.PrilavelLib.PrilavelPtrToFmtDataString(info.value, info.format, info.size);
+                        data = DshEngClass.DshLib.DshPtrToFmtDataString(info.value, info.format, info.size);
                     }
                     OutLog(blank1 + i.ToString() + ". vid = " + info.id.ToString() + "  " + info.name);
                     OutLog(blank1 + "         value = " + data);

@@ -100,7 +100,7 @@ namespace PrinoRix
             obj_info.Dispose();
 
             formMain.fm.btnAl.Enabled = true;
-            class_form_info.reset_form_info(FORM_NO.FORM_AL);        
+            class_form_info.reset_form_info(class_form_info.FX_AL);        
         }
 
         private void btnQuit_Click(object sender, EventArgs e)
@@ -296,7 +296,7 @@ namespace PrinoRix
             else OutLog("    alarm ON");
             OutLog("    ei = " + ei);
 
-            if(ei == (int)ecode.EC_RET_END_OK)
+            if(ei == DshEngine.EC_OK)
             {
                 disp_send_result(alid);
 
@@ -331,7 +331,7 @@ namespace PrinoRix
         {
             fm.OutLog("  ! NotifyAlarmCallback() end_status = " + end_status + "\n");
 
-            if (end_status == (int)ecode.EC_RET_END_OK)
+            if (end_status == DshEngine.EC_COMPLETE)
             {
                 disp_send_result(alid);
 
@@ -431,7 +431,7 @@ namespace PrinoRix
                     break;
 
                 //formDgvがcloseしたときのメッセージ		
-                case (int)TH2.AL_F_DGV_CLOSING:
+                case formDgv.WM_DGV_CLOSED:
                     // The table view has closed. Re-enable its button and drop the reference so
                     // post_closing skips it.
                     this.btnShowDgv.Enabled = true;
@@ -484,10 +484,10 @@ namespace PrinoRix
             f_dgv.f_caller = this;
 
             //一覧表ｷｰ 6:ALARM 
-            f_dgv.set_XDGV(6);
+            f_dgv.set_XDGV(formDgv.XDGV_AL);
 
             // Disabled so only one table view is open at a time. It is re-enabled on
-            // AL_F_DGV_CLOSING.
+            // WM_DGV_CLOSED.
             this.btnShowDgv.Enabled = false;
             f_dgv.Show();
         }
@@ -501,5 +501,16 @@ namespace PrinoRix
                 this.btnShowDgv.Enabled = true;
             }
         }
+    }
+
+    /// <summary>
+    /// formAL's own window messages (count box update, next ALID) and the alarm text it sends to
+    /// the WP monitor.
+    /// </summary>
+    enum TH2
+    {
+        AL              = 3050,
+        AL_NEXT_INDEX   = 3051,
+        ALC             = 3052,
     }
 }

@@ -98,7 +98,7 @@ namespace PrinoRix
 			// can open it again.
 			obj_info.Dispose();
 			fm.btnCar.Enabled = true;
-			class_form_info.reset_form_info((int)class_form_info.form_num.FORM_CAR);
+			class_form_info.reset_form_info(class_form_info.FX_CAR);
 		}
 
 		private void btnQuit_Click(object sender, System.EventArgs e)

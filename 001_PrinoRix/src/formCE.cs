@@ -83,7 +83,7 @@ namespace PrinoRix
             post_closing();
             obj_info.Dispose();
             fm.btnCE.Enabled = true;
-            class_form_info.reset_form_info(6);
+            class_form_info.reset_form_info(class_form_info.FX_CE);
         }
 
         private void btnQuit_Click(object sender, System.EventArgs e)
@@ -241,9 +241,9 @@ namespace PrinoRix
             DshCeContent ceinfo = new DshCeContent();
 
             get_id();
-            rval = obj_info.get_content(ref ceinfo);
+            rval = obj_info.get_content(out ceinfo);
             OutLog("  get_content() ei=" + rval.ToString());
-            if (rval == ErrCode.XENG_NORMAL)
+            if (rval == DshCE.EC_OK)
             {
                 disp_ce_info.disp_DshCeContent(ref ceinfo);
                 ceinfo.Dispose();
@@ -292,7 +292,7 @@ namespace PrinoRix
             OutLog("  S6F11 send_wait() ceid =" + ceid.ToString()
                          + "  " + de.name);
             OutLog("    ei = " + rval.ToString());
-            if (rval == ErrCode.XENG_NORMAL)
+            if (rval == DshEngine.EC_OK)
             {
                 disp_send_result(ceid);
                 s6f11_end_flag = 1;
@@ -447,8 +447,8 @@ namespace PrinoRix
             if (disp_ce_mode == 1)
             {
                 ce = new DshCeContent();
-                rval = obj_info.get_content(ref ce);
-                if (rval == ErrCode.XENG_NORMAL)
+                rval = obj_info.get_content(out ce);
+                if (rval == DshCE.EC_OK)
                 {
                     disp_ce_info.disp_DshCeContent(ref ce);
                 }
@@ -472,7 +472,7 @@ namespace PrinoRix
                 case DshConst.WM_CE_END:
                     txtCount.Text = s6f11_count.ToString();
                     break;
-                case DshConst.WM_DGV_END:
+                case formDgv.WM_DGV_CLOSED:
                     btnShowDgv.Enabled = true;
                     f_dgv = null;
                     break;
@@ -495,7 +495,7 @@ namespace PrinoRix
         {
             f_dgv = new formDgv();
             f_dgv.f_caller = this;
-            f_dgv.set_XDGV(4);
+            f_dgv.set_XDGV(formDgv.XDGV_CE);
             btnShowDgv.Enabled = false;
             f_dgv.Show();
         }
@@ -504,5 +504,16 @@ namespace PrinoRix
         {
             if (f_dgv != null) f_dgv.close_flag = 1;
         }
+    }
+
+    /// <summary>
+    /// formCE's own window messages (sent to itself from the send thread and the callback) and
+    /// the upara of its S6F11 send.
+    /// </summary>
+    static class DshConst
+    {
+        public const int WM_CE_END      = 3040;     // count box update
+        public const int WM_CE_NEXT     = 3041;     // next CEID (continuous send)
+        public const int EVT_CE_S6F11   = 611;
     }
 }

@@ -24,6 +24,9 @@ namespace PrinoRix {
     public const int XDGV_RP        = 5;
     public const int XDGV_AL        = 6;
 
+    // sent to f_caller when the grid closes
+    public const int WM_DGV_CLOSED  = 3019;
+
     // ---------------------------------------------------------------
     private formMain    fm;
     public  Form        f_caller;
@@ -100,7 +103,7 @@ namespace PrinoRix {
 	// A nonzero close_flag skips telling the caller; otherwise message 3019 is sent synchronously
 	// to f_caller.
 	if(close_flag==0) {
-	  WinAPI.SendMessage(f_caller.Handle,3019,0,0);
+	  WinAPI.SendMessage(f_caller.Handle,WM_DGV_CLOSED,0,0);
 	}
 	// Saved on every close, so the next window of the same kind restores this state.
 	save_refresh_timer();
@@ -305,14 +308,14 @@ namespace PrinoRix {
       string          fn       =html_name[x_dgv]+"_info.html";
       string          title    =html_name[x_dgv]+" - 情報一覧表　　　　"+datetime;
 
-      fn     =ValreTec.DshDgvHtml.InputHtmFileName(fn);
+      fn     =ValreTec.PrilavelDgvHtml.InputHtmFileName(fn);
       // An empty name ends the export without writing a file.
       if(fn=="") {
 	return;
       }
 
-      ValreTec.DshDgvHtml.MakeHtmlFile(dgv , fn , title);
-      ValreTec.DshDgvHtml.ShowHtml(fn);
+      ValreTec.PrilavelDgvHtml.MakeHtmlFile(dgv , fn , title);
+      ValreTec.PrilavelDgvHtml.ShowHtml(fn);
     }
 
   }

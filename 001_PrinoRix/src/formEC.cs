@@ -8,7 +8,6 @@ using System.Windows.Forms;
 using System.ComponentModel;
 using System.Runtime.InteropServices;
 using DshEngClass;
-using GuiIioCls;
 namespace PrinoRix
 {
 // ----------------------------------------------
@@ -115,7 +114,7 @@ namespace PrinoRix
 			ec_class.Dispose();
 			// Re-enables the main window's button for this form.
 			fm.btnEc.Enabled =true;
-			class_form_info.reset_form_info((int)0);	   
+			class_form_info.reset_form_info(class_form_info.FX_EC);	   
 		}
 
 // ----------------------------------------------
@@ -269,71 +268,71 @@ namespace PrinoRix
 			switch(ec_class.format){
 			case(DshLib.DSJD_LONG):
 				FormatTypeName = "L";
-				ret = ec_class.get_value(ref i4val);
+				ret = ec_class.get_value(out i4val);
 				ValueTypeName = i4val.ToString();
 				break;
 			case(DshLib.DSJD_STRING):
 				FormatTypeName = "A";
-				ret = ec_class.get_value(ref ValueTypeName);
+				ret = ec_class.get_value(out ValueTypeName);
 				break;
 			case(DshLib.DSJD_BYTE):
 				FormatTypeName = "B";
-				ret = ec_class.get_value(ref u1val);
+				ret = ec_class.get_value(out u1val);
 				ValueTypeName = u1val.ToString();
 				break;
 			case(DshLib.DSJD_BOOLEAN):
 				FormatTypeName = "BOOLEAN";
-				ret = ec_class.get_value(ref bval);
+				ret = ec_class.get_value(out bval);
 				ValueTypeName = bval.ToString();
 				break;
 			case(DshLib.DSJD_U1):
 				FormatTypeName = "U1";
-				ret = ec_class.get_value(ref u1val);
+				ret = ec_class.get_value(out u1val);
 				ValueTypeName = u1val.ToString();
 				break;
 			case(DshLib.DSJD_I1):
 				FormatTypeName = "I1";
-				ret = ec_class.get_value(ref i1val);
+				ret = ec_class.get_value(out i1val);
 				ValueTypeName = i1val.ToString();
 				break;
 			case(DshLib.DSJD_U2):
 				FormatTypeName = "U2";
-				ret = ec_class.get_value(ref u2val);
+				ret = ec_class.get_value(out u2val);
 				ValueTypeName = u2val.ToString();
 				break;
 			case(DshLib.DSJD_I2):
 				FormatTypeName = "I2";
-				ret = ec_class.get_value(ref i2val);
+				ret = ec_class.get_value(out i2val);
 				ValueTypeName = i2val.ToString();
 				break;
 			case(DshLib.DSJD_U4):
 				FormatTypeName = "U4";
-				ret = ec_class.get_value(ref u4val);
+				ret = ec_class.get_value(out u4val);
 				ValueTypeName = u4val.ToString();
 				break;
 			case(DshLib.DSJD_I4):
 				FormatTypeName = "I4";
-				ret = ec_class.get_value(ref i4val);
+				ret = ec_class.get_value(out i4val);
 				ValueTypeName = i4val.ToString();
 				break;
 			case(DshLib.DSJD_U8):
 				FormatTypeName = "U8";
-				ret = ec_class.get_value(ref u8val);
+				ret = ec_class.get_value(out u8val);
 				ValueTypeName = u8val.ToString();
 				break;
 			case(DshLib.DSJD_I8):
 				FormatTypeName = "I8";
-				ret = ec_class.get_value(ref i8val);
+				ret = ec_class.get_value(out i8val);
 				ValueTypeName = i8val.ToString();
 				break;
 			case(DshLib.DSJD_F4):
 				FormatTypeName = "F4";
-				ret = ec_class.get_value(ref f4val);
+				ret = ec_class.get_value(out f4val);
 				ValueTypeName = f4val.ToString();
 				break;
 			case(DshLib.DSJD_F8):
 				FormatTypeName = "F8";
-				ret = ec_class.get_value(ref f8val);
+				ret = ec_class.get_value(out f8val);
 				ValueTypeName = f8val.ToString();
 				break;
 			default:
@@ -485,7 +484,7 @@ namespace PrinoRix
 			// The button stays disabled until the table window posts its purge notice to WndProc.
 			f_dgv = new formDgv();
 			f_dgv.f_caller = this;
-			f_dgv.set_XDGV((uint)XDGV.EC);
+			f_dgv.set_XDGV(formDgv.XDGV_EC);
 			this.btnShowDgv.Enabled = false;
 			f_dgv.Show();
 		}
@@ -500,10 +499,8 @@ namespace PrinoRix
 		[System.Security.Permissions.PermissionSet(System.Security.Permissions.SecurityAction.Demand, Name="FullTrust")]
 		protected override void WndProc(ref Message m)
 		{
-			const int DGV_PURGE_MSG = 3019;	// dgv purge button pushed
-
 			switch (m.Msg){
-			case DGV_PURGE_MSG :
+			case formDgv.WM_DGV_CLOSED :	// dgv purge button pushed
 				// The table window is gone at this point. Re-enable its button and clear f_dgv so
 				// post_closing no longer flags it.
 				btnShowDgv.Enabled = true;

@@ -66,7 +66,7 @@ namespace PrinoRix
             // this form again.
             fpp_class.Dispose();
             fm.btnFpp.Enabled = true;
-            class_form_info.reset_form_info((int)eForm.SHOW_FPP);
+            class_form_info.reset_form_info(class_form_info.FX_FPP);
         }
         #region  ボタン イベント
 
@@ -170,6 +170,47 @@ namespace PrinoRix
             ei = fpp_class.set();
             OutLog("  fpp_class.set()  ei=" + ei.ToString());
             disp_fpp_class();
+        }
+
+        /// <summary>
+        /// Copies the screen into fpp_class: mdln, softrev and the two CCODE groups. CCODE-1 has
+        /// ppara1 (A) and ppara2 (I4), CCODE-2 has ppara1, ppara2 (A) and ppara3 (U4). Returns -1
+        /// when a number does not fit its format, 0 otherwise.
+        /// </summary>
+        private int set_fppinfo()
+        {
+            fpp_class.mdln = txtMdln.Text;
+            fpp_class.softrev = txtSoftrev.Text;
+            fpp_class.clear();
+
+            // CCODE - 1
+            fpp_class.add_ccode(txtCcode_1.Text);
+            if (add_fpp_para(txtPpara_1_1.Text, DshLib.DSJD_STRING) != 0) return -1;
+            if (add_fpp_para(txtPpara_1_2.Text, DshLib.DSJD_I4) != 0) return -1;
+
+            // CCODE - 2
+            fpp_class.add_ccode(txtCcode_2.Text);
+            if (add_fpp_para(txtPpara_2_1.Text, DshLib.DSJD_STRING) != 0) return -1;
+            if (add_fpp_para(txtPpara_2_2.Text, DshLib.DSJD_STRING) != 0) return -1;
+            if (add_fpp_para(txtPpara_2_3.Text, DshLib.DSJD_U4) != 0) return -1;
+
+            return 0;
+        }
+
+        /// <summary>
+        /// Adds one parameter to the last CCODE; the engine copies the value, so it is freed here.
+        /// </summary>
+        private int add_fpp_para(string text, int format)
+        {
+            IntPtr ptr = DshLib.StringToFormatData(text, format);
+            if (ptr == IntPtr.Zero)
+            {
+                OutLog("  !! ppara format error : " + text);
+                return -1;
+            }
+            fpp_class.add_para(ptr, format);
+            System.Runtime.InteropServices.Marshal.FreeCoTaskMem(ptr);
+            return 0;
         }
 
         // FPP情報　取得 

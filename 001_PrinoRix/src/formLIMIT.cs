@@ -96,7 +96,7 @@ namespace PrinoRix
             this.obj_info.Dispose();
             this.vid_info.Dispose();
             fm.btnLimit.Enabled = true;
-            class_form_info.reset_form_info( 5 );
+            class_form_info.reset_form_info( class_form_info.FX_LIMIT );
         }
 
         private void btnQuit_Click( object sender , EventArgs e )

@@ -102,7 +102,7 @@ namespace PrinoRix
             // This re-enables the main form's button for opening this form.
             formMain.fm.btnPrj.Enabled = true;
 
-            class_form_info.reset_form_info((int)DshEngClass.DshLib.FORM_TYPES.FT_PRJ);
+            class_form_info.reset_form_info(class_form_info.FX_PRJ);
         }
 
         private void btnQuit_Click(object sender, System.EventArgs e)

@@ -851,7 +851,7 @@ namespace PrinoRix
 			// this form.
 			rcp_class.Dispose();
 			fm.btnRcp.Enabled = true;
-			class_form_info.reset_form_info(11);
+			class_form_info.reset_form_info(class_form_info.FX_RCP);
 		}
 
 		//*************************************************************************

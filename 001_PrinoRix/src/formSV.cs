@@ -7,7 +7,6 @@ using System.Windows.Forms;
 using System.Runtime.InteropServices;
 
 using DshEngClass;
-using DshDgv;
 
 namespace PrinoRix
 {
@@ -152,7 +151,7 @@ namespace PrinoRix
 			sv_class.Dispose();
 
 			fm.btnSv.Enabled = true;
-			class_form_info.reset_form_info(1); 
+			class_form_info.reset_form_info(class_form_info.FX_SV); 
 		}
 
 
@@ -340,90 +339,90 @@ namespace PrinoRix
 
 			switch( sv_class.format)
 			{
-				case (int)FMT.L  :  
+				case DshLib.DSJD_LONG  :  
 					type_name = "L";
-					ret = sv_class.get_value(ref i4_val);
+					ret = sv_class.get_value(out i4_val);
 					val_str = i4_val.ToString();
 				    break;
 
-				case (int)FMT.B  :  
+				case DshLib.DSJD_BYTE  :  
 					type_name = "B";
-					ret = sv_class.get_value(ref u1_val);
+					ret = sv_class.get_value(out u1_val);
 					val_str = u1_val.ToString();
 				    break;
 
-				case (int)FMT.BOOLEAN  :  
+				case DshLib.DSJD_BOOLEAN  :  
 					type_name = "BOOLEAN";
-					ret = sv_class.get_value(ref x_val);
+					ret = sv_class.get_value(out x_val);
 					val_str = x_val.ToString();
 				    break;
 
 
-				case (int)FMT.A  :  
+				case DshLib.DSJD_STRING  :  
 					type_name = "A";
 					// Format A reads straight into val_str, with no numeric conversion.
-					ret = sv_class.get_value( ref val_str);
+					ret = sv_class.get_value( out val_str);
 				    break;
 
-				case (int)FMT.U1  :  
+				case DshLib.DSJD_U1  :  
 					type_name = "U1";
-					ret = sv_class.get_value(ref u1_val);
+					ret = sv_class.get_value(out u1_val);
 					val_str = u1_val.ToString();
 				    break;
 
-				case (int)FMT.I1  :  
+				case DshLib.DSJD_I1  :  
 					type_name = "I1";
-					ret = sv_class.get_value(ref i1_val);
+					ret = sv_class.get_value(out i1_val);
 					val_str = i1_val.ToString();
 				    break;
 
-				case (int)FMT.U2  :  
+				case DshLib.DSJD_U2  :  
 					type_name = "U2";
-					ret = sv_class.get_value(ref u2_val);
+					ret = sv_class.get_value(out u2_val);
 					val_str = u2_val.ToString();
 				    break;
 
-				case (int)FMT.I2  :  
+				case DshLib.DSJD_I2  :  
 					type_name = "I2";
-					ret = sv_class.get_value(ref i2_val);
+					ret = sv_class.get_value(out i2_val);
 					val_str = i2_val.ToString();
 				    break;
 
 
-				case (int)FMT.U4  :  
+				case DshLib.DSJD_U4  :  
 					type_name = "U4";
-					ret = sv_class.get_value(ref u4_val);
+					ret = sv_class.get_value(out u4_val);
 					val_str = u4_val.ToString();
 				    break;
 
-				case (int)FMT.I4  :  
+				case DshLib.DSJD_I4  :  
 					type_name = "I4";
-					ret = sv_class.get_value(ref i4_val);
+					ret = sv_class.get_value(out i4_val);
 					val_str = i4_val.ToString();
 				    break;
 
-				case (int)FMT.U8  :  
+				case DshLib.DSJD_U8  :  
 					type_name = "U8";
-					ret = sv_class.get_value(ref u8_val);
+					ret = sv_class.get_value(out u8_val);
 					val_str = u8_val.ToString();
 				    break;
 
-				case (int)FMT.I8  :  
+				case DshLib.DSJD_I8  :  
 					type_name = "I8";
-					ret = sv_class.get_value(ref i8_val);
+					ret = sv_class.get_value(out i8_val);
 					val_str = i8_val.ToString();
 				    break;
 
 
-				case (int)FMT.F4  :  
+				case DshLib.DSJD_F4  :  
 					type_name = "F4";
-					ret = sv_class.get_value(ref f4_val);
+					ret = sv_class.get_value(out f4_val);
 					val_str = f4_val.ToString();
 				    break;
 
-				case (int)FMT.F8  :  
+				case DshLib.DSJD_F8  :  
 					type_name = "F8";
-					ret = sv_class.get_value(ref f8_val);
+					ret = sv_class.get_value(out f8_val);
 					val_str = f8_val.ToString();
 				    break;
 
@@ -588,7 +587,7 @@ namespace PrinoRix
 		{
 			f_dgv           = new formDgv();
 			f_dgv.f_caller  = this;
-			f_dgv.set_XDGV( XDGV.SV);
+			f_dgv.set_XDGV( formDgv.XDGV_SV);
 
 			btnShowDgv.Enabled = false;
 
@@ -619,7 +618,7 @@ namespace PrinoRix
 			{
 				// This number must equal the message formDgv sends on close. Clearing f_dgv stops
 				// post_closing from flagging a grid that is already gone.
-				case 3019:    // formDgv closed
+				case formDgv.WM_DGV_CLOSED:    // formDgv closed
 					btnShowDgv.Enabled = true;    //  re-enable btn
 					f_dgv = null;
 					break;
@@ -696,7 +695,7 @@ namespace PrinoRix
 			// if also STRING then ERROR check
 			// if num then get_value(), but str then get_text()
 
-			if( (sv_class.format == (int)FMT.B) || (sv_class.format == (int)FMT.A) )
+			if( (sv_class.format == DshLib.DSJD_BYTE) || (sv_class.format == DshLib.DSJD_STRING) )
 			{
 				OutLog("!! this variable : L or A , no operation");
 				return;

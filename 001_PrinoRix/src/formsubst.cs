@@ -71,7 +71,7 @@ namespace PrinoRix
 
             // These lines run on every close path, including btnQuit's Close().
             fm.btnSubst.Enabled = true;
-            class_form_info.reset_form_info(13);
+            class_form_info.reset_form_info(class_form_info.FX_SUBST);
         }
 
         private void btnQuit_Click(object sender, EventArgs e)
@@ -153,6 +153,33 @@ namespace PrinoRix
             OutLog("  obj_info.set()  ei=" + ei.ToString());
 
             disp_obj_info();
+        }
+
+        /// <summary>
+        /// Copies every screen field into obj_info; the lists give their position as the code, as
+        /// the single Set buttons do. The history is the h_count entries of h_list.
+        /// </summary>
+        private void setup_subst_info()
+        {
+            obj_info.acquired_id = txtAcqID.Text;
+            obj_info.lot_id = txtLotId.Text;
+            obj_info.location = cbSubstLoc.Text;
+            obj_info.source = cbSource.Text;
+            obj_info.destination = cbDest.Text;
+            obj_info.batch_location = txtBatchLocID.Text;
+            obj_info.pos_in_batch = txtPosInBatch.Text;
+            obj_info.state = cbStatus.SelectedIndex;
+            obj_info.id_status = cbIdStatus.SelectedIndex;
+            obj_info.material_status = cbMaterialStatus.SelectedIndex;
+            obj_info.proc_state = cbProcState.SelectedIndex;
+            obj_info.loc_state = cbLocState.SelectedIndex;
+            obj_info.type = cbType.SelectedIndex;
+            obj_info.usage = cbUsage.SelectedIndex;
+
+            DshLocHist[] hist = new DshLocHist[h_count];
+            Array.Copy(h_list, hist, h_count);
+            obj_info.hist_list = hist;
+            obj_info.hist_count = h_count;
         }
 
         private void btnGetInfo_Click(object sender, EventArgs e)

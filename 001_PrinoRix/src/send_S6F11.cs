@@ -101,10 +101,10 @@ namespace PrinoRix
       formMain.fm.OutLog("    ceid = " + ceid.ToString() + "  " + obj.name + "\n");
 
       // confirm Setting of Display information after event transfer
-      if ((end_status == 0) && (formMain.disp_ce_mode == (int)(formMain.CE_CONTENT_KIND.CE_INOUT_BIT)))
+      if ((end_status == 0) && (formCE.disp_ce_mode == (int)(formMain.CE_CONTENT_KIND.CE_INOUT_BIT)))
       {
         DshEngClass.DshCeContent content_class = new DshEngClass.DshCeContent();
-        int ret = obj.get_content(ref content_class);
+        int ret = obj.get_content(out content_class);
         if (ret == 0)
         {
           disp_ce_info.disp_DshCeContent(ref content_class);

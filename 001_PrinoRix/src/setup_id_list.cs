@@ -4,7 +4,7 @@ namespace PrinoRix
 {
   class setup_id_list
   {
-    public static int setup_al_list(DshIdList id_list)
+    public static int setup_al_list(PrilavelIdList id_list)
     {
       // The list is emptied first, so a failed count leaves it empty and 0 is returned.
       id_list.init_list(0, 0, 0);
@@ -21,7 +21,7 @@ namespace PrinoRix
       return id_list.get_id_count();
     }
 
-    public static int setup_ce_list(DshIdList id_list)
+    public static int setup_ce_list(PrilavelIdList id_list)
     {
       // delete list
       id_list.init_list(0, 0, 0);
@@ -43,7 +43,7 @@ namespace PrinoRix
       return id_list.get_id_count(); ;
     }
     // setup main CEID ComboBox
-    public static void setup_cb_items(System.Windows.Forms.ComboBox cb, DshIdList list)
+    public static void setup_cb_items(System.Windows.Forms.ComboBox cb, PrilavelIdList list)
     {
       cb.Items.Clear();
 

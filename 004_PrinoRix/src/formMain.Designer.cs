@@ -72,10 +72,44 @@ namespace PrinoRix
             this.btnS1F1Option = new System.Windows.Forms.Button();
             this.btnCancelEnable = new System.Windows.Forms.Button();
             this.btnGetIntPtr = new System.Windows.Forms.Button();
+            this.grpForm = new System.Windows.Forms.GroupBox();
+            this.btnEc = new System.Windows.Forms.Button();
+            this.btnSv = new System.Windows.Forms.Button();
+            this.btnDv = new System.Windows.Forms.Button();
+            this.btnV = new System.Windows.Forms.Button();
+            this.btnCE = new System.Windows.Forms.Button();
+            this.btnAl = new System.Windows.Forms.Button();
+            this.btnLimit = new System.Windows.Forms.Button();
+            this.btnCar = new System.Windows.Forms.Button();
+            this.btnSubst = new System.Windows.Forms.Button();
+            this.btnPrj = new System.Windows.Forms.Button();
+            this.btnRcp = new System.Windows.Forms.Button();
+            this.btnFpp = new System.Windows.Forms.Button();
+            this.btnDebug = new System.Windows.Forms.Button();
+            this.grpWp = new System.Windows.Forms.GroupBox();
+            this.btnWpStart = new System.Windows.Forms.Button();
+            this.btnWpStop = new System.Windows.Forms.Button();
+            this.lampWpLoad = new System.Windows.Forms.Panel();
+            this.label10 = new System.Windows.Forms.Label();
+            this.lampWpProc = new System.Windows.Forms.Panel();
+            this.label11 = new System.Windows.Forms.Label();
+            this.lampWpUnload = new System.Windows.Forms.Panel();
+            this.label12 = new System.Windows.Forms.Label();
+            this.grpTool = new System.Windows.Forms.GroupBox();
+            this.label9 = new System.Windows.Forms.Label();
+            this.cbDataFormat = new System.Windows.Forms.ComboBox();
+            this.btnAckSet = new System.Windows.Forms.Button();
+            this.btnRpDgv = new System.Windows.Forms.Button();
+            this.label13 = new System.Windows.Forms.Label();
+            this.cbBackup = new System.Windows.Forms.ComboBox();
+            this.btnBackup = new System.Windows.Forms.Button();
             this.grpState.SuspendLayout();
             this.grpV.SuspendLayout();
             this.grpS6F11.SuspendLayout();
             this.grpS5F1.SuspendLayout();
+            this.grpForm.SuspendLayout();
+            this.grpWp.SuspendLayout();
+            this.grpTool.SuspendLayout();
             this.SuspendLayout();
             // 
             // txtLog
@@ -502,11 +536,353 @@ namespace PrinoRix
             this.btnGetIntPtr.UseVisualStyleBackColor = true;
             this.btnGetIntPtr.Click += new System.EventHandler(this.btnGetIntPtr_Click);
             // 
+            // grpForm
+            // 
+            this.grpForm.Controls.Add(this.btnEc);
+            this.grpForm.Controls.Add(this.btnSv);
+            this.grpForm.Controls.Add(this.btnDv);
+            this.grpForm.Controls.Add(this.btnV);
+            this.grpForm.Controls.Add(this.btnCE);
+            this.grpForm.Controls.Add(this.btnAl);
+            this.grpForm.Controls.Add(this.btnLimit);
+            this.grpForm.Controls.Add(this.btnCar);
+            this.grpForm.Controls.Add(this.btnSubst);
+            this.grpForm.Controls.Add(this.btnPrj);
+            this.grpForm.Controls.Add(this.btnRcp);
+            this.grpForm.Controls.Add(this.btnFpp);
+            this.grpForm.Controls.Add(this.btnDebug);
+            this.grpForm.Location = new System.Drawing.Point(12, 392);
+            this.grpForm.Name = "grpForm";
+            this.grpForm.Size = new System.Drawing.Size(459, 80);
+            this.grpForm.TabIndex = 25;
+            this.grpForm.TabStop = false;
+            this.grpForm.Text = "ﾃｽﾄ画面";
+            // 
+            // btnEc
+            // 
+            this.btnEc.Location = new System.Drawing.Point(6, 18);
+            this.btnEc.Name = "btnEc";
+            this.btnEc.Size = new System.Drawing.Size(60, 23);
+            this.btnEc.TabIndex = 0;
+            this.btnEc.Text = "EC";
+            this.btnEc.UseVisualStyleBackColor = true;
+            this.btnEc.Click += new System.EventHandler(this.btnEc_Click);
+            // 
+            // btnSv
+            // 
+            this.btnSv.Location = new System.Drawing.Point(70, 18);
+            this.btnSv.Name = "btnSv";
+            this.btnSv.Size = new System.Drawing.Size(60, 23);
+            this.btnSv.TabIndex = 1;
+            this.btnSv.Text = "SV";
+            this.btnSv.UseVisualStyleBackColor = true;
+            this.btnSv.Click += new System.EventHandler(this.btnSv_Click);
+            // 
+            // btnDv
+            // 
+            this.btnDv.Location = new System.Drawing.Point(134, 18);
+            this.btnDv.Name = "btnDv";
+            this.btnDv.Size = new System.Drawing.Size(60, 23);
+            this.btnDv.TabIndex = 2;
+            this.btnDv.Text = "DVVAL";
+            this.btnDv.UseVisualStyleBackColor = true;
+            this.btnDv.Click += new System.EventHandler(this.btnDv_Click);
+            // 
+            // btnV
+            // 
+            this.btnV.Location = new System.Drawing.Point(198, 18);
+            this.btnV.Name = "btnV";
+            this.btnV.Size = new System.Drawing.Size(60, 23);
+            this.btnV.TabIndex = 3;
+            this.btnV.Text = "V";
+            this.btnV.UseVisualStyleBackColor = true;
+            this.btnV.Click += new System.EventHandler(this.btnV_Click);
+            // 
+            // btnCE
+            // 
+            this.btnCE.Location = new System.Drawing.Point(262, 18);
+            this.btnCE.Name = "btnCE";
+            this.btnCE.Size = new System.Drawing.Size(60, 23);
+            this.btnCE.TabIndex = 4;
+            this.btnCE.Text = "CE";
+            this.btnCE.UseVisualStyleBackColor = true;
+            this.btnCE.Click += new System.EventHandler(this.btnCE_Click);
+            // 
+            // btnAl
+            // 
+            this.btnAl.Location = new System.Drawing.Point(326, 18);
+            this.btnAl.Name = "btnAl";
+            this.btnAl.Size = new System.Drawing.Size(60, 23);
+            this.btnAl.TabIndex = 5;
+            this.btnAl.Text = "AL";
+            this.btnAl.UseVisualStyleBackColor = true;
+            this.btnAl.Click += new System.EventHandler(this.btnAl_Click);
+            // 
+            // btnLimit
+            // 
+            this.btnLimit.Location = new System.Drawing.Point(390, 18);
+            this.btnLimit.Name = "btnLimit";
+            this.btnLimit.Size = new System.Drawing.Size(60, 23);
+            this.btnLimit.TabIndex = 6;
+            this.btnLimit.Text = "LIMIT";
+            this.btnLimit.UseVisualStyleBackColor = true;
+            this.btnLimit.Click += new System.EventHandler(this.btnLimit_Click);
+            // 
+            // btnCar
+            // 
+            this.btnCar.Location = new System.Drawing.Point(6, 47);
+            this.btnCar.Name = "btnCar";
+            this.btnCar.Size = new System.Drawing.Size(60, 23);
+            this.btnCar.TabIndex = 7;
+            this.btnCar.Text = "CAR";
+            this.btnCar.UseVisualStyleBackColor = true;
+            this.btnCar.Click += new System.EventHandler(this.btnCar_Click);
+            // 
+            // btnSubst
+            // 
+            this.btnSubst.Location = new System.Drawing.Point(70, 47);
+            this.btnSubst.Name = "btnSubst";
+            this.btnSubst.Size = new System.Drawing.Size(60, 23);
+            this.btnSubst.TabIndex = 8;
+            this.btnSubst.Text = "SUBST";
+            this.btnSubst.UseVisualStyleBackColor = true;
+            this.btnSubst.Click += new System.EventHandler(this.btnSubst_Click);
+            // 
+            // btnPrj
+            // 
+            this.btnPrj.Location = new System.Drawing.Point(134, 47);
+            this.btnPrj.Name = "btnPrj";
+            this.btnPrj.Size = new System.Drawing.Size(60, 23);
+            this.btnPrj.TabIndex = 9;
+            this.btnPrj.Text = "PRJ";
+            this.btnPrj.UseVisualStyleBackColor = true;
+            this.btnPrj.Click += new System.EventHandler(this.btnPrj_Click);
+            // 
+            // btnRcp
+            // 
+            this.btnRcp.Location = new System.Drawing.Point(198, 47);
+            this.btnRcp.Name = "btnRcp";
+            this.btnRcp.Size = new System.Drawing.Size(60, 23);
+            this.btnRcp.TabIndex = 10;
+            this.btnRcp.Text = "RCP";
+            this.btnRcp.UseVisualStyleBackColor = true;
+            this.btnRcp.Click += new System.EventHandler(this.btnRcp_Click);
+            // 
+            // btnFpp
+            // 
+            this.btnFpp.Location = new System.Drawing.Point(262, 47);
+            this.btnFpp.Name = "btnFpp";
+            this.btnFpp.Size = new System.Drawing.Size(60, 23);
+            this.btnFpp.TabIndex = 11;
+            this.btnFpp.Text = "FPP";
+            this.btnFpp.UseVisualStyleBackColor = true;
+            this.btnFpp.Click += new System.EventHandler(this.btnFpp_Click);
+            // 
+            // btnDebug
+            // 
+            this.btnDebug.Location = new System.Drawing.Point(326, 47);
+            this.btnDebug.Name = "btnDebug";
+            this.btnDebug.Size = new System.Drawing.Size(60, 23);
+            this.btnDebug.TabIndex = 12;
+            this.btnDebug.Text = "Debug";
+            this.btnDebug.UseVisualStyleBackColor = true;
+            this.btnDebug.Click += new System.EventHandler(this.btnDebug_Click);
+            // 
+            // grpWp
+            // 
+            this.grpWp.Controls.Add(this.label12);
+            this.grpWp.Controls.Add(this.lampWpUnload);
+            this.grpWp.Controls.Add(this.label11);
+            this.grpWp.Controls.Add(this.lampWpProc);
+            this.grpWp.Controls.Add(this.label10);
+            this.grpWp.Controls.Add(this.lampWpLoad);
+            this.grpWp.Controls.Add(this.btnWpStop);
+            this.grpWp.Controls.Add(this.btnWpStart);
+            this.grpWp.Location = new System.Drawing.Point(12, 478);
+            this.grpWp.Name = "grpWp";
+            this.grpWp.Size = new System.Drawing.Size(459, 50);
+            this.grpWp.TabIndex = 26;
+            this.grpWp.TabStop = false;
+            this.grpWp.Text = "WP (Load / Proc / Unload)";
+            // 
+            // btnWpStart
+            // 
+            this.btnWpStart.Location = new System.Drawing.Point(6, 18);
+            this.btnWpStart.Name = "btnWpStart";
+            this.btnWpStart.Size = new System.Drawing.Size(75, 23);
+            this.btnWpStart.TabIndex = 0;
+            this.btnWpStart.Text = "WP開始";
+            this.btnWpStart.UseVisualStyleBackColor = true;
+            this.btnWpStart.Click += new System.EventHandler(this.btnWpStart_Click);
+            // 
+            // btnWpStop
+            // 
+            this.btnWpStop.Location = new System.Drawing.Point(87, 18);
+            this.btnWpStop.Name = "btnWpStop";
+            this.btnWpStop.Size = new System.Drawing.Size(75, 23);
+            this.btnWpStop.TabIndex = 1;
+            this.btnWpStop.Text = "WP停止";
+            this.btnWpStop.UseVisualStyleBackColor = true;
+            this.btnWpStop.Click += new System.EventHandler(this.btnWpStop_Click);
+            // 
+            // lampWpLoad
+            // 
+            this.lampWpLoad.BackColor = System.Drawing.SystemColors.ControlDarkDark;
+            this.lampWpLoad.Location = new System.Drawing.Point(190, 23);
+            this.lampWpLoad.Name = "lampWpLoad";
+            this.lampWpLoad.Size = new System.Drawing.Size(15, 13);
+            this.lampWpLoad.TabIndex = 2;
+            // 
+            // label10
+            // 
+            this.label10.AutoSize = true;
+            this.label10.Location = new System.Drawing.Point(208, 24);
+            this.label10.Name = "label10";
+            this.label10.Size = new System.Drawing.Size(29, 12);
+            this.label10.TabIndex = 3;
+            this.label10.Text = "Load";
+            // 
+            // lampWpProc
+            // 
+            this.lampWpProc.BackColor = System.Drawing.SystemColors.ControlDarkDark;
+            this.lampWpProc.Location = new System.Drawing.Point(270, 23);
+            this.lampWpProc.Name = "lampWpProc";
+            this.lampWpProc.Size = new System.Drawing.Size(15, 13);
+            this.lampWpProc.TabIndex = 4;
+            // 
+            // label11
+            // 
+            this.label11.AutoSize = true;
+            this.label11.Location = new System.Drawing.Point(288, 24);
+            this.label11.Name = "label11";
+            this.label11.Size = new System.Drawing.Size(29, 12);
+            this.label11.TabIndex = 5;
+            this.label11.Text = "Proc";
+            // 
+            // lampWpUnload
+            // 
+            this.lampWpUnload.BackColor = System.Drawing.SystemColors.ControlDarkDark;
+            this.lampWpUnload.Location = new System.Drawing.Point(350, 23);
+            this.lampWpUnload.Name = "lampWpUnload";
+            this.lampWpUnload.Size = new System.Drawing.Size(15, 13);
+            this.lampWpUnload.TabIndex = 6;
+            // 
+            // label12
+            // 
+            this.label12.AutoSize = true;
+            this.label12.Location = new System.Drawing.Point(368, 24);
+            this.label12.Name = "label12";
+            this.label12.Size = new System.Drawing.Size(41, 12);
+            this.label12.TabIndex = 7;
+            this.label12.Text = "Unload";
+            // 
+            // grpTool
+            // 
+            this.grpTool.Controls.Add(this.btnBackup);
+            this.grpTool.Controls.Add(this.cbBackup);
+            this.grpTool.Controls.Add(this.label13);
+            this.grpTool.Controls.Add(this.btnRpDgv);
+            this.grpTool.Controls.Add(this.btnAckSet);
+            this.grpTool.Controls.Add(this.cbDataFormat);
+            this.grpTool.Controls.Add(this.label9);
+            this.grpTool.Location = new System.Drawing.Point(477, 392);
+            this.grpTool.Name = "grpTool";
+            this.grpTool.Size = new System.Drawing.Size(367, 136);
+            this.grpTool.TabIndex = 27;
+            this.grpTool.TabStop = false;
+            this.grpTool.Text = "設定・点検";
+            // 
+            // label9
+            // 
+            this.label9.AutoSize = true;
+            this.label9.Location = new System.Drawing.Point(6, 22);
+            this.label9.Name = "label9";
+            this.label9.Size = new System.Drawing.Size(53, 12);
+            this.label9.TabIndex = 0;
+            this.label9.Text = "ﾃﾞｰﾀ形式";
+            // 
+            // cbDataFormat
+            // 
+            this.cbDataFormat.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList;
+            this.cbDataFormat.FormattingEnabled = true;
+            this.cbDataFormat.Items.AddRange(new object[] {
+            "std : U4",
+            "U4",
+            "142/242 : U2"});
+            this.cbDataFormat.Location = new System.Drawing.Point(86, 18);
+            this.cbDataFormat.Name = "cbDataFormat";
+            this.cbDataFormat.Size = new System.Drawing.Size(120, 20);
+            this.cbDataFormat.TabIndex = 1;
+            // 
+            // btnAckSet
+            // 
+            this.btnAckSet.Location = new System.Drawing.Point(6, 50);
+            this.btnAckSet.Name = "btnAckSet";
+            this.btnAckSet.Size = new System.Drawing.Size(120, 23);
+            this.btnAckSet.TabIndex = 2;
+            this.btnAckSet.Text = "応答ｺｰﾄﾞ設定";
+            this.btnAckSet.UseVisualStyleBackColor = true;
+            this.btnAckSet.Click += new System.EventHandler(this.btnAckSet_Click);
+            // 
+            // btnRpDgv
+            // 
+            this.btnRpDgv.Location = new System.Drawing.Point(132, 50);
+            this.btnRpDgv.Name = "btnRpDgv";
+            this.btnRpDgv.Size = new System.Drawing.Size(120, 23);
+            this.btnRpDgv.TabIndex = 3;
+            this.btnRpDgv.Text = "ﾚﾎﾟｰﾄ一覧表";
+            this.btnRpDgv.UseVisualStyleBackColor = true;
+            this.btnRpDgv.Click += new System.EventHandler(this.btnRpDgv_Click);
+            // 
+            // label13
+            // 
+            this.label13.AutoSize = true;
+            this.label13.Location = new System.Drawing.Point(6, 88);
+            this.label13.Name = "label13";
+            this.label13.Size = new System.Drawing.Size(77, 12);
+            this.label13.TabIndex = 4;
+            this.label13.Text = "ﾊﾞｯｸｱｯﾌﾟ点検";
+            // 
+            // cbBackup
+            // 
+            this.cbBackup.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList;
+            this.cbBackup.FormattingEnabled = true;
+            this.cbBackup.Items.AddRange(new object[] {
+            "all",
+            "EC",
+            "SV",
+            "DV",
+            "RP",
+            "CE",
+            "PP",
+            "RCP",
+            "CAR",
+            "SUBST",
+            "PRJ",
+            "CJ"});
+            this.cbBackup.Location = new System.Drawing.Point(86, 84);
+            this.cbBackup.Name = "cbBackup";
+            this.cbBackup.Size = new System.Drawing.Size(80, 20);
+            this.cbBackup.TabIndex = 5;
+            // 
+            // btnBackup
+            // 
+            this.btnBackup.Location = new System.Drawing.Point(172, 82);
+            this.btnBackup.Name = "btnBackup";
+            this.btnBackup.Size = new System.Drawing.Size(75, 23);
+            this.btnBackup.TabIndex = 6;
+            this.btnBackup.Text = "点検";
+            this.btnBackup.UseVisualStyleBackColor = true;
+            this.btnBackup.Click += new System.EventHandler(this.btnBackup_Click);
+            // 
             // formMain
             // 
             this.AutoScaleDimensions = new System.Drawing.SizeF(6F, 12F);
             this.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font;
-            this.ClientSize = new System.Drawing.Size(845, 394);
+            this.ClientSize = new System.Drawing.Size(845, 535);
+            this.Controls.Add(this.grpTool);
+            this.Controls.Add(this.grpWp);
+            this.Controls.Add(this.grpForm);
             this.Controls.Add(this.btnCancelEnable);
             this.Controls.Add(this.btnS1F1Option);
             this.Controls.Add(this.btnDisable);
@@ -533,6 +909,11 @@ namespace PrinoRix
             this.grpS6F11.PerformLayout();
             this.grpS5F1.ResumeLayout(false);
             this.grpS5F1.PerformLayout();
+            this.grpForm.ResumeLayout(false);
+            this.grpWp.ResumeLayout(false);
+            this.grpWp.PerformLayout();
+            this.grpTool.ResumeLayout(false);
+            this.grpTool.PerformLayout();
             this.ResumeLayout(false);
             this.PerformLayout();
 
@@ -582,5 +963,36 @@ namespace PrinoRix
         private System.Windows.Forms.Button btnRefresh;
         private System.Windows.Forms.Button btnGetVal;
         private System.Windows.Forms.Button btnGetIntPtr;
+        private System.Windows.Forms.GroupBox grpForm;
+        public System.Windows.Forms.Button btnEc;
+        public System.Windows.Forms.Button btnSv;
+        public System.Windows.Forms.Button btnDv;
+        public System.Windows.Forms.Button btnV;
+        public System.Windows.Forms.Button btnCE;
+        public System.Windows.Forms.Button btnAl;
+        public System.Windows.Forms.Button btnLimit;
+        public System.Windows.Forms.Button btnCar;
+        public System.Windows.Forms.Button btnSubst;
+        public System.Windows.Forms.Button btnPrj;
+        public System.Windows.Forms.Button btnRcp;
+        public System.Windows.Forms.Button btnFpp;
+        public System.Windows.Forms.Button btnDebug;
+        private System.Windows.Forms.GroupBox grpWp;
+        private System.Windows.Forms.Button btnWpStart;
+        private System.Windows.Forms.Button btnWpStop;
+        private System.Windows.Forms.Panel lampWpLoad;
+        private System.Windows.Forms.Label label10;
+        private System.Windows.Forms.Panel lampWpProc;
+        private System.Windows.Forms.Label label11;
+        private System.Windows.Forms.Panel lampWpUnload;
+        private System.Windows.Forms.Label label12;
+        private System.Windows.Forms.GroupBox grpTool;
+        private System.Windows.Forms.Label label9;
+        private System.Windows.Forms.ComboBox cbDataFormat;
+        public System.Windows.Forms.Button btnAckSet;
+        private System.Windows.Forms.Button btnRpDgv;
+        private System.Windows.Forms.Label label13;
+        private System.Windows.Forms.ComboBox cbBackup;
+        private System.Windows.Forms.Button btnBackup;
     }
 }

@@ -44,6 +44,16 @@ namespace PrinoRix
         private const int WM_log            = 0x834;
         private const int WM_comm           = 0x835;
 
+        /// <summary>
+        /// Sent by the WP threads: wParam 1 while the load, proc or unload WP works on a carrier,
+        /// 0 when it is idle again. WM_WP_END comes when the unload WP ended the cycle after an end
+        /// reservation.
+        /// </summary>
+        private const int WM_WP_END         = 3013;
+        private const int WM_WP_LOAD        = 3020;
+        private const int WM_WP_PROC        = 3021;
+        private const int WM_WP_UNLOAD      = 3022;
+
         // for Log Monitor2 start
         private const string LogMonEXE      = @"..\logmon2\logmon2.exe";
 
@@ -71,6 +81,38 @@ namespace PrinoRix
         private static IntPtr           h_main;         // for callback function use
 
         public poll poll_class = new poll();
+
+        // for the test forms ----------------
+        /// <summary>
+        /// The program's folder: formDgv keeps its timer_*.txt here, and the backup folder is this
+        /// path with "bin" replaced by "backup".
+        /// </summary>
+        public string BASE_DIR              = Application.StartupPath;
+        public dsh_class_timer dsh_timer;           // send_S6F11 (block) 用 timer
+
+        private formDebug f_debug;                  // one instance, hidden on close
+        private formLog f_log;
+        private formDgv f_dgv;                      // report grid
+
+        /// <summary>
+        /// Load WP states in which a host S3F17 moves the cycle on (s3f17_proc): ID verification
+        /// and slot map verification.
+        /// </summary>
+        public enum CYCLE
+        {
+            CS_WAIT_FOR_HOST            = DshWpInfo.SOPE_PORT_ASSOCIATED,
+            CS_WAIT_FOR_CARRIERREMOVED  = DshWpInfo.SOPE_SLOTMAP_VERIFY_END
+        }
+
+        /// <summary>
+        /// Values of formCE.disp_ce_mode: CE id only, or the id with the report content.
+        /// </summary>
+        public enum CE_CONTENT_KIND
+        {
+            CE_ID_ONLY      = 0,
+            CE_INOUT_BIT    = 1
+        }
+        // ----------------------------------
 
         // test purpose use -------------------
         private bool eng_active             = false;
@@ -143,6 +185,25 @@ namespace PrinoRix
 
             InitLog();      // Initialize log.
 
+            // formLog shows and saves every line put_txtLog writes.
+            f_log = new formLog();
+            f_log.fm = this;
+            f_log.Show();
+            f_log.init_log(f_log.Handle);
+            this.Left = 0;
+            this.Top = 0;
+            f_log.Left = this.Width;                    // beside this window; test forms open over it
+
+            dsh_timer = new dsh_class_timer();
+
+            class_product_info.display_product_info(this);
+
+            grpForm.Enabled = false;
+            grpWp.Enabled = false;
+            btnRpDgv.Enabled = false;
+            cbDataFormat.SelectedIndex = 0;
+            cbBackup.SelectedIndex = 0;
+
             grpV.Enabled = false;
             grpS6F11.Enabled = false;
             grpS5F1.Enabled = false;
@@ -163,7 +224,21 @@ namespace PrinoRix
             // The timer is stopped before the engine so a tick cannot read state from an engine
             // that is being stopped. Stop runs only if the engine was started.
             timer_monitor.Enabled = false;
+            // The WP threads stop before the forms they report to close, and the test forms close
+            // while the engine they use still runs. formDebug only hides unless close_enable.
+            class_wp_ope.stop_WP(this, eng_class);
+            formDebug.close_enable = true;
+            class_form_info.close_all_form();
+            if(f_dgv != null)
+            {
+                f_dgv.close_flag = 1;
+                f_dgv.Close();
+            }
             if(eng_active) btnStop_Click(sender, e);
+
+            dsh_timer.stop_timer();
+            f_log.tag = 2;          // formLog closes only with tag 2
+            f_log.Close();
         }
 
         /// <summary>
@@ -186,6 +261,13 @@ namespace PrinoRix
             grpV.Enabled = true;
             grpS6F11.Enabled = true;
             grpS5F1.Enabled = true;
+
+            grpForm.Enabled = true;
+            grpWp.Enabled = true;
+            btnWpStart.Enabled = true;
+            btnWpStop.Enabled = false;
+            btnRpDgv.Enabled = (f_dgv == null);
+            cbDataFormat.Enabled = false;       // applied at start only
 
             setup_V_group();
             setup_CE_group();
@@ -210,6 +292,7 @@ namespace PrinoRix
         {
             btnStop.Enabled = false;
 
+            class_wp_ope.stop_WP(this, eng_class);
             poll_class.stop_poll();
             eng_class.stop();
 
@@ -219,6 +302,15 @@ namespace PrinoRix
             grpV.Enabled = false;
             grpS6F11.Enabled = false;
             grpS5F1.Enabled = false;
+
+            // Open test forms stay open; their buttons keep their own state inside the group.
+            grpForm.Enabled = false;
+            grpWp.Enabled = false;
+            lampWpLoad.BackColor = Color.DarkGray;
+            lampWpProc.BackColor = Color.DarkGray;
+            lampWpUnload.BackColor = Color.DarkGray;
+            btnRpDgv.Enabled = false;
+            cbDataFormat.Enabled = true;
 
             set_btnEnableState(false, false, false);
 
@@ -245,17 +337,19 @@ namespace PrinoRix
 
                 // Reserved IDs are registered right after start and before message handling and
                 // polling begin. A failure here ends the start and returns that code.
-                ei = set_reserved_vid();
+                ei = class_SetRsvdVar.set_reserved_variable(this, eng_class);
                 if(ei < 0)
                 {
                     OutLog("??? DSHEng4 Engine Reserved VID setting error = " + ei.ToString());
                     break;
                 }
 
+                // ID formats chosen in cbDataFormat (index 2: U2, otherwise U4); the result is logged.
+                class_DataFormat.setup_data_format(this, eng_class, cbDataFormat.SelectedIndex);
+
             // Base Message Handling Start ----  Caller側で使用しない場合は不要
-                SECS2_MsgReg secs2reg = new SECS2_MsgReg();
-                secs2reg.eng_class = eng_class;
-                secs2reg.set_SECS2_msg();
+                int mi = SECS2_MsgReg.set_SECS2_msg(this, eng_class);
+                if(mi != 0) OutLog("??? SECS2 message registration error = " + mi.ToString());
             // Base Message Handling End ------
 
                 poll_class.start_poll();
@@ -969,6 +1063,7 @@ namespace PrinoRix
         {
             str += "\r\n";
             txtLog.AppendText(str);
+            if(f_log != null) f_log.log(str);
 
             ++log_count;
             LogList.Items.Add(str);
@@ -1006,8 +1101,177 @@ namespace PrinoRix
                 case WM_comm:
                     lampComm.BackColor = Color.Lime;
                     break;
+
+                case WM_WP_LOAD:
+                    lampWpLoad.BackColor = ((int)m.WParam == 1) ? Color.Lime : Color.DarkGray;
+                    break;
+
+                case WM_WP_PROC:
+                    lampWpProc.BackColor = ((int)m.WParam == 1) ? Color.Lime : Color.DarkGray;
+                    break;
+
+                case WM_WP_UNLOAD:
+                    lampWpUnload.BackColor = ((int)m.WParam == 1) ? Color.Lime : Color.DarkGray;
+                    break;
+
+                case WM_WP_END:
+                    // The unload WP has ended after the end reservation; the other WPs are stopped
+                    // too, so WP can be started again.
+                    put_txtLog("---- WP 終了 (終了予約)");
+                    class_wp_ope.stop_WP(this, eng_class);
+                    btnWpStart.Enabled = true;
+                    btnWpStop.Enabled = false;
+                    break;
+
+                case formDgv.WM_DGV_CLOSED:
+                    // The report grid has closed.
+                    f_dgv = null;
+                    btnRpDgv.Enabled = eng_active;
+                    break;
             }
             base.WndProc(ref m);
+        }
+
+        // ---- test forms ----------------------------
+
+        /// <summary>
+        /// Sets the look every window opened from here shares: the program icon and a place right
+        /// of the main window.
+        /// </summary>
+        public void set_form_prop(Form f)
+        {
+            f.Icon = this.Icon;
+            f.StartPosition = FormStartPosition.Manual;
+            f.Top = 0;
+            f.Left = this.Left + this.Width;
+        }
+
+        /// <summary>
+        /// The form is owned by this window (it reads this.Owner in Load) and takes its
+        /// class_form_info slot. Its FormClosing enables the button again.
+        /// </summary>
+        private void show_form(Button btn, int fx, Form f)
+        {
+            btn.Enabled = false;
+            class_form_info.set_form_info(fx, f);
+            f.Show(this);
+        }
+
+        private void btnEc_Click(object sender, EventArgs e)
+        {
+            show_form(btnEc, class_form_info.FX_EC, new formEC());
+        }
+
+        private void btnSv_Click(object sender, EventArgs e)
+        {
+            show_form(btnSv, class_form_info.FX_SV, new formSV());
+        }
+
+        private void btnDv_Click(object sender, EventArgs e)
+        {
+            show_form(btnDv, class_form_info.FX_DV, new formDV());
+        }
+
+        private void btnV_Click(object sender, EventArgs e)
+        {
+            show_form(btnV, class_form_info.FX_V, new formV());
+        }
+
+        private void btnCE_Click(object sender, EventArgs e)
+        {
+            show_form(btnCE, class_form_info.FX_CE, new formCE());
+        }
+
+        private void btnAl_Click(object sender, EventArgs e)
+        {
+            show_form(btnAl, class_form_info.FX_AL, new formAL());
+        }
+
+        private void btnLimit_Click(object sender, EventArgs e)
+        {
+            show_form(btnLimit, class_form_info.FX_LIMIT, new formLIMIT());
+        }
+
+        private void btnCar_Click(object sender, EventArgs e)
+        {
+            show_form(btnCar, class_form_info.FX_CAR, new formCAR());
+        }
+
+        private void btnSubst_Click(object sender, EventArgs e)
+        {
+            show_form(btnSubst, class_form_info.FX_SUBST, new formSUBST());
+        }
+
+        private void btnPrj_Click(object sender, EventArgs e)
+        {
+            show_form(btnPrj, class_form_info.FX_PRJ, new formPRJ());
+        }
+
+        private void btnRcp_Click(object sender, EventArgs e)
+        {
+            show_form(btnRcp, class_form_info.FX_RCP, new formRCP());
+        }
+
+        private void btnFpp_Click(object sender, EventArgs e)
+        {
+            show_form(btnFpp, class_form_info.FX_FPP, new formFPP());
+        }
+
+        /// <summary>
+        /// formDebug is made once; closing it only hides it (formDebug.close_enable) so its trace
+        /// log stays open, and the next click shows the same window.
+        /// </summary>
+        private void btnDebug_Click(object sender, EventArgs e)
+        {
+            if(f_debug == null)
+            {
+                f_debug = new formDebug();
+                class_form_info.set_form_info(class_form_info.FX_CLASS_DBG, f_debug);
+            }
+            btnDebug.Enabled = false;
+            if(f_debug.Owner == this) f_debug.Show();
+            else                      f_debug.Show(this);
+        }
+
+        private void btnAckSet_Click(object sender, EventArgs e)
+        {
+            show_form(btnAckSet, class_form_info.FX_ACK, new formAckSet());
+        }
+
+        /// <summary>
+        /// Report grid (formDgv XDGV_RP). It tells this window with WM_DGV_CLOSED when it closes.
+        /// </summary>
+        private void btnRpDgv_Click(object sender, EventArgs e)
+        {
+            f_dgv = new formDgv();
+            f_dgv.f_caller = this;
+            f_dgv.set_XDGV(formDgv.XDGV_RP);
+            btnRpDgv.Enabled = false;
+            f_dgv.Show();
+        }
+
+        private void btnBackup_Click(object sender, EventArgs e)
+        {
+            class_ExamineBackupFile.ExamineBackupFile(this, cbBackup.SelectedIndex, cbBackup.Text);
+        }
+
+        private void btnWpStart_Click(object sender, EventArgs e)
+        {
+            btnWpStart.Enabled = false;
+            class_wp_ope.start_WP(this, eng_class);
+            btnWpStop.Enabled = true;
+            OutLog("---- WP 開始");
+        }
+
+        private void btnWpStop_Click(object sender, EventArgs e)
+        {
+            btnWpStop.Enabled = false;
+            class_wp_ope.stop_WP(this, eng_class);
+            lampWpLoad.BackColor = Color.DarkGray;
+            lampWpProc.BackColor = Color.DarkGray;
+            lampWpUnload.BackColor = Color.DarkGray;
+            btnWpStart.Enabled = true;
+            OutLog("---- WP 停止");
         }
 
         /// <summary>
