@@ -295,6 +295,9 @@ namespace ValreTec
             dgv.Width = w + column_count + 1;
 
             // --- row set
+            // Under Mono a cell draws only whole lines of text inside its height less 2 pixels, so a
+            // row lower than the grid font's line plus 2 would show no text at all.
+            if (row_height < dgv.Font.Height + 2) row_height = dgv.Font.Height + 2;
             for (int i = 0; i < row_count; i++)
             {
                 dgv.Rows[i].Height = row_height;
