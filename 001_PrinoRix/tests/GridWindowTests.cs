@@ -1,0 +1,225 @@
+using System;
+using System.Diagnostics;
+using System.IO;
+using System.Linq;
+using System.Windows.Forms;
+using Xunit;
+
+namespace PrinoRix.Tests
+{
+    /// <summary>The grid window (formDgv) opened from a variable form's button or from formMain's report grid button.</summary>
+    public class GridWindowTests
+    {
+        static Form Grid() { return Application.OpenForms.Cast<Form>().Last(f => f.GetType().Name == "formDgv"); }
+        static DataGridView Dgv(Form grid) { return Rig.Field<DataGridView>(grid, "dgv"); }
+        static void Menu(Form grid, string item) { Rig.Field<ToolStripMenuItem>(grid, item).PerformClick(); }
+        static Timer Timer1(Form grid) { return Rig.Field<Timer>(grid, "timer1"); }
+
+        /// <summary>The cells of the first row whose name column holds name.</summary>
+        static string[] Row(Form grid, string name)
+        {
+            var dgv = Dgv(grid);
+            for (int i = 0; i < dgv.RowCount; i++)
+                if ("" + dgv[1, i].Value == name)
+                    return Enumerable.Range(0, dgv.ColumnCount).Select(j => "" + dgv[j, i].Value).ToArray();
+            return null;
+        }
+
+        /// <summary>Runs open, which shows a modal dialog, and answers the dialog from a timer on this thread.</summary>
+        static void WithDialog(Action open, Func<Form, bool> isDialog, Action<Form> answer)
+        {
+            bool answered = false;
+            var t = new Timer { Interval = 50 };
+            t.Tick += (s, e) =>
+            {
+                var d = Application.OpenForms.Cast<Form>().LastOrDefault(isDialog);
+                if (d == null || !d.Visible) return;
+                t.Stop();
+                answered = true;
+                answer(d);
+            };
+            t.Start();
+            open();
+            t.Dispose();
+            Assert.True(answered);
+        }
+
+        static string TimerFile(string kind) { return Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "timer_" + kind + ".txt"); }
+
+        /// <summary>The rig with BASE_DIR at DshEng4/bin, the program's folder (in the test process Application.StartupPath
+        /// is the test runner's folder), so the grids keep their timer_*.txt where the program does.</summary>
+        static Rig NewRig()
+        {
+            var rig = new Rig();
+            rig.Form.BASE_DIR = AppDomain.CurrentDomain.BaseDirectory.TrimEnd(Path.DirectorySeparatorChar);
+            return rig;
+        }
+
+        [Theory]
+        [InlineData("btnEc", "formEC", "EC - 装置定数一覧表", "Int4Test", "1027", "I4")]
+        [InlineData("btnSv", "formSV", "SV - 装置状態変数一覧表", "SpoolCountTotal", "8233", "U4")]
+        [InlineData("btnDv", "formDV", "DVVAL - 装置データ変数一覧表", "Temp1", "8302", "F4")]
+        [InlineData("btnV", "formV", "V  - 装置変数", "Temp2", "8304", "F8")]
+        public void EachFormsGridButtonShowsItsVariablesAndClosingReenablesIt(string button, string form, string title, string name, string id, string fmt)
+        {
+            using (var rig = NewRig())
+            {
+                var vf = new VarForm(rig, button, form);
+                vf.Select(name);
+                Assert.Contains("set OK", vf.Set("42"));
+                vf.Press("btnShowDgv");
+                var show = (Button)Rig.Field<Control>(vf.F, "btnShowDgv");
+                Assert.False(show.Enabled);
+                var grid = Grid();
+                Assert.Equal(title, grid.Text);
+                var row = Row(grid, name);
+                Assert.Equal(new[] { id, fmt, "42" }, row.Skip(2).ToArray());
+                Menu(grid, "menuExit");
+                Assert.True(show.Enabled);
+                Assert.DoesNotContain(grid, Application.OpenForms.Cast<Form>());
+            }
+        }
+
+        [Fact]
+        public void RefreshShowsValuesSetAfterTheGridOpened()
+        {
+            using (var rig = NewRig())
+            {
+                var ec = new VarForm(rig, "btnEc", "formEC");
+                ec.Press("btnShowDgv");
+                var grid = Grid();
+                ec.Select("Int2Test");
+                Assert.Contains("set OK", ec.Set("-77"));
+                Assert.Equal("0", Row(grid, "Int2Test")[4]);
+                Menu(grid, "mrenuRefresh");
+                Assert.Equal("-77", Row(grid, "Int2Test")[4]);
+                Menu(grid, "menuExit");
+            }
+        }
+
+        [Fact]
+        public void PeriodicRefreshUsesThePeriodSetInTheDialogAndIsKeptInTheTimerFile()
+        {
+            File.Delete(TimerFile("sv"));
+            try
+            {
+                using (var rig = NewRig())
+                {
+                    var sv = new VarForm(rig, "btnSv", "formSV");
+                    sv.Press("btnShowDgv");
+                    var grid = Grid();
+                    Assert.False(Timer1(grid).Enabled);
+                    WithDialog(() => Menu(grid, "menuTimerInterval"), f => f.GetType().Name == "formTimerValue", d =>
+                    {
+                        Assert.Equal(3m, Rig.Field<NumericUpDown>(d, "nudTime").Value);
+                        Rig.Field<NumericUpDown>(d, "nudTime").Value = 1;
+                        ((Button)d.AcceptButton).PerformClick();
+                    });
+                    Assert.Equal(1000, Timer1(grid).Interval);
+                    Menu(grid, "menuTimerOn");
+                    Assert.True(Timer1(grid).Enabled);
+
+                    sv.Select("SV_I4Test");
+                    Assert.Contains("set OK", sv.Set("5150"));
+                    rig.WaitUntil(() => Row(grid, "SV_I4Test")[4] == "5150", "periodic refresh", 3000);
+
+                    Menu(grid, "menuExit");
+                    Assert.Equal(new[] { "ON", "1" }, File.ReadAllLines(TimerFile("sv")));
+
+                    sv.Press("btnShowDgv");
+                    grid = Grid();
+                    Assert.True(Timer1(grid).Enabled);
+                    Assert.Equal(1000, Timer1(grid).Interval);
+                    Menu(grid, "menuTimerOff");
+                    Assert.False(Timer1(grid).Enabled);
+                    Menu(grid, "menuExit");
+                    Assert.Equal(new[] { "OFF", "1" }, File.ReadAllLines(TimerFile("sv")));
+                }
+            }
+            finally { File.Delete(TimerFile("sv")); }
+        }
+
+        [Theory]
+        [InlineData("ON\n7", true, 7000)]
+        [InlineData("OFF\n11", false, 3000)]
+        [InlineData("on\n-1", false, 3000)]
+        public void TheTimerFileSetsOnOffAndAPeriodWithinTenSeconds(string text, bool on, int interval)
+        {
+            File.WriteAllText(TimerFile("dv"), text + "\n");
+            try
+            {
+                using (var rig = NewRig())
+                {
+                    var dv = new VarForm(rig, "btnDv", "formDV");
+                    dv.Press("btnShowDgv");
+                    var grid = Grid();
+                    Assert.Equal(on, Timer1(grid).Enabled);
+                    Assert.Equal(!on, Rig.Field<ToolStripMenuItem>(grid, "menuTimerOn").Enabled);
+                    Assert.Equal(interval, Timer1(grid).Interval);
+                    Menu(grid, "menuExit");
+                }
+            }
+            finally { File.Delete(TimerFile("dv")); }
+        }
+
+        [Fact]
+        public void HtmlExportWritesTheGridToTheChosenFileAndShowsItWithTheBrowserProgram()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "prinorix-html-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(dir);
+            string html = Path.Combine(dir, "ec grid.html");
+            string browser = Path.Combine(dir, "browser.sh");
+            File.WriteAllText(browser, "#!/bin/sh\necho \"$1\" > \"" + Path.Combine(dir, "shown.txt") + "\"\n");
+            Process.Start("chmod", "+x \"" + browser + "\"").WaitForExit();
+            string old = ValreTec.PrilavelDgvHtml.ie_program;
+            ValreTec.PrilavelDgvHtml.SetIEProgram(browser);
+            try
+            {
+                using (var rig = NewRig())
+                {
+                    var ec = new VarForm(rig, "btnEc", "formEC");
+                    ec.Select("Int4Test");
+                    Assert.Contains("set OK", ec.Set("-321"));
+                    ec.Press("btnShowDgv");
+                    var grid = Grid();
+                    WithDialog(() => Menu(grid, "menuHtml"), f => f.Text == "情報一覧表保存ﾌｧｲﾙ名を指定してください。", d =>
+                    {
+                        var name = d.Controls.OfType<ComboBox>().Single(c => c.Text == "EC_info.html");
+                        name.Text = html;
+                        d.Controls.OfType<Button>().Single(b => b.Text == "Save").PerformClick();
+                    });
+                    string text = File.ReadAllText(html, System.Text.Encoding.GetEncoding("Shift_JIS"));
+                    Assert.Contains("EC - 情報一覧表", text);
+                    Assert.Contains("Int4Test", text);
+                    Assert.Contains("-321", text);
+                    rig.WaitUntil(() => File.Exists(Path.Combine(dir, "shown.txt")), "the browser program", 5000);
+                    rig.WaitUntil(() => File.ReadAllText(Path.Combine(dir, "shown.txt")).Trim() == html, "the file shown", 5000);
+                    Menu(grid, "menuExit");
+                }
+            }
+            finally
+            {
+                ValreTec.PrilavelDgvHtml.SetIEProgram(old);
+                Directory.Delete(dir, true);
+            }
+        }
+
+        [Fact]
+        public void ReportGridFromTheMainWindowListsReportsWithTheirVariables()
+        {
+            using (var rig = NewRig())
+            {
+                rig.Click("btnRpDgv");
+                Assert.False(rig.Ctl("btnRpDgv").Enabled);
+                var grid = Grid();
+                Assert.Equal("Report - レポート情報一覧表", grid.Text);
+                var dgv = Dgv(grid);
+                int r = Enumerable.Range(0, dgv.RowCount).First(i => "" + dgv[1, i].Value == "SubstAtSource");
+                Assert.Equal(new[] { "15856", "0", "SubstID", "8208" }, Enumerable.Range(2, 4).Select(j => "" + dgv[j, r].Value));
+                Assert.Equal(new[] { "", "1", "LotId", "8207" }, Enumerable.Range(2, 4).Select(j => "" + dgv[j, r + 1].Value));
+                Menu(grid, "menuExit");
+                Assert.True(rig.Ctl("btnRpDgv").Enabled);
+            }
+        }
+    }
+}
