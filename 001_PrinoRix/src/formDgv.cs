@@ -257,8 +257,8 @@ namespace PrinoRix {
 	if(buf!=null) {
 	  int  val =System.Convert.ToInt32(buf);
 
-	  // Values outside 0..10 fall back to 3 seconds.
-	  if(val<0 || val>10) {
+	  // Values outside 1..10 fall back to 3 seconds (0 would be a timer interval the timer refuses).
+	  if(val<1 || val>10) {
 	    val =3;
 	  }
 	  // timer1.Interval here is in raw seconds; the Load step that follows rescales it to

@@ -143,6 +143,7 @@ namespace PrinoRix.Tests
         [InlineData("ON\n7", true, 7000)]
         [InlineData("OFF\n11", false, 3000)]
         [InlineData("on\n-1", false, 3000)]
+        [InlineData("ON\n0", true, 3000)]
         public void TheTimerFileSetsOnOffAndAPeriodWithinTenSeconds(string text, bool on, int interval)
         {
             File.WriteAllText(TimerFile("dv"), text + "\n");
