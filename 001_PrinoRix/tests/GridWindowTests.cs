@@ -8,8 +8,14 @@ using Xunit;
 namespace PrinoRix.Tests
 {
     /// <summary>The grid window (formDgv) opened from a variable form's button or from formMain's report grid button.</summary>
-    public class GridWindowTests
+    public class GridWindowTests : IDisposable
     {
+        static readonly string[] Kinds = { "ec", "sv", "dv", "v", "ce", "rp", "al" };
+        readonly string[] before = Kinds.Where(k => File.Exists(TimerFile(k))).ToArray();
+
+        /// <summary>Removes the timer files the grids of a test wrote, so the folder stays as it was.</summary>
+        public void Dispose() { foreach (var k in Kinds.Except(before)) File.Delete(TimerFile(k)); }
+
         static Form Grid() { return Application.OpenForms.Cast<Form>().Last(f => f.GetType().Name == "formDgv"); }
         static DataGridView Dgv(Form grid) { return Rig.Field<DataGridView>(grid, "dgv"); }
         static void Menu(Form grid, string item) { Rig.Field<ToolStripMenuItem>(grid, item).PerformClick(); }
