@@ -50,6 +50,20 @@ namespace PrinoRix.Tests
             Assert.True(answered);
         }
 
+        /// <summary>Whether the grid as painted shows dark (text) pixels inside the cell.</summary>
+        static bool TextDrawn(DataGridView dgv, int column, int row)
+        {
+            var cell = dgv.GetCellDisplayRectangle(column, row, false);
+            using (var bmp = new System.Drawing.Bitmap(dgv.Width, dgv.Height))
+            {
+                dgv.DrawToBitmap(bmp, new System.Drawing.Rectangle(0, 0, dgv.Width, dgv.Height));
+                for (int x = cell.Left + 1; x < cell.Right - 1; x++)
+                    for (int y = cell.Top + 1; y < cell.Bottom - 1; y++)
+                        if (bmp.GetPixel(x, y).GetBrightness() < 0.3f) return true;
+            }
+            return false;
+        }
+
         static string TimerFile(string kind) { return Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "timer_" + kind + ".txt"); }
 
         /// <summary>The rig with BASE_DIR at DshEng4/bin, the program's folder (in the test process Application.StartupPath
@@ -80,6 +94,7 @@ namespace PrinoRix.Tests
                 Assert.Equal(title, grid.Text);
                 var row = Row(grid, name);
                 Assert.Equal(new[] { id, fmt, "42" }, row.Skip(2).ToArray());
+                Assert.True(TextDrawn(Dgv(grid), 1, 0), "the first name is drawn");
                 Menu(grid, "menuExit");
                 Assert.True(show.Enabled);
                 Assert.DoesNotContain(grid, Application.OpenForms.Cast<Form>());
