@@ -86,9 +86,16 @@ namespace PrinoRix
                                                                                                                     {
                                                                                                                         if ((err = eng_class.set_pri_msg(15, 5)) == 0)
                                                                                                                         {
-                                                                                                                            // The last call's result is kept as is and becomes
-                                                                                                                            // the return value.
-                                                                                                                            err = eng_class.set_pri_msg(15, 13);
+                                                                                                                            if ((err = eng_class.set_pri_msg(15, 13)) == 0)
+                                                                                                                            {
+                                                                                                                                // S2F23, S2F43, S7F25 and S15F17 have handlers in poll as well.
+                                                                                                                                if ((err = eng_class.set_pri_msg(2, 23)) == 0)
+                                                                                                                                    if ((err = eng_class.set_pri_msg(2, 43)) == 0)
+                                                                                                                                        if ((err = eng_class.set_pri_msg(7, 25)) == 0)
+                                                                                                                                            // The last call's result is kept as is and becomes
+                                                                                                                                            // the return value.
+                                                                                                                                            err = eng_class.set_pri_msg(15, 17);
+                                                                                                                            }
                                                                                                                         }
                                                                                                                     }
                                                                                                                 }

@@ -17,6 +17,7 @@ namespace PrinoRix
       int ei = info.decode(ref smsg);
       if (ei >= 0)
       {
+        disp_trace_info.disp_DshTrace(ref info);
         ei = info.set();
         if (ei < 0)
         {

@@ -63,9 +63,7 @@ namespace PrinoRix
               }
               for (int j = 0; j < list_class.list[i].count; j++)
               {
-                // Function numbers are summed into one value; for example functions 1 and 3 give
-                // 4.
-                unit.func += list_class.list[i].func_list[j];
+                unit.func_list[j] = list_class.list[i].func_list[j];
               }
             }
             err_class.add(unit);
