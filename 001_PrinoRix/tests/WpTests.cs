@@ -15,7 +15,14 @@ namespace PrinoRix.Tests
     {
         readonly Rig rig = new Rig();
 
-        public void Dispose() { rig.Dispose(); }
+        public void Dispose()
+        {
+            rig.Dispose();
+            // The workers' states stay in DshWpInfo after they stop; the host-message handlers read them.
+            DshWpInfo.set_load_state(DshWpInfo.SOPE_INACTIVE);
+            DshWpInfo.set_proc_state(DshWpInfo.SOPE_INACTIVE);
+            DshWpInfo.set_unload_state(DshWpInfo.SOPE_INACTIVE);
+        }
 
         static formMonitor Monitor { get { return Application.OpenForms.OfType<formMonitor>().Single(); } }
 
