@@ -36,6 +36,7 @@ namespace PrinoRix
       int ei = received_tx.decode(ref smsg);         
       if (ei == 0)
       {               
+        disp_car_act_info.disp_DshCardAction(ref received_tx);
         // The operator code decides the reply whatever the action was; only action 11 does any
         // work.
         result = formAckSet.get_ack_data (7);

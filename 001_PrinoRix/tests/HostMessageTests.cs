@@ -120,7 +120,7 @@ namespace PrinoRix.Tests
         public void S3F17_ProceedWithCarrier_StoresTheCarrierAndItsSubstrates()
         {
             Assert.Equal("S3F18 <L <U1 0> <L>>", Send("S3F17 W <L <U4 1> <A \"ProceedWithCarrier\"> <A \"CAR01\"> <U1 1> <L <L <A \"Capacity\"> <U1 2>> <L <A \"SlotMap\"> <L <U1 3> <U1 3>>> <L <A \"ContentMap\"> <L <L <A \"LOT1\"> <A \"W1\">> <L <A \"LOT2\"> <A \"W2\">>>>>>"));
-            Shows("  CA_ProcessWithCarrier()", "  s3f17 carid=CAR01");
+            Shows("action    = ProceedWithCarrier", "1. slotid   =3", "1. lotid   = LOT2", "substid = W2", "  s3f17 carid=CAR01");
             var car = new DshCar("CAR01");
             Assert.Equal(2, car.slot_count);
             Assert.Equal(new[] { "W1", "W2" }, car.slot_list.Take(2).Select(s => s.mid));
