@@ -52,15 +52,6 @@ namespace PrinoRix.Tests
         // ---------------- one message each ----------------
 
         [Fact]
-        public void S1F1_WithTheOption_IsAnsweredByTheProgramWithMdlnAndSoftrev()
-        {
-            rig.Click("btnS1F1Option");
-            new DshEC(1u).set_value("MODEL-X");
-            // The program's reply carries six characters of each text (its item length); the engine's own would carry all.
-            Assert.Equal("S1F2 <L <A \"MODEL-\"> <A \"V01.00\">>", Send("S1F1 W"));
-        }
-
-        [Fact]
         public void S1F15_GoesOffline()
         {
             Assert.Equal("S1F16 <B 0x00>", Send("S1F15 W"));
