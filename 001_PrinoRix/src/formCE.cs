@@ -382,7 +382,7 @@ namespace PrinoRix
 
                 // Reached only for wait modes 1 to 8, which send on every tick without waiting for
                 // a reply. With cn = 5, ticks 1 to 5 send with c_count 1 to 5, and tick 6 (c_count
-                // 6 > 5) stops the loop but still sends once through the call below.
+                // 6 > 5) stops the loop without sending.
                 if (rn == 0)
                 {
                     c_count += 1;
@@ -393,6 +393,7 @@ namespace PrinoRix
                         s6f11_end_flag = 1;
                         c_count = 0;
                         btnContS6F11.Text = "連続送信開始";
+                        return;
                     }
                     else
                     {
