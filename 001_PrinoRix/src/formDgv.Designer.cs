@@ -42,6 +42,7 @@ namespace PrinoRix {
 			// 
 			// dgv
 			// 
+			this.dgv.AllowUserToAddRows = false;		// Windows shows no new row on a read-only grid; Mono does, and it took the last data row
 			this.dgv.AllowUserToResizeRows = false;
 			this.dgv.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize;
 			this.dgv.Location = new System.Drawing.Point(18, 16);

@@ -192,6 +192,7 @@ namespace PrinoRix.Tests
                 Assert.True(i > 0, string.Join("\n", rows));
                 Assert.EndsWith("|||1|" + rows[i + 1].Split('|')[5], rows[i + 1]);
                 Assert.NotEqual("", rows[i + 1].Split('|')[5]);
+                Assert.StartsWith("51|LimitChange|15862|o|0|", rows[rows.Count - 1]);    // the last event has its row
                 Assert.False(Ctl<Button>(f, "btnShowDgv").Enabled);
                 g.Close();
                 rig.WaitUntil(() => Ctl<Button>(f, "btnShowDgv").Enabled, "grid button again");
