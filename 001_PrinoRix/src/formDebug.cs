@@ -111,7 +111,7 @@ namespace PrinoRix
 
             load_opt_data();                            // オプション情報の取得
 
-            set_opt_data();                             // オプション情報を反映する
+            set_option_data();                          // オプション情報を反映する
             disp_opt_data();                            // 情報の表示
 
             // ---------------------
@@ -179,7 +179,7 @@ namespace PrinoRix
             // Click is wired here, so each toggle is applied and saved at once.
             input_opt_data();       // 入力情報を opt_ 変数に入力
 
-            set_opt_data();         // 入力情報の反映
+            set_option_data();      // 入力情報の反映 (engine send/recv and socket logs too)
 
             save_opt_data();        // ファイルに出力
 
