@@ -130,7 +130,7 @@ namespace PrinoRix.Tests
 
         static string[] Flags() { return File.ReadAllLines("class_enable.txt").Where((l, i) => i % 2 == 1).ToArray(); }
 
-        static string ReadShared(string path)
+        internal static string ReadShared(string path)
         {
             using (var s = new FileStream(path, FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
             using (var r = new StreamReader(s)) return r.ReadToEnd();
