@@ -26,6 +26,22 @@ namespace PrinoRix.Tests
             t.Start();
         }
 
+        /// <summary>Types the text into the next input box (DlgBox) and presses OK, or Cancel when the text is null.</summary>
+        internal static void Type(string text)
+        {
+            var t = new Timer { Interval = 50 };
+            t.Tick += (s, e) =>
+            {
+                var box = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.Modal && f.Visible);
+                if (box == null) return;
+                t.Stop();
+                t.Dispose();
+                if (text != null) box.Controls.OfType<TextBox>().First().Text = text;
+                box.DialogResult = text != null ? DialogResult.OK : DialogResult.Cancel;
+            };
+            t.Start();
+        }
+
         /// <summary>A check box clicked by the user (it toggles, then its Click handler runs).</summary>
         static void Tick(Form f, string name)
         {
