@@ -264,8 +264,7 @@ namespace PrinoRix
 			if (pos == -1) {
 				return;
 			}
-			// car_slot_id is filled only by set_slot_id during Set info, so this uses the box
-			// values from that moment, not the current ones.
+			set_slot_id();
 			obj_info.slot_list[pos].id = car_slot_id[pos];
 			disp_car_info.disp_slot_info(pos, ref obj_info.slot_list[pos]);
 		}
