@@ -209,8 +209,8 @@ namespace PrinoRix
                     h_class.hist_list[i].time_in,
                     h_class.hist_list[i].time_out);
                 h_count++;
-                txtHCount.Text = h_count.ToString();
             }
+            txtHCount.Text = h_count.ToString();
         }
 
 
