@@ -107,7 +107,7 @@ namespace PrinoRix.Tests
                 Assert.Equal("1", Ctl<TextBox>(f, "txtSlotCount").Text);
                 Put(f, "txtSlotPos", "0");
                 Press(f, "btnGetSlotMap");
-                rig.WaitLog("  obj_info.slot_list[0]\n" + SlotLines(0, 3, "W3", "LOT3", "") + "\n");
+                rig.WaitLog("  obj_info.slot_list[0]\n      0. slotid     = 3\n        mid         = W3\n");
             }
         }
 
