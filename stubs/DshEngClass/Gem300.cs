@@ -592,7 +592,7 @@ namespace DshEngClass
 
         public void Dispose() { DshDebug.on_dispose(typeof(DshRecipe)); }
 
-        public string id { get { return rcpid; } set { rcpid = Store.Trim(value); if (name == "") name = rcpid; } }
+        public string id { get { return rcpid; } set { string v = Store.Trim(value); if (name == "" || name == rcpid) name = v; rcpid = v; } }
 
         /// <summary>Adds (or replaces) an attribute with a text value.</summary>
         public void add_attr(string name, string value)
