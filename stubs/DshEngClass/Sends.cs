@@ -220,14 +220,14 @@ namespace DshEngClass
         public int send(string rcpid, int seccode, ref DshRcpS15F18Rsp rsp, DshCallback.callback_s15f17 cb, uint upara)
         {
             var r = rsp;
-            if (r == null) return DshEngine.E_PARAM;
+            if (r == null || seccode < 0 || seccode > 255) return DshEngine.E_PARAM;
             var b = body(rcpid, seccode);
             return Snd.Async("S15F17", () => { int ei = Snd.Wait(15, 17, b, r.take); cb(ei, ref r, upara); });
         }
 
         public int send_wait(string rcpid, int seccode, ref DshRcpS15F18Rsp rsp)
         {
-            return rsp == null ? DshEngine.E_PARAM : Snd.Wait(15, 17, body(rcpid, seccode), rsp.take);
+            return rsp == null || seccode < 0 || seccode > 255 ? DshEngine.E_PARAM : Snd.Wait(15, 17, body(rcpid, seccode), rsp.take);
         }
     }
 }
