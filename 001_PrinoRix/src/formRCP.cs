@@ -1049,6 +1049,7 @@ namespace PrinoRix
 				if (ei == 0)
 				{
 					disp_rcp_info.disp_DshS15Rsp(4, ref errinfo3);
+					errinfo3.Dispose();
 				}
 			}
 			s15f3_class.Dispose();
