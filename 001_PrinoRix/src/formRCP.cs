@@ -115,6 +115,7 @@ namespace PrinoRix
 			{
 				// S15F9 is answered by S15F10, so 10 is passed.
 				disp_rcp_info.disp_DshS15Rsp(10, ref errinfo);
+				formMain.fm.OutLog("    rmspace   = " + errinfo.rmspace.ToString());
 			}
 			errinfo.Dispose();
 			return (0);
