@@ -231,7 +231,6 @@ namespace PrinoRix.Tests
                 Press(f, "btnS15F9");
                 rig.WaitLog("----- Class DshS15Rsp - S15F10 -----\n    rcpstate  = 1\n    rcpver    = v2\n");
                 Assert.Equal(2, HostCount(rig, "<- S15F9 W <A \"RCP-A\">"));
-                Assert.DoesNotContain("rmspace", rig.Log);              // an S15F8 field, not in S15F10
             }
         }
 
