@@ -729,7 +729,7 @@ namespace DshEngClass
 
         public void Dispose() { DshDebug.on_dispose(typeof(DshFPP)); }
 
-        public string id { get { return fppid; } set { fppid = Store.Trim(value); if (name == "") name = fppid; } }
+        public string id { get { return fppid; } set { string old = fppid; fppid = Store.Trim(value); if (name == "" || name == old) name = fppid; } }
 
         /// <summary>Removes every command code.</summary>
         public void clear() { ccode_list = new DshCcode[0]; ccode_count = 0; }
