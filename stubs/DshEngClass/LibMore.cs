@@ -19,7 +19,7 @@ namespace DshEngClass
         public enum FORM_TYPES { FT_PRJ = 16 }
 
         /// <summary>Material format of a process job (E40 MF: 13 carriers, 14 substrates; others 15).</summary>
-        public enum PRJ_MF_TYPES { PMF_CARRIER = 13, PMF_MATERIAL = 14, PMF_OTHERS = 15 }
+        public enum PRJ_MF_TYPES { PMF_CARRIER = 13, PMF_MATERIAL = 14, PMF_OTHERS = 0 }
 
         /// <summary>Process job limits: carriers per job, material ids per job, material ids of one carrier's worth.</summary>
         public enum PRJ_MAX { PRJ_MAX_CARID = 16, PRJ_MAX_MID = 50, PRJ_MAX_MIDDATA = 25 }
