@@ -102,12 +102,13 @@ namespace PrinoRix.Tests
                 Ctl<TextBox>(f, "txtCarCount").Text = "2";
                 Press(f, "btnSetInfo");
                 rig.WaitLog("  GetList() id_count = 1\n     0. = PJ-A\n !! carrier not set\n");
+                Ctl<ComboBox>(f, "cbMF").SelectedIndex = 2;     // OTHERS takes the carriers too
                 Ctl<TextBox>(f, "txtCarCount").Text = "1";
                 Press(f, "btnSetInfo");
                 rig.WaitLog("  obj_info.set()  ei=0");
                 Assert.Equal(1, rig.Log.Split('\n').Count(l => l.StartsWith("  obj_info.set()")));
                 Press(f, "btnGetInfo");
-                rig.WaitLog("    prjid          = PJ-A\n    state          = 0\n    mf             = 13\n    carid_count    = 1\n       0. CAR-A\n");
+                rig.WaitLog("  obj_info.get() ei=0\n----- DshPrj Class Information -----\n    prjid          = PJ-A\n    state          = 0\n    mf             = 0\n    carid_count    = 1\n       0. CAR-A\n    mid_count      = 0\n");
             }
         }
 
