@@ -115,7 +115,7 @@ namespace PrinoRix.Tests
                 Press(f, "btnGetState");
                 rig.WaitLog(" state = 5\n  fpp_class.set()  ei=0\n");
                 rig.WaitLog("    id         = FPP-A\n    name       = FPP-A\n    mdln       = M-A\n    softrev    = rev-11.1\n    state      = 0\n");
-                Assert.EndsWith(" state = 0\n", rig.Log);
+                rig.WaitUntil(() => rig.Log.EndsWith(" state = 0\n"), "FPP-A's state");
                 Choose(f, "cbId", "FPP-B");
                 Press(f, "btnGetInfo");
                 rig.WaitLog("    id         = FPP-B\n    name       = FPP-B\n    mdln       = M-B\n    softrev    = rev-11.1\n    state      = 5\n");
