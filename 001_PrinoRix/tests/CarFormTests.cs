@@ -10,12 +10,6 @@ namespace PrinoRix.Tests
     /// <summary>formCAR opened from formMain's CAR button; its carriers are the engine's, which the host's S3F17 also reads and writes.</summary>
     public class CarFormTests
     {
-        static void Alloc(Form f, string id)
-        {
-            Type(id);
-            Press(f, "btnAlloc");
-        }
-
         static void Put(Form f, string name, string text) { Ctl<TextBox>(f, name).Text = text; }
 
         static TextBox Slot(Form f, int n) { return f.Controls.OfType<TextBox>().Single(t => t.Name == "txtSlot_" + n); }

@@ -42,6 +42,13 @@ namespace PrinoRix.Tests
             t.Start();
         }
 
+        /// <summary>Allocates an id through the form's input box.</summary>
+        internal static void Alloc(Form f, string id)
+        {
+            Type(id);
+            Press(f, "btnAlloc");
+        }
+
         /// <summary>A check box clicked by the user (it toggles, then its Click handler runs).</summary>
         static void Tick(Form f, string name)
         {

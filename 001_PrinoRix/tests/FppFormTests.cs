@@ -11,19 +11,12 @@ namespace PrinoRix.Tests
     {
         const string S7F23 = "S7F23 W <L <A \"FPP-H\"> <A \"MDL-H\"> <A \"REV-H\"> <L <L <A \"C1\"> <L <U4 1> <U4 2>>>>>";
 
-        static void Alloc(Rig rig, Form f, string id)
-        {
-            Type(id);
-            Press(f, "btnAlloc");
-            rig.WaitUntil(() => Ctl<ComboBox>(f, "cbId").Text == id, id);
-        }
-
         /// <summary>The form with FPP-A (mdln M-A, CCODE-1's I4 -7) and FPP-B (mdln M-B, CCODE-2's U4 9) set from its fields.</summary>
         static formFPP OpenWithPrograms(Rig rig)
         {
             var f = Open<formFPP>(rig, "btnFpp");
-            Alloc(rig, f, "FPP-A");
-            Alloc(rig, f, "FPP-B");
+            Alloc(f, "FPP-A");
+            Alloc(f, "FPP-B");
             Choose(f, "cbId", "FPP-A");
             Ctl<TextBox>(f, "txtMdln").Text = "M-A";
             Ctl<TextBox>(f, "txtPpara_1_2").Text = "-7";
@@ -49,12 +42,10 @@ namespace PrinoRix.Tests
                 var f = Open<formFPP>(rig, "btnFpp");
                 Press(f, "btnGetList");
                 rig.WaitLog("----- ID List ------\n   No ID available\n");
-                Alloc(rig, f, "FPP-A");
-                Alloc(rig, f, "FPP-B");
-                Type(null);
-                Press(f, "btnAlloc");
-                Type("FPP-A");
-                Press(f, "btnAlloc");
+                Alloc(f, "FPP-A");
+                Alloc(f, "FPP-B");
+                Alloc(f, null);
+                Alloc(f, "FPP-A");
                 rig.WaitLog("  fpp_class.alloc_id() ei = -7");
                 Assert.Equal(2, rig.Log.Split('\n').Count(l => l == "  fpp_class.alloc_id() ei = 0"));
                 Press(f, "btnGetList");

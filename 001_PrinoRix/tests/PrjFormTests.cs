@@ -13,13 +13,6 @@ namespace PrinoRix.Tests
         const string S15F13 = "S15F13 W <L <U4 1> <BOOLEAN FALSE> <A \"RCP1\"> <L> <A \"body\">>";
         const string S16F11 = "S16F11 W <L <U4 1> <A \"PJ-H\"> <B 0x0D> <L <L <A \"CAR-H\"> <L <U1 1> <U1 2>>>> <L <U1 1> <A \"RCP1\"> <L>> <BOOLEAN TRUE> <L <U4 2>>>";
 
-        static void Alloc(Rig rig, Form f, string id)
-        {
-            Type(id);
-            Press(f, "btnAlloc");
-            rig.WaitUntil(() => Ctl<ComboBox>(f, "cbId").Text == id, id);
-        }
-
         /// <summary>A recipe from the host and two carriers on file, then the form with its two jobs PJ-A and PJ-B.</summary>
         static formPRJ OpenWithJobs(Rig rig)
         {
@@ -27,8 +20,8 @@ namespace PrinoRix.Tests
             Assert.Equal(0, new DshCar().alloc_id("CAR-A"));
             Assert.Equal(0, new DshCar().alloc_id("CAR-B"));
             var f = Open<formPRJ>(rig, "btnPrj");
-            Alloc(rig, f, "PJ-A");
-            Alloc(rig, f, "PJ-B");
+            Alloc(f, "PJ-A");
+            Alloc(f, "PJ-B");
             return f;
         }
 
@@ -38,10 +31,8 @@ namespace PrinoRix.Tests
             using (var rig = new Rig())
             {
                 var f = OpenWithJobs(rig);
-                Type(null);
-                Press(f, "btnAlloc");
-                Type("PJ-A");
-                Press(f, "btnAlloc");
+                Alloc(f, null);
+                Alloc(f, "PJ-A");
                 rig.WaitLog("  obj_info.alloc_id() ei = -7");
                 Assert.Equal(2, rig.Log.Split('\n').Count(l => l == "  obj_info.alloc_id() ei = 0"));
                 Assert.Equal("PJ-A", Ctl<ComboBox>(f, "cbId").Text);
@@ -85,7 +76,7 @@ namespace PrinoRix.Tests
             using (var rig = new Rig())
             {
                 var f = Open<formPRJ>(rig, "btnPrj");
-                Alloc(rig, f, "PJ-A");
+                Alloc(f, "PJ-A");
                 Press(f, "btnSetInfo");
                 rig.WaitLog(" !! carrier not set");
                 Ctl<ComboBox>(f, "cbMF").SelectedIndex = 1;

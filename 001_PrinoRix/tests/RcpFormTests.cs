@@ -13,11 +13,7 @@ namespace PrinoRix.Tests
         static formRCP OpenWith(Rig rig, params string[] ids)
         {
             var f = Open<formRCP>(rig, "btnRcp");
-            foreach (var id in ids)
-            {
-                Type(id);
-                Press(f, "btnAlloc");
-            }
+            foreach (var id in ids) Alloc(f, id);
             return f;
         }
 
@@ -52,11 +48,9 @@ namespace PrinoRix.Tests
                 Assert.Equal(2, Count(rig, "  rcp_class.alloc_id() ei = 0"));
                 Assert.Equal("RCP-B", Ctl<ComboBox>(f, "cbId").Text);      // the new id is brought to the front
                 Choose(f, "cbId", "RCP-A");
-                Type(null);
-                Press(f, "btnAlloc");
+                Alloc(f, null);
                 Assert.Equal(2, Count(rig, "alloc_id()"));
-                Type("RCP-B");
-                Press(f, "btnAlloc");
+                Alloc(f, "RCP-B");
                 rig.WaitLog("  rcp_class.alloc_id() ei = -7");
                 Assert.Equal(new[] { "RCP-A", "RCP-B" }, Ids(f));
                 Assert.Equal("RCP-B", Ctl<ComboBox>(f, "cbId").Text);

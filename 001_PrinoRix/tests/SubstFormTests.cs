@@ -12,12 +12,6 @@ namespace PrinoRix.Tests
     /// <summary>formSUBST opened from formMain's Subst button; its substrates are the engine's, which the host's S3F17 content map also writes.</summary>
     public class SubstFormTests
     {
-        static void Alloc(Form f, string id)
-        {
-            Type(id);
-            Press(f, "btnAlloc");
-        }
-
         static void Put(Form f, string name, string text) { Ctl<Control>(f, name).Text = text; }
 
         static void Pick(Form f, string combo, int index) { Ctl<ComboBox>(f, combo).SelectedIndex = index; }
