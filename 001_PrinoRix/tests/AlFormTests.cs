@@ -103,8 +103,7 @@ namespace PrinoRix.Tests
                 formDgv g = null;
                 rig.WaitUntil(() => (g = Application.OpenForms.OfType<formDgv>().FirstOrDefault()) != null, "grid");
                 var dgv = g.get_dgv();
-                var rows = Enumerable.Range(0, dgv.RowCount)
-                    .Select(r => string.Join("|", Enumerable.Range(0, dgv.ColumnCount).Select(c => (dgv[c, r].Value ?? "").ToString()))).ToList();
+                var rows = Rows(dgv);
                 Assert.Contains("AlarmTempOver|1|o|", rows[0]);
                 Assert.Contains("|Temperature over", rows[0]);
                 Assert.True(rows[3].Contains("AlarmPressure_3_Low|103|x|"), string.Join("\n", rows));

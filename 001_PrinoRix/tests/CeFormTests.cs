@@ -1,3 +1,4 @@
+using System.Collections.Generic;
 using System.Linq;
 using System.Reflection;
 using System.Text.RegularExpressions;
@@ -31,6 +32,13 @@ namespace PrinoRix.Tests
 
         /// <summary>The form's send count (a static that lives on from one opening of the form to the next).</summary>
         static int Sent() { return (int)typeof(formCE).GetField("s6f11_count", BindingFlags.NonPublic | BindingFlags.Static).GetValue(null); }
+
+        /// <summary>Each row of the grid as its cells' texts joined by '|'.</summary>
+        internal static List<string> Rows(DataGridView dgv)
+        {
+            return Enumerable.Range(0, dgv.RowCount)
+                .Select(r => string.Join("|", Enumerable.Range(0, dgv.ColumnCount).Select(c => (dgv[c, r].Value ?? "").ToString()))).ToList();
+        }
 
         internal static int HostCount(Rig rig, string pattern) { return Regex.Matches(rig.HostLog.ToString(), pattern).Count; }
 
@@ -185,8 +193,7 @@ namespace PrinoRix.Tests
                 formDgv g = null;
                 rig.WaitUntil(() => (g = Application.OpenForms.OfType<formDgv>().FirstOrDefault()) != null, "grid");
                 var dgv = g.get_dgv();
-                var rows = Enumerable.Range(0, dgv.RowCount)
-                    .Select(r => string.Join("|", Enumerable.Range(0, dgv.ColumnCount).Select(c => (dgv[c, r].Value ?? "").ToString()))).ToList();
+                var rows = Rows(dgv);
                 Assert.Equal("1|Communicating|2|o|0|Communicating", rows[0]);
                 int i = rows.FindIndex(r => r.Contains("|SlotMapVerifyOK|15798|x|0|"));
                 Assert.True(i > 0, string.Join("\n", rows));

@@ -11,8 +11,8 @@ namespace PrinoRix.Tests
     /// <summary>formDebug opened from formMain's Debug button; its files are in DshEng4/bin, the program's folder.</summary>
     public class DebugFormTests
     {
-        /// <summary>Answers the next confirmation box (DlgConfirm) with yes or no while it is shown.</summary>
-        internal static void Answer(bool yes)
+        /// <summary>Hands the next modal box to the answer while it is shown.</summary>
+        static void OnNextBox(Action<Form> answer)
         {
             var t = new Timer { Interval = 50 };
             t.Tick += (s, e) =>
@@ -21,25 +21,22 @@ namespace PrinoRix.Tests
                 if (box == null) return;
                 t.Stop();
                 t.Dispose();
-                box.DialogResult = yes ? DialogResult.Yes : DialogResult.No;
+                answer(box);
             };
             t.Start();
         }
 
+        /// <summary>Answers the next confirmation box (DlgConfirm) with yes or no while it is shown.</summary>
+        internal static void Answer(bool yes) { OnNextBox(box => box.DialogResult = yes ? DialogResult.Yes : DialogResult.No); }
+
         /// <summary>Types the text into the next input box (DlgBox) and presses OK, or Cancel when the text is null.</summary>
         internal static void Type(string text)
         {
-            var t = new Timer { Interval = 50 };
-            t.Tick += (s, e) =>
+            OnNextBox(box =>
             {
-                var box = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.Modal && f.Visible);
-                if (box == null) return;
-                t.Stop();
-                t.Dispose();
                 if (text != null) box.Controls.OfType<TextBox>().First().Text = text;
                 box.DialogResult = text != null ? DialogResult.OK : DialogResult.Cancel;
-            };
-            t.Start();
+            });
         }
 
         /// <summary>Allocates an id through the form's input box.</summary>

@@ -301,13 +301,11 @@ namespace DshEngClass
         /// <summary>L,6 PRJOBID MF mtrl-list (L,3 PRRECIPEMETHOD RCPSPEC L,m params) PRPROCESSSTART L,p PRPAUSEEVENT.</summary>
         internal SecsItem job_item()
         {
-            IEnumerable<SecsItem> mtrl;
-            mtrl = carid_list.Take(carid_count).Select(c =>
-                {
-                    var m = car_class == null ? null : car_class.list.Take(car_class.count).FirstOrDefault(x => x.carid == c);
-                    return (m ?? new DshCarSlotMap { carid = c }).Item();
-                });
-            mtrl = mtrl.Concat(mid_list.Take(mid_count).Select(Store.A));
+            var mtrl = carid_list.Take(carid_count).Select(c =>
+            {
+                var m = car_class == null ? null : car_class.list.Take(car_class.count).FirstOrDefault(x => x.carid == c);
+                return (m ?? new DshCarSlotMap { carid = c }).Item();
+            }).Concat(mid_list.Take(mid_count).Select(Store.A));
             var eng = DshEngine.current;
             var ces = pause_ceid_list.Take(ceid_count).Select(c => eng == null ? SecsItem.Number(SecsItem.U4, c) : eng.id_item(DshEngine.FMT_INDEX.CEID, c));
             return SecsItem.List(Store.A(prjid), SecsItem.Number(SecsItem.U1, mf), SecsItem.List(mtrl),
