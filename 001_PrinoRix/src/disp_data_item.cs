@@ -59,7 +59,7 @@ namespace PrinoRix
                     Marshal.Copy(dptr, bdata, 0, size);
                     for (rc = 0; rc < num; rc++)
                     {
-                        temp += bdata[rc].ToString();
+                        temp += ((sbyte)bdata[rc]).ToString();
                         temp += " ";
                         if (((rc + 1) % 16) == 0) temp += "\r\n    ";
                     }
@@ -71,7 +71,7 @@ namespace PrinoRix
                     Marshal.Copy(dptr, i2data, 0, size);
                     for (rc = 0; rc < num; rc++)
                     {
-                        temp += i2data[rc].ToString();
+                        temp += ((UInt16)i2data[rc]).ToString();
                         temp += " ";
                         if (((rc + 1) % 16) == 0) temp += "\r\n    ";
                     }
@@ -88,12 +88,10 @@ namespace PrinoRix
                     break;
                 case 44:
                     fmrid = "U4";
-                    // U4 values go through the signed Int32 buffer, so values above Int32.MaxValue
-                    // print as negative.
                     Marshal.Copy(dptr, i4data, 0, size);
                     for (rc = 0; rc < num; rc++)
                     {
-                        temp += i4data[rc].ToString();
+                        temp += ((UInt32)i4data[rc]).ToString();
                         temp += " ";
                         if (((rc + 1) % 16) == 0) temp += "\r\n    ";
                     }
@@ -110,12 +108,10 @@ namespace PrinoRix
                     break;
                 case 40:
                     fmrid = "U8";
-                    // U8 values go through the signed Int64 buffer, so values above Int64.MaxValue
-                    // print as negative.
                     Marshal.Copy(dptr, i8data, 0, size);
                     for (rc = 0; rc < num; rc++)
                     {
-                        temp += i8data[rc].ToString();
+                        temp += ((UInt64)i8data[rc]).ToString();
                         temp += " ";
                         if (((rc + 1) % 16) == 0) temp += "\r\n    ";
                     }

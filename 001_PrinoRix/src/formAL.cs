@@ -161,6 +161,15 @@ namespace PrinoRix
             // Index 0 is "OFF(0)"; any other index means on.
             bool f = (cbOnOff.SelectedIndex == 0 ? false : true);
             obj_info.set_enabled(f);
+            // "全ALID" applies the setting to every ALID of the list.
+            if (cbTarget.SelectedIndex == 1)
+            {
+                for (int i = 0; i < id_count; i++)
+                {
+                    obj_info.set_alid(id_list[i]);
+                    obj_info.set_enabled(f);
+                }
+            }
 
             if (f == true)
             {
@@ -302,7 +311,6 @@ namespace PrinoRix
 
                 // The same completion steps as the non-blocking callback, so both modes drive the
                 // loop and the counter the same way.
-                s5f1_end_flag = 1;
                 s5f1_count++;
 
                 //表示
@@ -314,6 +322,7 @@ namespace PrinoRix
                     eng_lib.SendMessage(h_AL, (int)TH2.AL_NEXT_INDEX, 0, 0);
 
                 }
+                s5f1_end_flag = 1;
 
             }
 
@@ -335,7 +344,6 @@ namespace PrinoRix
             {
                 disp_send_result(alid);
 
-                s5f1_end_flag = 1;
                 s5f1_count++;
 
                 //表示
@@ -346,6 +354,7 @@ namespace PrinoRix
                     //alid + index
                     eng_lib.SendMessage(h_AL, (int)TH2.AL_NEXT_INDEX, 0, 0);
                 }
+                s5f1_end_flag = 1;
 
             }
             return 0;        

@@ -168,6 +168,15 @@ namespace PrinoRix
             // Index 0 is "OFF(0)". Any other index enables.
             bool ena = (cbOnOff.SelectedIndex == 0) ? false : true;
             obj_info.set_enabled(ena);
+            // "全部" applies the setting to every CEID of the list.
+            if (cbTarget.SelectedIndex == 1)
+            {
+                for (int i = 0; i < id_count; i++)
+                {
+                    obj_info.set_ceid(id_list[i]);
+                    obj_info.set_enabled(ena);
+                }
+            }
             if (ena == true)
             {
                 OutLog("    ON");
@@ -295,7 +304,6 @@ namespace PrinoRix
             if (rval == DshEngine.EC_OK)
             {
                 disp_send_result(ceid);
-                s6f11_end_flag = 1;
                 s6f11_count += 1;
                 // SendMessage from this worker thread blocks until the UI thread has handled
                 // WM_CE_END, so txtCount is updated on the UI thread. The count is raised first so
@@ -305,6 +313,7 @@ namespace PrinoRix
                 {
                     eng_lib.SendMessage(h_ce, DshConst.WM_CE_NEXT, 0, 0);
                 }
+                s6f11_end_flag = 1;
             }
             de.Dispose();
             s6f11.Dispose();
@@ -315,13 +324,13 @@ namespace PrinoRix
             OutLog("  ! S6F11 send Callback() end_status = " + end_status.ToString() + "\n");
             if (end_status == 0)
             {
-                s6f11_end_flag = 1;
                 s6f11_count += 1;
                 eng_lib.SendMessage(h_ce, DshConst.WM_CE_END, 0, 0);
                 if (s6f11_loop_flag == 1)
                 {
                     eng_lib.SendMessage(h_ce, DshConst.WM_CE_NEXT, 0, 0);
                 }
+                s6f11_end_flag = 1;
                 disp_send_result(ceid);
             }
             return (0);

@@ -359,7 +359,7 @@ namespace PrinoRix
                     // Hidden during the rebuild so the text box does not repaint after each of the
                     // roughly 2500 appends.
                     txtLog.Visible = false;
-                    for (int i = 0; i < (LogList.Items.Count - 1); i++)
+                    for (int i = 0; i < LogList.Items.Count; i++)
                     {
                         txtLog.AppendText(LogList.Items[i].ToString());
                     }
@@ -378,9 +378,8 @@ namespace PrinoRix
             Monitor.Enter(syncObject);
             try
             {
-                // Only the text box is cleared. LogList keeps its lines, so the next trim rebuild
-                // shows them again.
                 txtLog.Clear();
+                LogList.Items.Clear();
             }
             finally
             {

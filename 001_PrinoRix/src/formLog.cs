@@ -169,7 +169,7 @@ namespace PrinoRix
                     }
                     txtLog.Clear();
                     txtLog.Visible = false;
-                    for ( int i = 0 ; i < LogList.Items.Count - 1 ; ++i )
+                    for ( int i = 0 ; i < LogList.Items.Count ; ++i )
                     {
                         txtLog.AppendText( LogList.Items[i].ToString() );
                     }

@@ -1269,6 +1269,7 @@ namespace PrinoRix
 		{
 			// ﾚｼﾋﾟﾊﾟﾗﾒｰﾀの設定
 			rcp_class.rcpbody = txtRcpBody.Text;
+			rcp_class.clear();
 			// Each call passes one name/value pair from the screen. With the defaults, the pairs
 			// are rcppara1=54321 and rcppara2=12345.
 			rcp_class.add_attr(txtParaN1.Text, txtParaV1.Text);

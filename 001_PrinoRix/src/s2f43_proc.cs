@@ -47,15 +47,13 @@ namespace PrinoRix
         //SET ERR CLASS
         if (result != 0)
         {
-          DshEngClass.DshSpoolRspUnit unit = new DshEngClass.DshSpoolRspUnit();
-          // Every unit sent in an error reply carries 1 as its strack value.
-          unit.strack = 1;
           if (list_class.count > 0)
           {
             for (int i = 0; i < list_class.count; i++)
             {
-              // A single unit is reused, so after the loop it holds only the last stream, and only
-              // that one is added.
+              DshEngClass.DshSpoolRspUnit unit = new DshEngClass.DshSpoolRspUnit();
+              // Every unit sent in an error reply carries 1 as its strack value.
+              unit.strack = 1;
               unit.stream = list_class.list[i].stream;
               if (list_class.list[i].count > 0)
               {
@@ -65,8 +63,8 @@ namespace PrinoRix
               {
                 unit.func_list[j] = list_class.list[i].func_list[j];
               }
+              err_class.add(unit);
             }
-            err_class.add(unit);
           }
         }
       }

@@ -71,8 +71,7 @@ namespace PrinoRix
             break;
           default:
             OutLog("  ??? action 不明");
-            // This flag is lost because ack_info is replaced just below.
-            ack_info.caack = 1;
+            result = 1;
             break;
         }
         if (result != 0)

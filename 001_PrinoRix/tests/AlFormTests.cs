@@ -78,12 +78,10 @@ namespace PrinoRix.Tests
             using (var rig = new Rig())
             {
                 var f = Open<formAL>(rig, "btnAl");
+                PressWhen(f, "btnContS5F1", () => int.Parse(Ctl<TextBox>(f, "txtS5F1Count").Text) >= 5);       // stop after five replies
                 Press(f, "btnContS5F1");
-                rig.WaitUntil(() => int.Parse(Ctl<TextBox>(f, "txtS5F1Count").Text) >= 5, "five replies");
-                Press(f, "btnContS5F1");
-                rig.WaitUntil(() => HostCount(rig, "<- S5F1 ") == int.Parse(Ctl<TextBox>(f, "txtS5F1Count").Text)
+                rig.WaitUntil(() => Ctl<Button>(f, "btnContS5F1").Text == "連続送信開始" && HostCount(rig, "<- S5F1 ") == int.Parse(Ctl<TextBox>(f, "txtS5F1Count").Text)
                                     && HostCount(rig, "-> S5F2 ") == HostCount(rig, "<- S5F1 "), "count equal to the sends");
-                Assert.Equal("連続送信開始", Ctl<Button>(f, "btnContS5F1").Text);
                 var ids = System.Text.RegularExpressions.Regex.Matches(rig.HostLog.ToString(), @"<- S5F1 W <L <B 0x8\d> <U4 (\d+)>")
                                 .Cast<System.Text.RegularExpressions.Match>().Select(m => m.Groups[1].Value).Take(5);
                 Assert.Equal(new[] { "1", "101", "102", "103", "1" }, ids);
@@ -109,6 +107,22 @@ namespace PrinoRix.Tests
                 Assert.True(rows[3].Contains("AlarmPressure_3_Low|103|x|"), string.Join("\n", rows));
                 g.Close();
                 rig.WaitUntil(() => Ctl<Button>(f, "btnShowDgv").Enabled, "grid button again");
+            }
+        }
+
+        [Fact]
+        public void AllTargetSetsEveryAlarm()
+        {
+            using (var rig = new Rig())
+            {
+                var f = Open<formAL>(rig, "btnAl");
+                Choose(f, "cbId", "AlarmPressure_3_Low");
+                Choose(f, "cbTarget", "全ALID");
+                Ctl<ComboBox>(f, "cbOnOff").SelectedIndex = 0;
+                Press(f, "btnSetEnable");
+                Choose(f, "cbId", "AlarmTempOver");
+                Press(f, "btnGetEnabled");
+                rig.WaitLog("----- aled get (on/off) -----\n** alid = 1 AlarmTempOver\n    OFF");
             }
         }
 

@@ -40,6 +40,21 @@ namespace PrinoRix.Tests
                 .Select(r => string.Join("|", Enumerable.Range(0, dgv.ColumnCount).Select(c => (dgv[c, r].Value ?? "").ToString()))).ToList();
         }
 
+        /// <summary>Presses the button from a timer once the condition holds. A continuous send keeps the message
+        /// queue busy, so a wait that pumps the queue may not get back to check the condition until it stops.</summary>
+        internal static void PressWhen(Form f, string button, System.Func<bool> condition)
+        {
+            var t = new Timer { Interval = 20 };
+            t.Tick += (s, e) =>
+            {
+                if (!condition()) return;
+                t.Stop();
+                t.Dispose();
+                Press(f, button);
+            };
+            t.Start();
+        }
+
         internal static int HostCount(Rig rig, string pattern) { return Regex.Matches(rig.HostLog.ToString(), pattern).Count; }
 
         const string S6F11_CE2 = @"<- S6F11 W <L <U4 \d+> <U4 2> <L <L <U4 10> <L <U1 2>>>>>";
@@ -151,14 +166,13 @@ namespace PrinoRix.Tests
             {
                 var f = Open<formCE>(rig, "btnCE");
                 int before = HostCount(rig, "<- S6F11 ");
+                PressWhen(f, "btnContS6F11", () => int.Parse(Ctl<TextBox>(f, "txtCount").Text) >= 10);     // stop after ten replies
                 Press(f, "btnContS6F11");
-                rig.WaitUntil(() => int.Parse(Ctl<TextBox>(f, "txtCount").Text) >= 3, "three replies");
-                Press(f, "btnContS6F11");
-                rig.WaitUntil(() => HostCount(rig, "<- S6F11 ") - before == int.Parse(Ctl<TextBox>(f, "txtCount").Text)
+                rig.WaitUntil(() => Ctl<Button>(f, "btnContS6F11").Text == "連続送信開始" && HostCount(rig, "<- S6F11 ") - before == int.Parse(Ctl<TextBox>(f, "txtCount").Text)
                                     && HostCount(rig, "-> S6F12 ") == HostCount(rig, "<- S6F11 "), "count equal to the sends");
-                Assert.Equal("連続送信開始", Ctl<Button>(f, "btnContS6F11").Text);
-                // each send goes to the next event in the list
-                Assert.Matches(@"<U4 2> [^\n]*\n[^\n]*\n<- S6F11 W <L <U4 \d+> <U4 100> ", rig.HostLog.ToString().Replace("\r", ""));
+                // each send goes to the next event in the list, none twice
+                var sent = Regex.Matches(rig.HostLog.ToString(), @"<- S6F11 W <L <U4 \d+> <U4 (\d+)>").Cast<Match>().Skip(before).Take(10);
+                Assert.Equal(Ctl<uint[]>(f, "id_list").Take(10).Select(id => id.ToString()), sent.Select(m => m.Groups[1].Value));
             }
         }
 
@@ -203,6 +217,22 @@ namespace PrinoRix.Tests
                 Assert.False(Ctl<Button>(f, "btnShowDgv").Enabled);
                 g.Close();
                 rig.WaitUntil(() => Ctl<Button>(f, "btnShowDgv").Enabled, "grid button again");
+            }
+        }
+
+        [Fact]
+        public void AllTargetSetsEveryEvent()
+        {
+            using (var rig = new Rig())
+            {
+                var f = Open<formCE>(rig, "btnCE");
+                Choose(f, "cbId", "SlotMapVerifyOK");
+                Choose(f, "cbTarget", "全部");
+                Ctl<ComboBox>(f, "cbOnOff").SelectedIndex = 0;
+                Press(f, "btnSetEnable");
+                Choose(f, "cbId", "Communicating");
+                Press(f, "btnGetEnabled");
+                rig.WaitLog("----- ceed get (on/off) -----\n** ceid = 2 Communicating\n    OFF");
             }
         }
 

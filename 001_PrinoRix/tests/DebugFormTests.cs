@@ -184,6 +184,24 @@ namespace PrinoRix.Tests
         }
 
         [Fact]
+        public void EraseDropsTheKeptLinesAndATrimShowsTheNewest()
+        {
+            Options(0, false, false, false, false);
+            using (var rig = new Rig())
+            {
+                var f = OpenDebug(rig);
+                var log = typeof(formDebug).GetMethod("OutLog", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance);
+                for (int i = 1; i <= 600; i++) log.Invoke(f, new object[] { "old " + i });
+                Press(f, "btnErase");
+                for (int i = 1; i <= 2401; i++) log.Invoke(f, new object[] { "new " + i });
+                Assert.DoesNotContain("old ", Text(f));
+                for (int i = 2402; i <= 3001; i++) log.Invoke(f, new object[] { "new " + i });
+                Assert.StartsWith("new 501\n", Text(f));
+                Assert.EndsWith("\nnew 3001\n", Text(f));
+            }
+        }
+
+        [Fact]
         public void ResetOfDebugLogOnlyAfterYes()
         {
             Options(0, false, true, false, false);

@@ -184,17 +184,25 @@ namespace PrinoRix.Tests
             finally { File.Delete(TimerFile("dv")); }
         }
 
+        /// <summary>The id of the process that the file viewer runs in for the file, or 0.</summary>
+        internal static int ViewerOf(string file)
+        {
+            foreach (var d in Directory.GetDirectories("/proc"))
+            {
+                string cmd;
+                try { cmd = File.ReadAllText(Path.Combine(d, "cmdline")); }
+                catch (Exception e) when (e is IOException || e is UnauthorizedAccessException) { continue; }
+                if (cmd.Contains("fileview.exe") && cmd.Contains(file)) return int.Parse(Path.GetFileName(d));
+            }
+            return 0;
+        }
+
         [Fact]
-        public void HtmlExportWritesTheGridToTheChosenFileAndShowsItWithTheBrowserProgram()
+        public void HtmlExportWritesTheGridToTheChosenFileAndShowsItInTheViewer()
         {
             string dir = Path.Combine(Path.GetTempPath(), "prinorix-html-" + Guid.NewGuid().ToString("N"));
             Directory.CreateDirectory(dir);
             string html = Path.Combine(dir, "ec grid.html");
-            string browser = Path.Combine(dir, "browser.sh");
-            File.WriteAllText(browser, "#!/bin/sh\necho \"$1\" > \"" + Path.Combine(dir, "shown.txt") + "\"\n");
-            Process.Start("chmod", "+x \"" + browser + "\"").WaitForExit();
-            string old = ValreTec.PrilavelDgvHtml.ie_program;
-            ValreTec.PrilavelDgvHtml.SetIEProgram(browser);
             try
             {
                 using (var rig = NewRig())
@@ -214,16 +222,40 @@ namespace PrinoRix.Tests
                     Assert.Contains("EC - 情報一覧表", text);
                     Assert.Contains("Int4Test", text);
                     Assert.Contains("-321", text);
-                    rig.WaitUntil(() => File.Exists(Path.Combine(dir, "shown.txt")), "the browser program", 5000);
-                    rig.WaitUntil(() => File.ReadAllText(Path.Combine(dir, "shown.txt")).Trim() == html, "the file shown", 5000);
+                    int viewer = 0;
+                    rig.WaitUntil(() => (viewer = ViewerOf(html)) != 0, "the viewer showing the file", 10000);      // App.config's IEProgram
+                    Process.GetProcessById(viewer).Kill();
                     Menu(grid, "menuExit");
                 }
             }
-            finally
+            finally { Directory.Delete(dir, true); }
+        }
+
+        [Fact]
+        public void CsvExampleExportsTheGridInBothModesAndShowsEachFile()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "valretec-csv-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(dir);
+            try
             {
-                ValreTec.PrilavelDgvHtml.SetIEProgram(old);
-                Directory.Delete(dir, true);
+                var start = new ProcessStartInfo("mono", "\"" + Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ValreTecCsvExample.exe") + "\"")
+                    { WorkingDirectory = dir, UseShellExecute = false };
+                using (var p = Process.Start(start)) Assert.True(p.WaitForExit(30000));
+                var sjis = System.Text.Encoding.GetEncoding("Shift_JIS");
+                string plain = File.ReadAllText(Path.Combine(dir, "example_0.csv"), sjis), marked = File.ReadAllText(Path.Combine(dir, "example_1.csv"), sjis);
+                Assert.StartsWith("\"ID\",\"Name\",\"Value\"\n", plain);
+                Assert.Contains(",\"Mdln\",", plain);
+                Assert.Contains(",\"<Mdln>\",", marked);
+                foreach (var file in new[] { "example_0.csv", "example_1.csv" })
+                {
+                    int viewer = 0;
+                    var deadline = DateTime.Now.AddSeconds(10);
+                    while ((viewer = ViewerOf(Path.Combine(dir, file))) == 0 && DateTime.Now < deadline) System.Threading.Thread.Sleep(100);
+                    Assert.True(viewer != 0, "the viewer showing " + file);
+                    Process.GetProcessById(viewer).Kill();
+                }
             }
+            finally { Directory.Delete(dir, true); }
         }
 
         [Fact]

@@ -240,7 +240,7 @@ namespace PrinoRix.Tests
         [Fact]
         public void S15F17_ShowsTheRetrieve()
         {
-            Assert.Equal("S15F18 <L <L> <A \"\"> <L> <L <U1 0> <L>>>", Send("S15F17 W <L <A \"RCP1\"> <U1 3>>"));
+            Assert.Equal("S15F18 <L <L> <A \"STEP1 STEP2\"> <L> <L <U1 0> <L>>>", Send("S15F17 W <L <A \"RCP1\"> <U1 3>>"));      // the body of rcp_body
             Shows("id      = RCP1", "seccode = 3");
         }
 
@@ -308,7 +308,7 @@ namespace PrinoRix.Tests
                 new { row = 1, code = 2, msg = "S1F17 W", reply = "S1F18 <B 0x02>" },
                 new { row = 2, code = 2, msg = "S2F23 W <L <A \"TR1\"> <A \"000001\"> <U4 0> <U4 1> <L <U4 8192>>>", reply = "S2F24 <B 0x02>" },
                 new { row = 3, code = 2, msg = "S2F41 W <L <A \"START\"> <L <L <A \"PORT\"> <U1 1>>>>", reply = "S2F42 <L <B 0x02> <L <L <A \"PORT\"> <B 0x01>> <L <A \"?????\"> <B 0x02>> <L <A \"?????\"> <B 0x03>>>>" },
-                new { row = 4, code = 2, msg = "S2F43 W <L <L <U1 6> <L <U1 11> <U1 1>>>>", reply = "S2F44 <L <B 0x02> <L <L <U1 6> <B 0x01> <L <U1 11> <U1 1>>>>>" },
+                new { row = 4, code = 2, msg = "S2F43 W <L <L <U1 5> <L <U1 1> <U1 3>>> <L <U1 6> <L>>>", reply = "S2F44 <L <B 0x02> <L <L <U1 5> <B 0x01> <L <U1 1> <U1 3>>> <L <U1 6> <B 0x01> <L>>>>" },
                 new { row = 5, code = 2, msg = "S2F45 W <L <U4 1> <L <L <U4 1027> <L <L <U1 1> <I4 100> <I4 50>>>>>>", reply = "S2F46 <L <B 0x02> <L>>" },
                 new { row = 6, code = 2, msg = "S2F49 W <L <U4 1> <A \"OBJ\"> <A \"GO\"> <L <L <A \"A\"> <U1 1>> <L <A \"B\"> <U1 2>>>>", reply = "S2F50 <L <B 0x02> <L <L <A \"A\"> <B 0x02>> <L <A \"B\"> <B 0x03>>>>" },
                 new { row = 7, code = 2, msg = "S3F17 W <L <U4 1> <A \"CarrierIn\"> <A \"CAR02\"> <U1 1> <L>>", reply = "S3F18 <L <U1 2> <L <L <U4 1> <A \"err_text0\">> <L <U4 3> <A \"err_text1\">> <L <U4 5> <A \"err_text2\">>>>" },
@@ -338,6 +338,14 @@ namespace PrinoRix.Tests
             Assert.True(wrong.Count == 0, string.Join("\n", wrong));
         }
 
+        [Fact]
+        public void S3F17_UnknownCarrierActionIsRefused()
+        {
+            Assert.Equal("S3F18 <L <U1 1> <L <L <U4 1> <A \"err_text0\">> <L <U4 3> <A \"err_text1\">> <L <U4 5> <A \"err_text2\">>>>",
+                Send("S3F17 W <L <U4 1> <A \"Teleport\"> <A \"CAR01\"> <U1 1> <L>>"));
+            Shows("  ??? action 不明");
+        }
+
         /// <summary>A body not of the message's layout takes each handler's decode-error path.</summary>
         [Fact]
         public void MalformedBody_IsAnsweredByTheDecodeErrorPath()
@@ -365,7 +373,7 @@ namespace PrinoRix.Tests
                 new { msg = "S15F3 W <L>", reply = "S15F4 <L <U1 5> <L <L <U4 5> <A \"errtext-0\">>>>", log = "" },
                 new { msg = "S15F5 W <L>", reply = "S15F6 <L <U1 5> <L <L <U4 2> <A \"err_text-0\">>>>", log = "!! S15F5 decode error" },
                 new { msg = "S15F13 W <L>", reply = "S15F14 <L <A \"\"> <L> <L <U1 5> <L <L <U4 2> <A \"err_text-0\">>>>>", log = "" },
-                new { msg = "S15F17 W <L>", reply = "S15F18 <L <L> <A \"\"> <L> <L <U1 5> <L <L <U4 2> <A \"err_text-0\">>>>>", log = "" },
+                new { msg = "S15F17 W <L>", reply = "S15F18 <L <L> <A \"STEP1 STEP2\"> <L> <L <U1 5> <L <L <U4 2> <A \"err_text-0\">>>>>", log = "" },
                 new { msg = "S16F5 W <L>", reply = "S16F6 <L <A \"\"> <L <BOOLEAN FALSE> <L <L <U4 5> <A \"decode error\">>>>>", log = "" },
                 new { msg = "S16F11 W <L>", reply = "S16F12 <L <A \"    \"> <L <BOOLEAN FALSE> <L <L <U4 5> <A \"S16F11 decode error\">>>>>", log = "" },
                 new { msg = "S16F15 W <L>", reply = "S16F16 <L <L <A \"    \">> <L <BOOLEAN FALSE> <L <L <U4 5> <A \"Decode Error\">>>>>", log = "!! S16F15 decode error" },

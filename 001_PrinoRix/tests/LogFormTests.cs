@@ -35,6 +35,20 @@ namespace PrinoRix.Tests
         }
 
         [Fact]
+        public void TrimShowsTheNewestLines()
+        {
+            using (var rig = new Rig(startEngine: false))
+            {
+                var f = Application.OpenForms.OfType<formLog>().Single();
+                Press(f, "btnErase");
+                for (int i = 1; i <= 3001; i++) rig.Form.OutLog("line " + i);
+                string text = Ctl<TextBox>(f, "txtLog").Text;
+                Assert.StartsWith("line 501\r\n", text);
+                Assert.EndsWith("\r\nline 3001\r\n", text);
+            }
+        }
+
+        [Fact]
         public void ResetOfTheLogFileOnlyAfterYes()
         {
             using (var rig = new Rig(startEngine: false))

@@ -84,6 +84,7 @@ namespace PrinoRix.Tests
             {
                 var f = OpenWith(rig, "RCP-A", "RCP-B");
                 SetInfo(f, "RCP-A", "body-A", "11");
+                Ctl<TextBox>(f, "txtParaN1").Text = "press";        // the second recipe has only its own parameters
                 SetInfo(f, "RCP-B", "body-B", "22");
                 Assert.Equal(2, Count(rig, "  rcp_class.set()  ei=0"));
                 Choose(f, "cbId", "RCP-A");
@@ -91,10 +92,10 @@ namespace PrinoRix.Tests
                 Choose(f, "cbId", "RCP-B");
                 Press(f, "btnGetInfo");
                 string dump = "  rcp_class.get() ei=0\n----- Class DshRecipe - recipe_info() -----\n    id        = RCP-{0}\n    name      = RCP-{0}\n"
-                    + "    rcpbody   = body-{0}\n    state     = 0\n    attr_count= 2\n     0. attr name  = rcppara1\n        attr value = 54321\n"
+                    + "    rcpbody   = body-{0}\n    state     = 0\n    attr_count= 2\n     0. attr name  = {2}\n        attr value = 54321\n"
                     + "     1. attr name  = rcppara2\n        attr value = {1}\n";
-                rig.WaitLog(string.Format(dump, "A", "11"));
-                rig.WaitLog(string.Format(dump, "B", "22"));
+                rig.WaitLog(string.Format(dump, "A", "11", "rcppara1"));
+                rig.WaitLog(string.Format(dump, "B", "22", "press"));
             }
         }
 

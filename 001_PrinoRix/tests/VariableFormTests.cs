@@ -206,6 +206,20 @@ namespace PrinoRix.Tests
         }
 
         [Fact]
+        public void BinaryAndBooleanValuesAreSetAndCheckedAsTheirByteValues()
+        {
+            using (var rig = new Rig())
+            {
+                var ec = new VarForm(rig, "btnEc", "formEC");
+                ec.Select("SpoolEnable");
+                Assert.Contains("set OK", ec.Set("TRUE"));
+                ec.Select("BinTest");
+                Assert.Contains("set OK", ec.Set("0x20"));
+                Assert.Contains("val > max", ec.Check("0x80"));
+            }
+        }
+
+        [Fact]
         public void GetValueListsTheMembersOfAListVariable()
         {
             using (var rig = new Rig())
@@ -291,6 +305,22 @@ namespace PrinoRix.Tests
                 Assert.Contains(" 104 ", v.Press("btnGetArrayVal"));
                 v.Press("btnChangeSizeZero");
                 Assert.Contains("size    = 0", v.Press("btnGetArraySize"));
+                Assert.Contains("value   = 0\n", v.Press("btnGetVal"));
+            }
+        }
+
+        [Fact]
+        public void ArrayValueShowsEachFormatAsItsOwnType()
+        {
+            using (var rig = new Rig())
+            {
+                var v = new VarForm(rig, "btnV", "formV");
+                foreach (var c in new[] { new[] { "V_I1Test", "-1" }, new[] { "V_U2Test", "65535" }, new[] { "ListVid_1", "3000000000" }, new[] { "V_U8Test", "18446744073709551615" } })
+                {
+                    v.Select(c[0]);
+                    Assert.Contains("set OK", v.Set(c[1]));
+                    Assert.Contains("    " + c[1] + " ", v.Press("btnGetArrayVal"));
+                }
             }
         }
 

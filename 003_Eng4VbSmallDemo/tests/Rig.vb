@@ -70,16 +70,10 @@ Friend Class Rig
         WaitUntil(Function() Log.Contains(text), "log line '" + text + "'", ms)
     End Sub
 
-    ''' <summary>Runs a handler of the window the way its event would (the selection combos raise Click).</summary>
-    Public Sub Raise(ByVal handler As String)
-        GetType(formMain).GetMethod(handler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Form, New Object() {Form, EventArgs.Empty})
-    End Sub
-
     ''' <summary>Chooses a variable kind (EC, SV, DVVAL, V) and the index of an ID in it.</summary>
     Public Sub Choose(ByVal kind As Integer, ByVal index As Integer)
         Combo("cbVSel").SelectedIndex = kind
         Combo("cbV").SelectedIndex = index
-        Raise("cbV_SelectedIndexChanged")
     End Sub
 
     Public Sub ChooseId(ByVal kind As Integer, ByVal name As String)

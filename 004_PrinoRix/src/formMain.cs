@@ -185,6 +185,10 @@ namespace PrinoRix
 
             InitLog();      // Initialize log.
 
+            // The HTML export's viewer, when App.config names one.
+            string viewer = System.Configuration.ConfigurationManager.AppSettings["IEProgram"];
+            if (viewer != null) ValreTec.PrilavelDgvHtml.SetIEProgram(viewer);
+
             // formLog shows and saves every line put_txtLog writes.
             f_log = new formLog();
             f_log.fm = this;

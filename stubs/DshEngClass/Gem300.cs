@@ -591,6 +591,9 @@ namespace DshEngClass
 
         public string id { get { return rcpid; } set { string v = Store.Trim(value); if (name == "" || name == rcpid) name = v; rcpid = v; } }
 
+        /// <summary>Removes every attribute.</summary>
+        public void clear() { attr_list = new DshObjPara[0]; attr_count = 0; }
+
         /// <summary>Adds (or replaces) an attribute with a text value.</summary>
         public void add_attr(string name, string value)
         {

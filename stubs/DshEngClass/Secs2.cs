@@ -171,6 +171,7 @@ namespace DshEngClass
                 case F4: return BitConverter.ToSingle(d, off);
                 case F8: return BitConverter.ToDouble(d, off);
                 case U8: return BitConverter.ToUInt64(d, off);
+                case B: case BOOLEAN: return d[off];
                 default: return double.Parse(ElementText(format, d, off).Replace("0x", "") , CultureInfo.InvariantCulture);
             }
         }

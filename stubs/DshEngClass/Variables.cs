@@ -43,20 +43,19 @@ namespace DshEngClass
             var v = eng.get_var(def.Id);
             lock (eng.sync)
             {
-                value = copy_out(v.Format == SecsItem.L ? BitConverter.GetBytes(v.Members.Length) : v.Data, v.Format);
-                p_nominal = copy_out(v.Nominal, v.Format);
-                p_min = copy_out(v.Min, v.Format);
-                p_max = copy_out(v.Max, v.Format);
+                value = copy_out(v.Format == SecsItem.L ? BitConverter.GetBytes(v.Members.Length) : v.Data);
+                p_nominal = copy_out(v.Nominal);
+                p_min = copy_out(v.Min);
+                p_max = copy_out(v.Max);
             }
         }
 
-        static IntPtr copy_out(byte[] data, int format)
+        static IntPtr copy_out(byte[] data)
         {
             if (data == null) return IntPtr.Zero;
-            var p = Marshal.AllocHGlobal(data.Length + (format == SecsItem.A ? 1 : 0) + 1);
-            Marshal.Copy(data, 0, p, data.Length);
-            Marshal.WriteByte(p, data.Length, 0);
-            if (format == SecsItem.A) Marshal.WriteByte(p, data.Length + 1, 0);
+            // Zeros after the data end an A value and make a size-0 value read as zero.
+            var p = Marshal.AllocHGlobal(data.Length + 8);
+            Marshal.Copy(data.Concat(new byte[8]).ToArray(), 0, p, data.Length + 8);
             return p;
         }
 

@@ -507,8 +507,8 @@ Public Class formMain
     '----------------------------------------------------------------------------------------------------
     '   cbV_SelectedIndexChanged() - when V selection changed, V-value get
     '----------------------------------------------------------------------------------------------------
-    Private Sub cbV_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbV.Click
-        ' Handles cbV.Click despite its name. It does nothing until the engine is active.
+    Private Sub cbV_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbV.SelectedIndexChanged
+        ' It does nothing until the engine is active.
         If eng_active = False Then Return
 
         Dim str As String = get_v_value(cbVSel.SelectedIndex, 0, 1)
