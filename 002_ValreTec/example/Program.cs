@@ -21,10 +21,9 @@ namespace ValreTecCsvExample
             dgv.Columns.Add("id", "ID");
             dgv.Columns.Add("name", "Name");
             dgv.Columns.Add("value", "Value");
-            dgv.Columns[2].ValueType = typeof(string);
             dgv.Rows.Add(1, "Mdln", "DEMO01");
-            dgv.Rows.Add(2, "SoftRev", "1.0");
-            dgv.Rows.Add(3, "Clock", "20261215120000");
+            dgv.Rows.Add(2, "SoftRev", "V01.00");
+            dgv.Rows.Add(5, "InitControlState", "2");
 
             for (int flag = 0; flag <= 1; flag++)
             {

@@ -18,7 +18,9 @@ namespace fileview
             try { text = File.ReadAllText(path, Encoding.GetEncoding("Shift_JIS")); }
             catch (Exception e) { text = e.Message; }
             var form = new Form { Text = "fileview: " + path, Width = 800, Height = 500 };
-            form.Controls.Add(new TextBox { Text = text.Replace("\r\n", "\n").Replace("\n", "\r\n"), Multiline = true, ReadOnly = true, ScrollBars = ScrollBars.Both, WordWrap = false, Dock = DockStyle.Fill });
+            var box = new TextBox { Text = text.Replace("\r\n", "\n").Replace("\n", "\r\n"), Multiline = true, ReadOnly = true, ScrollBars = ScrollBars.Both, WordWrap = false, Dock = DockStyle.Fill };
+            form.Controls.Add(box);
+            form.Shown += (s, e) => box.Select(0, 0);
             Application.Run(form);
         }
     }
