@@ -160,7 +160,6 @@ namespace PrinoRix
 
             // Index 0 is "OFF(0)"; any other index means on.
             bool f = (cbOnOff.SelectedIndex == 0 ? false : true);
-            obj_info.set_enabled(f);
             // "全ALID" applies the setting to every ALID of the list.
             if (cbTarget.SelectedIndex == 1)
             {
@@ -170,6 +169,7 @@ namespace PrinoRix
                     obj_info.set_enabled(f);
                 }
             }
+            else obj_info.set_enabled(f);
 
             if (f == true)
             {

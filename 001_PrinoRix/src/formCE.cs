@@ -167,7 +167,6 @@ namespace PrinoRix
             get_id();
             // Index 0 is "OFF(0)". Any other index enables.
             bool ena = (cbOnOff.SelectedIndex == 0) ? false : true;
-            obj_info.set_enabled(ena);
             // "全部" applies the setting to every CEID of the list.
             if (cbTarget.SelectedIndex == 1)
             {
@@ -177,6 +176,7 @@ namespace PrinoRix
                     obj_info.set_enabled(ena);
                 }
             }
+            else obj_info.set_enabled(ena);
             if (ena == true)
             {
                 OutLog("    ON");

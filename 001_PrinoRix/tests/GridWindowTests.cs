@@ -184,17 +184,20 @@ namespace PrinoRix.Tests
             finally { File.Delete(TimerFile("dv")); }
         }
 
-        /// <summary>The id of the process that the file viewer runs in for the file, or 0.</summary>
-        internal static int ViewerOf(string file)
+        /// <summary>Waits up to ten seconds for the file viewer started with the file, then ends it.</summary>
+        static void CloseViewerOf(string file)
         {
-            foreach (var d in Directory.GetDirectories("/proc"))
-            {
-                string cmd;
-                try { cmd = File.ReadAllText(Path.Combine(d, "cmdline")); }
-                catch (Exception e) when (e is IOException || e is UnauthorizedAccessException) { continue; }
-                if (cmd.Contains("fileview.exe") && cmd.Contains(file)) return int.Parse(Path.GetFileName(d));
-            }
-            return 0;
+            for (var deadline = DateTime.Now.AddSeconds(10); DateTime.Now < deadline; System.Threading.Thread.Sleep(100))
+                foreach (var d in Directory.GetDirectories("/proc"))
+                {
+                    string cmd;
+                    try { cmd = File.ReadAllText(Path.Combine(d, "cmdline")); }
+                    catch (Exception e) when (e is IOException || e is UnauthorizedAccessException) { continue; }
+                    if (!cmd.Contains("fileview.exe") || !cmd.Contains(file)) continue;
+                    Process.GetProcessById(int.Parse(Path.GetFileName(d))).Kill();
+                    return;
+                }
+            Assert.Fail("no file viewer showing " + file);
         }
 
         [Fact]
@@ -222,9 +225,7 @@ namespace PrinoRix.Tests
                     Assert.Contains("EC - 情報一覧表", text);
                     Assert.Contains("Int4Test", text);
                     Assert.Contains("-321", text);
-                    int viewer = 0;
-                    rig.WaitUntil(() => (viewer = ViewerOf(html)) != 0, "the viewer showing the file", 10000);      // App.config's IEProgram
-                    Process.GetProcessById(viewer).Kill();
+                    CloseViewerOf(html);        // App.config's IEProgram
                     Menu(grid, "menuExit");
                 }
             }
@@ -246,14 +247,8 @@ namespace PrinoRix.Tests
                 Assert.StartsWith("\"ID\",\"Name\",\"Value\"\n", plain);
                 Assert.Contains(",\"Mdln\",", plain);
                 Assert.Contains(",\"<Mdln>\",", marked);
-                foreach (var file in new[] { "example_0.csv", "example_1.csv" })
-                {
-                    int viewer = 0;
-                    var deadline = DateTime.Now.AddSeconds(10);
-                    while ((viewer = ViewerOf(Path.Combine(dir, file))) == 0 && DateTime.Now < deadline) System.Threading.Thread.Sleep(100);
-                    Assert.True(viewer != 0, "the viewer showing " + file);
-                    Process.GetProcessById(viewer).Kill();
-                }
+                CloseViewerOf(Path.Combine(dir, "example_0.csv"));
+                CloseViewerOf(Path.Combine(dir, "example_1.csv"));
             }
             finally { Directory.Delete(dir, true); }
         }
