@@ -50,6 +50,14 @@ namespace PrinoRix
 			return r;
 		}
 
+		// 登録済のデータ数
+		public int get_count()
+		{
+			lock (syncObject) {
+				return count;
+			}
+		}
+
 		// メッセージ取得
 		public IntPtr get()
 		{

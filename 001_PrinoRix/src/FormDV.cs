@@ -1039,6 +1039,7 @@ namespace PrinoRix
 			dvc.set_value((UInt32)15826);
 			dvc.set_id(8608);
 			dvc.set_value((UInt32)15808);
+			dvc.Dispose();
 		}
 
 		private void btnVidListSize_Click(object sender, System.EventArgs e)
@@ -1086,13 +1087,13 @@ namespace PrinoRix
 			setup_vid_list();
 			get_id();
 
-			// list_vid has 8 entries, so the count must be between 0 and 8. int.Parse throws on
-			// text that is not a number.
+			// list_vid has 8 entries, so a larger count stops with an error at i=8. int.Parse
+			// throws on text that is not a number.
 			int list_count = int.Parse(txtVidCount.Text.Trim());
 
 			for(i = 0; i < list_count; i++)
 			{
-				sts = dv_class.set_L_VidList(list_vid[i], i);
+				sts = (i < list_vid.Length) ? dv_class.set_L_VidList(list_vid[i], i) : -1;
 
 				if(sts < 0)
 				{

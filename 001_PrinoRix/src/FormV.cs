@@ -165,8 +165,8 @@ namespace PrinoRix
 			uint id;
 
 			// Combo items were added in id_list order, so the selected index maps directly to an
-			// id.
-			id = id_list[ cbId.SelectedIndex ];
+			// id. With nothing selected no variable has the id, so v_class is invalid.
+			id = ( cbId.SelectedIndex < 0 ) ? UInt32.MaxValue : id_list[ cbId.SelectedIndex ];
 
 			v_class.set_id( id );
 
@@ -675,14 +675,15 @@ namespace PrinoRix
 			int  ires = 0;
 			data_size = v_class.size;
 //---------------------------------------
-			if( (v_class.format == DshLib.DSJD_BYTE) ||
+			if( (v_class.format == DshLib.DSJD_LONG) ||
 				(v_class.format == DshLib.DSJD_STRING) ) {
 
 				OutLog( "!! this variable : L or A , no operation" );
 				return;
 			}
 //---------------------------------------
-			IntPtr byte_ptr = Marshal.AllocCoTaskMem( 32768 );
+			// At least 32768 bytes, and room for every element of the largest (8-byte) formats.
+			IntPtr byte_ptr = Marshal.AllocCoTaskMem( (int)Math.Max( 32768, data_size * 8 ) );
 
 			ires = v_class.get_value( byte_ptr );
 			if( ires < 0 ) {
@@ -763,6 +764,7 @@ namespace PrinoRix
 
 			v_t.set_id( 20007 );
 			v_t.set_value( (uint)15808 );
+			v_t.Dispose();
 		}
 
 		// -----------
@@ -822,13 +824,13 @@ namespace PrinoRix
 
 			get_id();		//  一度ＩＤ読込みして for Batch-mode API			
 
-			// Int32.Parse throws on non-numeric text. The count must be 0..8 because list_vid
-			// holds 8 entries.
+			// Int32.Parse throws on non-numeric text. list_vid holds 8 entries, so a larger count
+			// stops with an error at i=8.
 			int vcount = Int32.Parse( txtVidCount.Text.Trim() );
 
 			for( int i=0; i<vcount; i++ ) {
 				// This overload places one vid at index i rather than passing the whole array.
-				rc = v_class.set_L_VidList( list_vid[i],i );	
+				rc = ( i < list_vid.Length ) ? v_class.set_L_VidList( list_vid[i],i ) : -1;	
 				if( rc < 0 ) {
 					OutLog( "set_L_VidList() error " +
 								" i=" + i.ToString() );

@@ -53,12 +53,11 @@ namespace PrinoRix
         }
 
         /// <summary>
-        /// Bounds are checked against the numeric id count for every array, including the string id
-        /// and name arrays.
+        /// Bounds are checked against the count of the array that is read or written.
         /// </summary>
-        bool ck_i(int i)
+        bool ck_i(int i, int count)
         {
-            if(i < 0 || i >= id_count)
+            if(i < 0 || i >= count)
             {
                 return false;
             }
@@ -66,34 +65,34 @@ namespace PrinoRix
         }
         public void set_id(int i, UInt32 id)
         {
-            if (!ck_i(i)) return;
+            if (!ck_i(i, id_count)) return;
             id_list[i] = id;
         }
         public void set_id(int i, string id)
         {
-            if (!ck_i(i)) return;
+            if (!ck_i(i, str_id_count)) return;
             str_id_list[i] = id;
         }
         public UInt32 get_id(int i)
         {
             // Out of range gives UInt32.MaxValue, which cannot be told apart from a stored id of
             // that value.
-            if (!ck_i(i)) return UInt32.MaxValue ;
+            if (!ck_i(i, id_count)) return UInt32.MaxValue ;
             return id_list[i];
         }
         public string get_str_id(int i)
         {
-            if (!ck_i(i)) return "";
+            if (!ck_i(i, str_id_count)) return "";
             return str_id_list[i];
         }
         public void set_name(int i, string id)
         {
-            if (!ck_i(i)) return;
+            if (!ck_i(i, name_count)) return;
             name_list[i] = id;
         }
         public string get_name(int i)
         {
-            if (!ck_i(i)) return "";
+            if (!ck_i(i, name_count)) return "";
             return name_list[i];
         }
 
@@ -129,16 +128,16 @@ namespace PrinoRix
         public UInt32 get_id_by_name(string name)
         {
             int b = search_name(name);
-            if (b != -1) return id_list[b];
-            // -1 cast to UInt32 gives UInt32.MaxValue, the same not-found value get_id uses.
-            return (UInt32)b;
+            if (ck_i(b, id_count)) return id_list[b];
+            // UInt32.MaxValue is the same not-found value get_id uses.
+            return UInt32.MaxValue;
         }
         public string get_name_by_id(UInt32 id)
         {
             int b = search_id(id);
             // The id's index is reused in name_list, so both arrays must be filled in the same
             // order.
-            if (b != -1) return name_list[b];
+            if (ck_i(b, name_count)) return name_list[b];
             return "";
         }
 

@@ -331,8 +331,7 @@ namespace PrinoRix
             {
                 case DshWpInfo.ATTR_LOAD:
                     DshWpInfo.wp_load.msg_queue.put(strP);
-                    // trigEvent is null after stop_load, so in that case the message is queued
-                    // without waking the thread.
+                    // After stop_load the thread has ended, so the message only stays queued.
                     if (DshWpInfo.wp_load.trigEvent != null)
                     {
                         DshWpInfo.wp_load.trigEvent.Set();
@@ -501,8 +500,6 @@ namespace PrinoRix
             if (trigEvent != null)
             {
                 trigEvent.Set();
-                trigEvent.Close();
-                trigEvent = null;
             }
 
         }
@@ -538,8 +535,9 @@ namespace PrinoRix
                 {
                     // The event only signals that a message may exist. wait_msg then polls the
                     // queue every 10 ms until it gets one or abort_flag is set. stop_load and
-                    // error_abort set the event so that this wait returns.
-                    trigEvent.WaitOne();
+                    // error_abort set the event so that this wait returns. Messages queued while
+                    // the thread was busy leave one signal, so it waits only on an empty queue.
+                    if (msg_queue.get_count() == 0) trigEvent.WaitOne();
                     if (abort_flag != 0) break;
                     ei = wp_func.wait_msg(ref abort_flag, ref msg_queue, ref qmsg);
 

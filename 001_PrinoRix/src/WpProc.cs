@@ -113,8 +113,6 @@ namespace PrinoRix
             if (trigEvent != null)
             {
                 trigEvent.Set();
-                trigEvent.Close();
-                trigEvent = null;
             }
         }
         public void
@@ -163,7 +161,7 @@ namespace PrinoRix
                 // qmsg.code.
                 if (wait_flag == 0)
                 {
-                    trigEvent.WaitOne();
+                    if (msg_queue.get_count() == 0) trigEvent.WaitOne();
                     if (abort_flag != 0)
                         break;
                     // wait_msg can raise abort_flag through the ref, hence the second check.
@@ -356,6 +354,7 @@ namespace PrinoRix
                         cj_class2.id = cjid;
                         cj_class2.state = cj_state;
                         cj_class2.set();
+                        cj_class2.Dispose();
                         Thread.Sleep(10);
                         ei = send_s6f11_wait(15826u);
                         if (ei != 0)
@@ -372,6 +371,7 @@ namespace PrinoRix
                         {
                             cj_class2 = new DshCj();
                             cj_class2.delete(cjid);
+                            cj_class2.Dispose();
                             // After deletion, the control job variable reads queued again for the
                             // next carrier.
                             cj_state = (int)DshWpInfo.DSH_CJOB_STATE.CJOB_QUEUED;

@@ -108,8 +108,6 @@ namespace PrinoRix
             if (trigEvent != null)
             {
                 trigEvent.Set();
-                trigEvent.Close();
-                trigEvent = null;
             }
         }
         void
@@ -137,7 +135,7 @@ namespace PrinoRix
             {
                 if (wait_flag == 0)
                 {
-                    trigEvent.WaitOne();
+                    if (msg_queue.get_count() == 0) trigEvent.WaitOne();
                     if (abort_flag != 0)
                         break;
                     ei = wp_func.wait_msg(ref abort_flag, ref msg_queue, ref qmsg);

@@ -15,11 +15,11 @@ namespace PrinoRix
 		    string bkup_file_dir;
 		    string fail_path = " ";
 
-		    // The backup folder is the base path with "bin" replaced by "backup"; the "bin64"
-		    // replacement runs only when "bin" does not occur.
-		    bkup_file_dir = fm.BASE_DIR.Replace("bin", "backup");
+		    // The backup folder is the base path with "bin64" replaced by "backup"; the "bin"
+		    // replacement runs only when "bin64" does not occur.
+		    bkup_file_dir = fm.BASE_DIR.Replace("bin64", "backup");
 		    if (bkup_file_dir == fm.BASE_DIR) {
-				bkup_file_dir = fm.BASE_DIR.Replace("bin64", "backup");
+				bkup_file_dir = fm.BASE_DIR.Replace("bin", "backup");
 		    }
 
 		    // Pads fail_path to 128 characters so check_backup_all has room to write the path back

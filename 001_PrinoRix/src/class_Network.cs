@@ -19,15 +19,14 @@ namespace PrinoRix
 			System.Net.IPHostEntry host_entry = System.Net.Dns.GetHostEntry(host_name);
 			System.Net.IPAddress[] host_address = System.Net.Dns.GetHostAddresses(host_name);
 
-			// The count comes from GetHostEntry while the loop reads both arrays; the code assumes
-			// both lists have the same length and order.
+			// The count and the addresses both come from GetHostEntry.
 			nux = host_entry.AddressList.Length;
 
 			if (nux > 0) {
 				ip_list = new string[nux];
 
 				for (int i = 0; i < nux; i++) {
-					if (host_address[i].AddressFamily == System.Net.Sockets.AddressFamily.InterNetwork) {
+					if (host_entry.AddressList[i].AddressFamily == System.Net.Sockets.AddressFamily.InterNetwork) {
 						// Only IPv4 addresses are kept, so ip_count can be smaller than
 						// ip_list.Length and entries past it stay null.
 						ip_list[ip_count++] = host_entry.AddressList[i].ToString();

@@ -199,10 +199,8 @@ namespace PrinoRix
 		//----- refresh DGV
 		public void refresh_dgv()
 		{
-			// The row count stays as reckoned at show_data, so adding reports afterwards can need
-			// more rows than the grid holds.
-			class_dgv.ClearAllData();
-			disp_data();
+			// show_data again, so the rows follow the reports linked since the grid was shown.
+			show_data();
 		}
 	}
 }

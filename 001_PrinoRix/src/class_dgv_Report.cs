@@ -198,10 +198,9 @@ namespace PrinoRix
 		//----- refresh DGV
 		public void refresh_dgv()
 		{
-			// Refresh keeps the grid's row count, so it shows values again but does not follow a
-			// change in the number of links.
-			class_dgv.ClearAllData();
-			disp_data();
+			// show_data again, so the rows follow the reports and links defined since the grid
+			// was shown.
+			show_data();
 		}
 	}
 }

@@ -174,6 +174,7 @@ namespace PrinoRix
 						name_list = new string[v_count];
 						ec_class.get_id_list(id_list, name_list, v_count);
 					}
+					ec_class.Dispose();
 					break;
 
 				//----- SV 変数
@@ -185,6 +186,7 @@ namespace PrinoRix
 						name_list = new string[v_count];
 						sv_class.get_id_list(id_list, name_list, v_count);
 					}
+					sv_class.Dispose();
 					break;
 
 				//----- DV 変数
@@ -196,6 +198,7 @@ namespace PrinoRix
 						name_list = new string[v_count];
 						dv_class.get_id_list(id_list, name_list, v_count);
 					}
+					dv_class.Dispose();
 					break;
 
 				//----- V 変数
@@ -207,6 +210,7 @@ namespace PrinoRix
 						name_list = new string[v_count];
 						v_class.get_id_list(id_list, name_list, v_count);
 					}
+					v_class.Dispose();
 					break;
 			}
 

@@ -146,6 +146,7 @@ namespace PrinoRix
                 {
                     DshEngClass.DshCE dc = new DshEngClass.DshCE(info.ceid_list[i]);
                     OutLog("           " + i.ToString() + ". " + info.ceid_list[i] + "  " + dc.name);
+                    dc.Dispose();
                 }
             }
         }

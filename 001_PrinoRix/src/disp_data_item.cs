@@ -15,14 +15,14 @@ namespace PrinoRix
         public static void disp_item_data(IntPtr dptr, int format, int size)
         {
             string sout = "";
-            // Every buffer holds 512 elements, so size must not exceed 512 or Marshal.Copy throws.
-            byte[] bdata = new byte[512];
-            Int16[] i2data = new Int16[512];
-            UInt32[] ui4data = new UInt32[512];
-            Int32[] i4data = new Int32[512];
-            Int64[] i8data = new Int64[512];
-            float[] r4data = new float[512];
-            double[] r8data = new double[512];
+            // Every buffer holds size elements.
+            byte[] bdata = new byte[size];
+            Int16[] i2data = new Int16[size];
+            UInt32[] ui4data = new UInt32[size];
+            Int32[] i4data = new Int32[size];
+            Int64[] i8data = new Int64[size];
+            float[] r4data = new float[size];
+            double[] r8data = new double[size];
             string fmrid = "";
             // Values start with a four-space indent; each wrapped line gets the same indent.
             string temp = "    ";
@@ -139,9 +139,6 @@ namespace PrinoRix
                 case 32:
                     fmrid = "F8";
                     Marshal.Copy(dptr, r8data, 0, size);
-                    // Only this case clears the leading indent, so F8 values begin at the left
-                    // margin.
-                    temp = "";
                     for (rc = 0; rc < num; rc++)
                     {
                         temp += r8data[rc].ToString();

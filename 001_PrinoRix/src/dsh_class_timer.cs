@@ -120,6 +120,9 @@ namespace PrinoRix
                     ctb[no].t_count = tv;
                     top_ptr = no;
                 }
+                // The event of the slot's last use is closed only now, so a wait or set_event
+                // after that timer stopped still finds it.
+                if (ctb[no].evid != null) ctb[no].evid.Close();
                 ctb[no].evid = new System.Threading.AutoResetEvent(false);
             }
             System.Threading.Monitor.Exit(syncObject);
@@ -134,8 +137,8 @@ namespace PrinoRix
         }
 
         /// <summary>
-        /// Takes slot x out of the active list, closes its event and puts the slot back on the free
-        /// list. Callers must hold syncObject.
+        /// Takes slot x out of the active list and puts the slot back on the free list; its event
+        /// stays open until the slot is used again. Callers must hold syncObject.
         /// </summary>
         private static void do_stop_timer(int x)
         {
@@ -147,7 +150,7 @@ namespace PrinoRix
                 top_ptr = ctb[x].next;
                 no = x;
             }
-            else
+            else if (ptr != nil)
             {
                 prev = top_ptr;
                 no = ctb[ptr].next;
@@ -164,8 +167,6 @@ namespace PrinoRix
                 {
                     ctb[prev].next = ctb[x].next;
                 }
-                ctb[x].evid.Close();
-                ctb[x].evid = null;
                 ctb[x].next = free_ptr;
                 free_ptr = x;
             }
@@ -215,9 +216,8 @@ namespace PrinoRix
                 int next = ctb[ptr].next;
                 ref timer_ctb c = ref ctb[ptr];
                 c.t_count--;
-                // Only an exact zero fires, so a count that starts at zero falls to -1 and never
-                // fires.
-                if (ctb[ptr].t_count == 0)
+                // A count that starts at zero fires on the first tick.
+                if (ctb[ptr].t_count <= 0)
                 {
                     ctb[ptr].evid.Set();
                     do_stop_timer(ptr);

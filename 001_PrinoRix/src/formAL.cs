@@ -97,6 +97,8 @@ namespace PrinoRix
         {
             // Runs before obj_info is disposed and before the main form's button is re-enabled.
             post_closing();
+            // A continuous send ends with the window.
+            s5f1_loop_flag = 0;
             obj_info.Dispose();
 
             formMain.fm.btnAl.Enabled = true;
@@ -116,8 +118,9 @@ namespace PrinoRix
         private uint get_id()
         {
             // Side effect: points obj_info at the selected alarm. The info buttons call this first
-            // so the properties they read belong to that alarm.
-            uint id = id_list[cbId.SelectedIndex];
+            // so the properties they read belong to that alarm. With nothing selected no alarm
+            // has the id, so obj_info is invalid.
+            uint id = cbId.SelectedIndex < 0 ? UInt32.MaxValue : id_list[cbId.SelectedIndex];
             obj_info.set_alid(id);
             if (obj_info.valid == false)
             {
@@ -256,6 +259,11 @@ namespace PrinoRix
         {
             int ei;
 
+            if (cbAlid.SelectedIndex < 0)
+            {
+                OutLog("!! alid invalid");
+                return;
+            }
             uint alid = id_list[cbAlid.SelectedIndex];
 
             if (cbBlock.SelectedIndex == 1)         //ﾌﾞﾛｯｸﾓｰﾄﾞ
@@ -310,8 +318,9 @@ namespace PrinoRix
                 disp_send_result(alid);
 
                 // The same completion steps as the non-blocking callback, so both modes drive the
-                // loop and the counter the same way.
-                s5f1_count++;
+                // loop and the counter the same way. Send threads can end together, so the count is
+                // raised atomically.
+                Interlocked.Increment(ref s5f1_count);
 
                 //表示
                 eng_lib.SendMessage(h_AL, (int)TH2.AL, 0, 0);

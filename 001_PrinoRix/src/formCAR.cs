@@ -171,6 +171,7 @@ namespace PrinoRix
 		{
 			// Replaces obj_info with a new object for the typed ID before filling it from the
 			// form.
+			obj_info.Dispose();
 			obj_info = new DshEngClass.DshCar(cbId.Text);
 			int ei = setup_car_info();
 			if (ei != 0) {

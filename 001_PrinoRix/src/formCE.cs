@@ -81,6 +81,8 @@ namespace PrinoRix
             // Signals the list form before obj_info is disposed and the main form's button is
             // re-enabled.
             post_closing();
+            // A continuous send ends with the window.
+            s6f11_loop_flag = 0;
             obj_info.Dispose();
             fm.btnCE.Enabled = true;
             class_form_info.reset_form_info(class_form_info.FX_CE);
@@ -124,8 +126,8 @@ namespace PrinoRix
             uint id;
 
             // Reads cbId, not cbCeid. An invalid id is only logged; it is still returned, and
-            // obj_info stays set to it.
-            id = id_list[cbId.SelectedIndex];
+            // obj_info stays set to it. With nothing selected no event has the id.
+            id = cbId.SelectedIndex < 0 ? UInt32.MaxValue : id_list[cbId.SelectedIndex];
             obj_info.set_ceid(id);
             if (obj_info.valid == false)
             {
@@ -255,8 +257,8 @@ namespace PrinoRix
             if (rval == DshCE.EC_OK)
             {
                 disp_ce_info.disp_DshCeContent(ref ceinfo);
-                ceinfo.Dispose();
             }
+            ceinfo.Dispose();
         }
 
         private void btnRefresh_Click(object sender, System.EventArgs e)
@@ -269,6 +271,11 @@ namespace PrinoRix
             uint ceid;
             int rval;
 
+            if (cbCeid.SelectedIndex < 0)
+            {
+                OutLog("!! ceid invalid");
+                return;
+            }
             ceid = id_list[cbCeid.SelectedIndex];
 
             // Index 1 is block mode. send_wait would stall the UI, so each send runs on a new
@@ -286,6 +293,7 @@ namespace PrinoRix
             OutLog("  send_s6f11() ceid  = " + ceid.ToString() + "  "
                                 + name_list[cbCeid.SelectedIndex]);
             OutLog("    ei = " + rval.ToString());
+            s6f11.Dispose();
         }
 
         private void s6f11_thread(object para)
@@ -304,7 +312,8 @@ namespace PrinoRix
             if (rval == DshEngine.EC_OK)
             {
                 disp_send_result(ceid);
-                s6f11_count += 1;
+                // Send threads can end together, so the count is raised atomically.
+                Interlocked.Increment(ref s6f11_count);
                 // SendMessage from this worker thread blocks until the UI thread has handled
                 // WM_CE_END, so txtCount is updated on the UI thread. The count is raised first so
                 // the shown value includes this send.

@@ -605,11 +605,11 @@ namespace PrinoRix
         // save option
         static public void save_enable_flag()
         {
-            // File format: for each index 0..144, a line with the index, then a line with 1 or 0.
+            // File format: for each index 0..145, a line with the index, then a line with 1 or 0.
             // The file is rewritten whole each time.
             strmOptW = new StreamWriter(ena_file);
 
-            for (int i = 0; i < 145; i++)
+            for (int i = 0; i < 146; i++)
             {
                 bool bPas = DshEngClass.DshDebug.get_trace_flag(i);
                 int x;
@@ -640,7 +640,7 @@ namespace PrinoRix
             }
 
             strmOptR = new StreamReader(ena_file);
-            for (int i = 0; i < 145; i++)
+            for (int i = 0; i < 146; i++)
             {
                 string buf;
                 int c;

@@ -138,11 +138,11 @@ namespace PrinoRix
 // ----------------------------------------------
 		uint get_id()
 		{
-			// Every handler calls this first. It selects the combo box's id in ec_class, so it
-			// needs a selected item because it indexes id_list with SelectedIndex. Returns UNDEFID
-			// and logs when ec_class.valid is false, leaving it to callers to check valid.
+			// Every handler calls this first. It selects the combo box's id in ec_class; with
+			// nothing selected no variable has the id. Returns UNDEFID and logs when
+			// ec_class.valid is false, leaving it to callers to check valid.
 			uint id =0;
-			id = id_list[cbId.SelectedIndex];
+			id = (cbId.SelectedIndex < 0) ? UInt32.MaxValue : id_list[cbId.SelectedIndex];
 			ec_class.set_id(id);
 			if(ec_class.valid == false){
 				OutLog("!! ecid invalid");
@@ -565,8 +565,8 @@ namespace PrinoRix
 			int put_size=0;
 			int sz = ec_class.size;
 
-			// String and byte variables are not read as arrays.
-			if(ec_class.format == DshLib.DSJD_STRING || ec_class.format == DshLib.DSJD_BYTE){
+			// String and list variables are not read as arrays.
+			if(ec_class.format == DshLib.DSJD_STRING || ec_class.format == DshLib.DSJD_LONG){
 				OutLog("!! this variable : L or A , no operation");
 				return;
 			}
@@ -701,7 +701,8 @@ namespace PrinoRix
 			get_id();
 			int VidCount=Int32.Parse(txtVidCount.Text.Trim());
 			for(i=0; i<VidCount; i++){
-				ret = ec_class.set_L_VidList(list_vid[i],i);
+				// list_vid has 8 entries, so a larger count stops with an error at i=8.
+				ret = (i < list_vid.Length) ? ec_class.set_L_VidList(list_vid[i],i) : -1;
 				if(ret < 0){
 					OutLog("set_L_VidList() error  i="+i);
 					break;

@@ -158,8 +158,12 @@ namespace PrinoRix
         // [ FPP情報　設定 ] ボタン押下
         private void btnSetInfo_Click(object sender, System.EventArgs e)
         {
-            // Needs an entry selected in cbId, because a SelectedIndex of -1 indexes outside
-            // id_list. The same holds for the get and delete handlers.
+            // Needs an entry selected in cbId, as do the get and delete handlers.
+            if (cbId.SelectedIndex < 0)
+            {
+                OutLog("!! fppid invalid");
+                return;
+            }
             fpp_class.id = id_list[cbId.SelectedIndex];
             // A nonzero result from set_fppinfo stops the handler before anything is stored.
             int ei = set_fppinfo();
@@ -216,6 +220,11 @@ namespace PrinoRix
         // FPP情報　取得 
         private void btnGetInfo_Click(object sender, System.EventArgs e)
         {
+            if (cbId.SelectedIndex < 0)
+            {
+                OutLog("!! fppid invalid");
+                return;
+            }
             int ei = fpp_class.get(id_list[cbId.SelectedIndex]);
             OutLog("  fpp_class.get() ei=" + ei.ToString());
             // Results of 0 or more count as success here; negative results mean failure.
@@ -228,6 +237,11 @@ namespace PrinoRix
         // FPP情報　削除
         private void btnDelIno_Click(object sender, System.EventArgs e)
         {
+            if (cbId.SelectedIndex < 0)
+            {
+                OutLog("!! fppid invalid");
+                return;
+            }
             int ei = fpp_class.delete(id_list[cbId.SelectedIndex]);
             OutLog("  fpp_class.delete() ei=" + ei.ToString());
             setup_list();

@@ -152,7 +152,11 @@ namespace PrinoRix
             obj_info.clear();
             for ( int j = 0 ; j < cnt ; ++j )
             {
-                i = Convert.ToInt32( txtIdList[j].Text , 10 );
+                // An id box that holds no number stops the set like a bad count.
+                if ( !int.TryParse( txtIdList[j].Text , out i ) )
+                {
+                    return ( -1 );
+                }
                 valUpp_ptr  = DshLib.StringToFormatData( txtUppList[j].Text , format );
                 valLow_ptr  = DshLib.StringToFormatData( txtLowList[j].Text , format );
                 
@@ -169,7 +173,10 @@ namespace PrinoRix
 
         private void btnSetVLimit_Click(object sender , EventArgs e)
         {
-            get_id();
+            if ( get_id() == UNDEFID )
+            {
+                return;
+            }
             if ( set_limit_info() < 0 )
             {
                 OutLog( "  !! set error" );

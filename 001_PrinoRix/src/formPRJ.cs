@@ -229,6 +229,12 @@ namespace PrinoRix
             // The constructor always gets PMF_CARRIER; the cbMF choice reaches the job only
             // through init_set in set_prj_info. From here on obj_info holds the new object, even
             // if set_prj_info then fails.
+            if (cbId.SelectedIndex < 0)
+            {
+                OutLog("!! prjid invalid");
+                return;
+            }
+            obj_info.Dispose();
             obj_info				= new DshPrj(id_list[cbId.SelectedIndex],(int)DshLib.PRJ_MF_TYPES.PMF_CARRIER);
             int ei					= set_prj_info();
             if(ei != 0){
@@ -246,8 +252,12 @@ namespace PrinoRix
 
         private void btnGetInfo_Click(object sender, EventArgs e)
         {            
-            // This needs a selected ID; with an empty list SelectedIndex is -1 and the array
-            // access throws.
+            // This needs a selected ID.
+            if (cbId.SelectedIndex < 0)
+            {
+                OutLog("!! prjid invalid");
+                return;
+            }
             int ei					= obj_info.get(id_list[cbId.SelectedIndex]);
             OutLog("  obj_info.get() ei="+ ei.ToString());
 
@@ -265,6 +275,11 @@ namespace PrinoRix
 
         private void btnDelIno_Click(object sender, EventArgs e)
         {            
+            if (cbId.SelectedIndex < 0)
+            {
+                OutLog("!! prjid invalid");
+                return;
+            }
             int ei					= obj_info.delete(id_list[cbId.SelectedIndex]);
             OutLog("  obj_info.delete() ei="+ ei.ToString());
 
@@ -409,9 +424,9 @@ namespace PrinoRix
         private void cbMF_SelectedIndexChanged(object sender, EventArgs e)
         {
             int mfindex						= cbMF.SelectedIndex;
-            // Only CARRIER enables the carrier controls; MATERIAL and OTHERS enable the material
-            // ones.
-            if(mfindex == 0){
+            // MATERIAL enables the material controls; CARRIER and OTHERS enable the carrier ones,
+            // as set_prj_info reads them.
+            if(mfindex != 1){
                 label4.Enabled = true;
                 txtCarCount.Enabled = true;
                 label5.Enabled = true;

@@ -935,6 +935,11 @@ namespace PrinoRix
 
 			// The ID is taken from the current selection before the attributes are loaded and
 			// set() is called.
+			if (cbId.SelectedIndex < 0)
+			{
+				this.OutLog("!! rcpid invalid");
+				return;
+			}
 			rcp_class.id = id_list[cbId.SelectedIndex];
 
 			// クラスにSET対象情報を登録
@@ -960,6 +965,11 @@ namespace PrinoRix
 			int ei;
 
 			// クラス状態を取得
+			if (cbId.SelectedIndex < 0)
+			{
+				this.OutLog("!! rcpid invalid");
+				return;
+			}
 			ei = rcp_class.get(id_list[cbId.SelectedIndex]);
 			this.OutLog("  rcp_class.get() ei=" + ei.ToString());
 
@@ -979,6 +989,11 @@ namespace PrinoRix
 			//
 			int ei;
 
+			if (cbId.SelectedIndex < 0)
+			{
+				this.OutLog("!! rcpid invalid");
+				return;
+			}
 			ei = rcp_class.delete(id_list[cbId.SelectedIndex]);
 			this.OutLog("  rcp_class.delete() ei=" + ei.ToString());
 
@@ -1285,6 +1300,11 @@ namespace PrinoRix
 
 		private void btnDelIno_Click_1(object sender, System.EventArgs e)
 		{
+			if (cbId.SelectedIndex < 0)
+			{
+				this.OutLog("!! rcpid invalid");
+				return;
+			}
 			rcp_class.delete(id_list[cbId.SelectedIndex]);
 		}
 	}

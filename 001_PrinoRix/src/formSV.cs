@@ -180,8 +180,9 @@ namespace PrinoRix
 		private uint get_id()
 		{
 			// cbId is filled in the same order as id_list and name_list, so its selected index
-			// maps into both arrays. A selection must exist before this runs.
-			uint	idx = id_list[cbId.SelectedIndex];
+			// maps into both arrays. With nothing selected no variable has the id, so sv_class is
+			// invalid.
+			uint	idx = ( cbId.SelectedIndex < 0 ) ? UInt32.MaxValue : id_list[cbId.SelectedIndex];
 
 			// set_id repoints sv_class at this variable. Every property read after it (valid,
 			// format, value, limits, size) refers to this id, which is why each handler calls
@@ -695,7 +696,7 @@ namespace PrinoRix
 			// if also STRING then ERROR check
 			// if num then get_value(), but str then get_text()
 
-			if( (sv_class.format == DshLib.DSJD_BYTE) || (sv_class.format == DshLib.DSJD_STRING) )
+			if( (sv_class.format == DshLib.DSJD_LONG) || (sv_class.format == DshLib.DSJD_STRING) )
 			{
 				OutLog("!! this variable : L or A , no operation");
 				return;

@@ -147,6 +147,7 @@ namespace PrinoRix
             // This replaces obj_info with a new object for the ID typed or selected in cbId.
             // Values given earlier through the single-property Set buttons are not carried over.
             // setup_subst_info fills the fields before set() writes them.
+            obj_info.Dispose();
             obj_info = new DshSubst(cbId.Text);
             setup_subst_info();
             int ei = obj_info.set();

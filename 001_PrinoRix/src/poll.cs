@@ -225,12 +225,6 @@ namespace PrinoRix
                     }
                     break;
             }
-            // This frees the queued copy a second time through the library when free mode is off,
-            // after the handler has used it.
-            if (DshEngine.msg_free_mode == false)
-            {
-                DshLib.DshFreeMessage(ref mmsg);
-            }
         }
         void OutLog(string str)
         {

@@ -67,6 +67,7 @@ namespace PrinoRix
                 }
             }
             rsp.response(trid, ref ack_cj);
+            ack_cj.Dispose();
             // The state event is raised only after the reply has gone out and only if the
             // acknowledge code is 0.
             if (ack_c14 == 0)

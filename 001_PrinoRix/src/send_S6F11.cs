@@ -16,6 +16,12 @@ namespace PrinoRix
     /// </summary>
     private static int event_flag = 0;
     private static int result = 0;
+    /// <summary>
+    /// Number of the send now waiting, passed as upara, so a late callback of an earlier send is
+    /// told apart; wait_timer is that send's timer.
+    /// </summary>
+    private static uint send_no = 0;
+    private static int wait_timer;
 
     /// <summary>
     /// Held in a static field so the delegate stays alive while native code may still call it.
@@ -31,13 +37,15 @@ namespace PrinoRix
 
       // Reset before sending so that a callback from an earlier send cannot count for this one.
       event_flag = 0;
+      send_no++;
 
       DshEngClass.DshS6F11Send send_obj = new DshEngClass.DshS6F11Send(ceid);
 
       int timer_no = formMain.fm.dsh_timer.dsh_start_timer(RSP_TIMEOUT);
 
       // send () member function of DshEngClass.DshS6F11Send class
-      int ret = send_obj.send(ceid, cback_s6f11, (uint)timer_no);
+      wait_timer = timer_no;
+      int ret = send_obj.send(ceid, cback_s6f11, send_no);
 
       // A negative send result is returned at once without waiting.
       if (ret >= 0)
@@ -63,8 +71,9 @@ namespace PrinoRix
     // Callback process registered during send ()
     private static int callback_send_s6f11(int end_status, uint ceid, uint upara)
     {
-      // Only the first answer counts; a callback arriving after a timeout changes nothing.
-      if (event_flag == 0)
+      // Only the first answer to the send now waiting counts; a callback arriving after a timeout
+      // changes nothing.
+      if (event_flag == 0 && upara == send_no)
       {
         event_flag = 1;
 
@@ -72,10 +81,10 @@ namespace PrinoRix
         result = end_status;
 
         //Timer Stop
-        formMain.fm.dsh_timer.dsh_stop_timer((int)upara);
+        formMain.fm.dsh_timer.dsh_stop_timer(wait_timer);
 
         //Event transmission to stop Calling Class Thread Processing
-        formMain.fm.dsh_timer.set_event((int)upara);
+        formMain.fm.dsh_timer.set_event(wait_timer);
 
         //result information print when success
         if (result == 0)

@@ -13,6 +13,34 @@ namespace PrinoRix.Tests
         static int Sent() { return (int)typeof(formAL).GetField("s5f1_count", BindingFlags.NonPublic | BindingFlags.Static).GetValue(null); }
 
         [Fact]
+        public void AnAlarmOrEventTypedThatIsNotListedIsRefused()
+        {
+            using (var rig = new Rig())
+            {
+                var al = Open<formAL>(rig, "btnAl");
+                foreach (var cb in new[] { Ctl<ComboBox>(al, "cbId"), Ctl<ComboBox>(al, "cbAlid") })
+                {
+                    cb.SelectedIndex = -1;                                   // as typing over the list leaves it
+                    cb.Text = "NoSuchAlarm";
+                }
+                Press(al, "btnName");
+                rig.WaitLog("!! alid invalid\n id=4294967295");
+                Press(al, "btnNAlarm");
+                Assert.EndsWith("!! alid invalid\n", rig.Log);
+                var ce = Open<formCE>(rig, "btnCE");
+                foreach (var cb in new[] { Ctl<ComboBox>(ce, "cbId"), Ctl<ComboBox>(ce, "cbCeid") })
+                {
+                    cb.SelectedIndex = -1;
+                    cb.Text = "NoSuchEvent";
+                }
+                Press(ce, "btnName");
+                rig.WaitLog("!! ceid invalid\n");
+                Press(ce, "btnNEvent");
+                Assert.EndsWith("!! ceid invalid\n", rig.Log);
+            }
+        }
+
+        [Fact]
         public void ListsTheAlarmsAndShowsNameAlcdAltxAndEvents()
         {
             using (var rig = new Rig())

@@ -38,6 +38,28 @@ namespace PrinoRix.Tests
         }
 
         [Fact]
+        public void ABin64FolderChecksTheBackupFolderBesideIt()
+        {
+            string root = Path.Combine(Path.GetTempPath(), "prinorix-" + System.Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(Path.Combine(root, "bin64"));
+            Directory.CreateDirectory(Path.Combine(root, "backup"));
+            try
+            {
+                using (var rig = new Rig())
+                {
+                    File.Copy(Backup("EC"), Path.Combine(root, "backup", "EC.bak"));
+                    rig.Form.BASE_DIR = Path.Combine(root, "bin64");
+                    rig.Combo("cbBackup").SelectedIndex = rig.Combo("cbBackup").Items.IndexOf("EC");
+                    rig.Click("btnBackup");
+                    var m = Regex.Match(rig.Log, @"  check_backup_EC  : result = 0\n    Valid FileName : (.*EC\.bak)\n");
+                    Assert.True(m.Success, rig.Log);
+                    Assert.Equal(Path.Combine(root, "backup", "EC.bak"), Path.GetFullPath(m.Groups[1].Value));
+                }
+            }
+            finally { Directory.Delete(root, true); }
+        }
+
+        [Fact]
         public void NoFileAndDamagedFileAreReported()
         {
             using (var rig = new Rig())

@@ -126,7 +126,7 @@ namespace PrinoRix.Tests
             {
                 var f = OpenDebug(rig);
                 Press(f, "btnDisableAll");
-                Assert.Equal(Enumerable.Repeat("0", 145), Flags());
+                Assert.Equal(Enumerable.Repeat("0", 146), Flags());
                 Choose(f, "cbDbgX", "DshCE");
                 int x = Ctl<ComboBox>(f, "cbDbgX").SelectedIndex;
                 Ctl<ComboBox>(f, "cbEnable").SelectedIndex = 1;
@@ -142,7 +142,7 @@ namespace PrinoRix.Tests
                 int classes = Ctl<ComboBox>(f, "cbDbgX").Items.Cast<string>().Count(n => n != "");   // the engine's classes
                 Assert.Equal(Enumerable.Repeat("1", classes), Flags().Take(classes));
                 Press(f, "btnDisableAll");
-                Assert.Equal(Enumerable.Repeat("0", 145), Flags());
+                Assert.Equal(Enumerable.Repeat("0", 146), Flags());
                 Press(f, "btnClose");
                 Assert.Contains(" DshCE new (", ReadShared("debug.log"));
             }

@@ -253,6 +253,80 @@ namespace PrinoRix.Tests
             finally { Directory.Delete(dir, true); }
         }
 
+        // ---- the grid library on a grid of its caller ----
+
+        [Fact]
+        public void RowsAndColumnsOutsideTheGridAreRefused()
+        {
+            using (var dgv = new DataGridView())
+            {
+                var g = new ValreTec.PrilavelDgv();
+                g.InitSet(dgv, 2, 3, 8, 16, 20);
+                g.SetHeaderColumnSize(new[] { 5, 5 }, new[] { "a", "b" });
+                g.Draw();
+                var data = new string[3];
+                foreach (int row in new[] { -1, 3 })
+                {
+                    Assert.False(g.PutRowData(row, new[] { "x", "y" }));
+                    Assert.Equal(-1, g.GetRowData(row, data));
+                    Assert.False(g.RemoveRow(row));
+                }
+                foreach (int column in new[] { -1, 2 })
+                {
+                    Assert.False(g.PutColumnData(column, new[] { "x" }));
+                    Assert.Equal(-1, g.GetColumnData(column, data));
+                }
+                Assert.Equal(3, dgv.RowCount);
+            }
+        }
+
+        [Fact]
+        public void HtmlOfAPlainGridUsesTheColoursItShowsAndAGridWithNoRowsIsWritten()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "valretec-html-" + Guid.NewGuid().ToString("N"));
+            try
+            {
+                using (var dgv = new DataGridView { ColumnCount = 2, AllowUserToAddRows = false })
+                {
+                    ValreTec.PrilavelDgvHtml.MakeHtmlFile(dgv, Path.Combine(dir, "empty.html"), "t");
+                    Assert.Contains("</TABLE>", File.ReadAllText(Path.Combine(dir, "empty.html")));
+                    dgv.Rows.Add("1", "abc");
+                    ValreTec.PrilavelDgvHtml.MakeHtmlFile(dgv, Path.Combine(dir, "plain.html"), "t");
+                    string html = File.ReadAllText(Path.Combine(dir, "plain.html"));
+                    Assert.Contains("bgcolor=\"#FFFFFF\">", html);                     // the cells' own white, not black
+                    Assert.DoesNotContain("#000000", html);
+                }
+            }
+            finally { Directory.Delete(dir, true); }
+        }
+
+        [Fact]
+        public void CsvDoublesQuotesInAFieldAndAMissingViewerLeavesTheFileSaved()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "valretec-csv-" + Guid.NewGuid().ToString("N"));
+            string old = ValreTec.PrilavelDgvCsv.excel_program;
+            try
+            {
+                using (var dgv = new DataGridView { ColumnCount = 2, AllowUserToAddRows = false })
+                {
+                    dgv.Columns[0].HeaderText = "a\"b";
+                    dgv.Rows.Add("1", "x\"y");
+                    ValreTec.PrilavelDgvCsv.SetExcelProgram(Path.Combine(dir, "no-viewer.exe"));
+                    string file = Path.Combine(dir, "quotes.csv");
+                    int ret = -2;
+                    WithDialog(() => ret = ValreTec.PrilavelDgvCsv.DgvOutCsv(dgv, file, 0), f => f.Modal, d => d.Close());
+                    Assert.Equal(0, ret);
+                    Assert.StartsWith("\"a\"\"b\",", File.ReadAllText(file));
+                    Assert.Contains(",\"x\"\"y\"\n", File.ReadAllText(file));
+                }
+            }
+            finally
+            {
+                ValreTec.PrilavelDgvCsv.SetExcelProgram(old);
+                Directory.Delete(dir, true);
+            }
+        }
+
         [Fact]
         public void ReportGridFromTheMainWindowListsReportsWithTheirVariables()
         {

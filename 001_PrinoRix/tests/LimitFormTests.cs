@@ -137,6 +137,8 @@ namespace PrinoRix.Tests
                     Assert.Contains("!! set error", lim.Press("btnSetVLimit"));
                     lim.Type("0");
                     Assert.Contains("!! set error", lim.Press("btnSetVLimit"));
+                    lim.Type("1", R("", "-1", "1"));                              // an empty limit id box
+                    Assert.Contains("!! set error", lim.Press("btnSetVLimit"));
 
                     lim.Type("2", R("1", "-10", "10"), R("2", "50", "5"));
                     string set = lim.Press("btnSetVLimit");

@@ -58,6 +58,10 @@ namespace PrinoRix.Tests
                 Ctl<ComboBox>(f, "cbStart").SelectedIndex = 0;
                 Ctl<ComboBox>(f, "cbCeid").SelectedIndex = 1;
                 Press(f, "btnSetInfo");
+                Ctl<ComboBox>(f, "cbMF").SelectedIndex = 2;                // OTHERS, which set_prj_info takes with carriers
+                Assert.True(Ctl<TextBox>(f, "txtCarCount").Enabled);
+                Assert.False(Ctl<TextBox>(f, "txtMidCount").Enabled);
+                Ctl<ComboBox>(f, "cbMF").SelectedIndex = 1;
                 Choose(f, "cbId", "PJ-A");
                 Press(f, "btnGetInfo");
                 rig.WaitLog("  obj_info.get() ei=0\n----- DshPrj Class Information -----\n    prjid          = PJ-A\n    state          = 0\n    mf             = 13\n"

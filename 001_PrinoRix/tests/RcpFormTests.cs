@@ -145,6 +145,10 @@ namespace PrinoRix.Tests
                 Press(f, "btnS15F13");
                 rig.WaitLog("  !! rcp RCP-A information not got\n");
                 Assert.Equal(0, HostCount(rig, "<- S15F13"));
+                Ctl<ComboBox>(f, "cbId").SelectedIndex = -1;                // as typing over the list leaves it
+                Ctl<ComboBox>(f, "cbId").Text = "RCP-A";
+                Press(f, "btnGetInfo");
+                rig.WaitLog("!! rcpid invalid\n");
             }
         }
 

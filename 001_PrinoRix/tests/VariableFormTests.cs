@@ -324,6 +324,37 @@ namespace PrinoRix.Tests
             }
         }
 
+        [Fact]
+        public void ArrayValueOfABinaryVariableIsShownAndAListIsRefused()
+        {
+            using (var rig = new Rig())
+            {
+                foreach (var c in new[] { new[] { "btnEc", "formEC", "BinTest", "EC_List1" }, new[] { "btnSv", "formSV", "SV_BinTest", "SV_List0" }, new[] { "btnV", "formV", "V_BinTest", "V_ListVid" } })
+                {
+                    var v = new VarForm(rig, c[0], c[1]);
+                    v.Select(c[2]);
+                    Assert.Contains("    B         value : \n    ", v.Press("btnGetArrayVal"));
+                    v.Select(c[3]);
+                    Assert.Contains("!! this variable : L or A , no operation", v.Press("btnGetArrayVal"));
+                }
+            }
+        }
+
+        [Fact]
+        public void AnIdTypedThatIsNotListedIsRefused()
+        {
+            using (var rig = new Rig())
+            {
+                foreach (var c in new[] { new[] { "btnEc", "formEC", "ecid" }, new[] { "btnSv", "formSV", "svid" }, new[] { "btnV", "formV", "vid" } })
+                {
+                    var v = new VarForm(rig, c[0], c[1]);
+                    ((ComboBox)Rig.Field<Control>(v.F, "cbId")).SelectedIndex = -1;   // as typing over the list leaves it
+                    v.Type("cbId", "NoSuchVariable");
+                    Assert.Contains("!! " + c[2] + " invalid", v.Press("btnGetFormat"));
+                }
+            }
+        }
+
         // ---- list tests: resize the VID list, set all, set one by one, size 0 ----
 
         [Fact]

@@ -120,6 +120,16 @@ namespace PrinoRix.Tests
         }
 
         [Fact]
+        public void MessagesQueuedWhileTheLoadWorkerIsBusyAreEachTaken()
+        {
+            rig.Click("btnWpStart");
+            HostGotEvent(CEID.CE_ReadyToLoad);          // from here the worker runs its chain up to the wait for the host
+            DshWpInfo.send_wp_msg(DshWpInfo.ATTR_LOAD, 0, 0, 0, IntPtr.Zero, IntPtr.Zero);      // a code no state takes
+            DshWpInfo.send_wp_msg(DshWpInfo.ATTR_LOAD, DshWpInfo.REQ_MSG_S3F17, 0, 0, IntPtr.Zero, IntPtr.Zero);
+            WaitLoad(DshWpInfo.SOPE_SLOTMAP_VERIFY_END);
+        }
+
+        [Fact]
         public void RefusedEvent_StopsTheLoadWorker()
         {
             rig.Host.SetReply("S6F11", "<B 1>");

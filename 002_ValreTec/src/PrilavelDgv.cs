@@ -478,6 +478,7 @@ namespace ValreTec
             // At least one row is always kept; with a single row the call returns false and
             // nothing changes.
             if (row_count <= 1) return false;  // Not Permit All-Remove row  ?
+            if (row < 0 || row >= row_count) return false;
 
             // For the last row, the row above it is saved, that row is removed, and the saved
             // content is written into the row that is now last.
@@ -504,7 +505,7 @@ namespace ValreTec
             if (!state) return false;
             // At most column_count values are copied; a shorter array fills only the leading
             // columns and leaves the rest unchanged.
-            if (row > row_count) return false;
+            if (row < 0 || row >= row_count) return false;
 
             int column = column_count;
             if (data.Count() < column)
@@ -524,7 +525,7 @@ namespace ValreTec
         public int GetRowData(int row, string[] data)
         {
             if (!state) return -1;
-            if (row > row_count) return -1;
+            if (row < 0 || row >= row_count) return -1;
 
             int column = column_count;
             if (data.Count() < column)
@@ -546,7 +547,7 @@ namespace ValreTec
         public bool PutColumnData(int clm, string[] data)
         {
             if (!state) return false;
-            if (clm > column_count) return false;
+            if (clm < 0 || clm >= column_count) return false;
 
             int row = row_count;
             // A shorter array fills only the top rows; the rest of the column is left unchanged.
@@ -567,7 +568,7 @@ namespace ValreTec
         public int GetColumnData(int column, string[] data)
         {
             if (!state) return -1 ;
-            if (column > column_count) return -1;
+            if (column < 0 || column >= column_count) return -1;
 
  
             int row = row_count;

@@ -97,7 +97,8 @@ namespace ValreTec
 		}
 		public static int DgvOutCsv(DataGridView dgv, string file_name,int flag)
 		{
-			int ret = 0;
+			// Stays -1 until every row is written.
+			int ret = -1;
 			string dir_name = "";
 			string fname = "";
 
@@ -139,9 +140,8 @@ namespace ValreTec
 							wstr = dgv.Columns[i].HeaderText;
 						}
 
-						// Fields are wrapped in double quotes, but quotes inside a field are not
-						// doubled.
-						wstr = "\"" + wstr + "\"";
+						// Fields are wrapped in double quotes, and quotes inside a field are doubled.
+						wstr = "\"" + wstr.Replace("\"", "\"\"") + "\"";
 						if (i > 0) sout += ",";
 						sout += wstr;
 					}
@@ -189,7 +189,7 @@ namespace ValreTec
 									wstr = "<" + wstr + ">";
 								}
 							}
-							wstr = "\"" + wstr + "\"";
+							wstr = "\"" + wstr.Replace("\"", "\"\"") + "\"";
 							sout += wstr;
 						}
 						sout += "\n";
@@ -199,6 +199,7 @@ namespace ValreTec
 					// Setting strm to null after Close stops the finally block from closing it a
 					// second time.
 					strm = null;
+					ret = 0;
 				}
 				finally
 				{
@@ -207,19 +208,23 @@ namespace ValreTec
 						strm.Close();
 					}
 					System.Environment.CurrentDirectory = cur_dir;
-					// ret is always still 0 at this point, so the file is opened every time the
-					// writing finishes.
+					// The file is opened only when the writing has finished.
 					if (ret == 0)
 					{
 						ShowCsv(file_name);
 					}
 				}
 			}
-			catch
+			catch (IOException)
 			{
 				MessageBox.Show("ファイル " + file_name + " が別のプロセスで使用中のため、保存できません。");
 				ret = -1;
 
+			}
+			catch (Exception e)
+			{
+				// Any other failure is shown as it is; a file already written keeps ret 0.
+				MessageBox.Show(e.Message);
 			}
 			return ret;
 		}

@@ -291,7 +291,9 @@ namespace ValreTec
 		
 	
 					Color first_color;
-					for (int i = 0; i < ncol; i++)
+					// Row 0 is read below, so a grid with no rows skips this loop; it writes no
+					// body rows either.
+					for (int i = 0; dgv.RowCount > 0 && i < ncol; i++)
 					{
 						// Alignment is taken from the first data row. When that row has no middle
 						// alignment, the header alignment is kept.
@@ -302,8 +304,8 @@ namespace ValreTec
 						}
 						align_tab[i] = align;
 
-						// Column 0 always gets light grey. The other columns take their background
-						// colour from the row 0 cell style, and that one colour is used for the
+						// Column 0 always gets light grey. The other columns take the background
+						// colour that the row 0 cell shows, and that one colour is used for the
 						// whole column.
 						if (i == 0)
 						{
@@ -311,9 +313,7 @@ namespace ValreTec
 						}
 						else
 						{
-							// This reads row 0, so the grid must hold at least one row or the
-							// index is out of range.
-							first_color = dgv[i, 0].Style.BackColor;
+							first_color = dgv[i, 0].InheritedStyle.BackColor;
 						}
 						color_tab[i] = get_cell_color(first_color);
 					}

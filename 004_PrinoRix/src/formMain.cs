@@ -345,6 +345,7 @@ namespace PrinoRix
                 if(ei < 0)
                 {
                     OutLog("??? DSHEng4 Engine Reserved VID setting error = " + ei.ToString());
+                    eng_class.stop();
                     break;
                 }
 
@@ -1468,24 +1469,28 @@ namespace PrinoRix
                     DshEngClass.DshEC ec = new DshEngClass.DshEC(id);
                     ei = ec.get_value(ptr);        // 変数値取得
                     if(ei >= 0) disp_ptr_value(ec.format, ptr, "EC value");
+                    ec.Dispose();
                     break;
 
                 case X_SV:
                     DshEngClass.DshSV sv = new DshEngClass.DshSV(id);
                     ei = sv.get_value(ptr);        // 変数値取得
                     if(ei >= 0) disp_ptr_value(sv.format, ptr, "SV value");
+                    sv.Dispose();
                     break;
 
                 case X_DV:
                     DshEngClass.DshDV dv = new DshEngClass.DshDV(id);
                     ei = dv.get_value(ptr);        // 変数値取得
                     if(ei >= 0) disp_ptr_value(dv.format, ptr, "DV value");
+                    dv.Dispose();
                     break;
 
                 case X_V:
                     DshEngClass.DshV vv = new DshEngClass.DshV(id);
                     ei = vv.get_value(ptr);        // 変数値取得
                     if(ei >= 0) disp_ptr_value(vv.format, ptr, "V  value");
+                    vv.Dispose();
                     break;
             }
             Marshal.FreeCoTaskMem(ptr);

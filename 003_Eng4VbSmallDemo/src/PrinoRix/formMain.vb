@@ -213,6 +213,10 @@ Public Class formMain
         poll_class.stop_poll()
         eng_class.stop()
 
+        ' Enable, Cancel and Disable are offered again by the next start.
+        set_btnEnableState(False, False, False)
+        btnEnableControl()
+
         btnStart.Enabled = True
 
         lampComm.BackColor = Color.DarkGray
@@ -259,6 +263,7 @@ Public Class formMain
             ei = set_reserved_vid()
             If ei < 0 Then
                 OutLog("??? DSHEng4 Engine Reserved VID setting error = " + ei.ToString())
+                eng_class.stop()
                 Exit Do
             End If
 

@@ -134,10 +134,6 @@ Namespace PrinoRix
                     End Select
                 Case Else
             End Select
-
-            If (DshEngine.msg_free_mode = False) Then
-                DshEngClass.DshLib.DshFreeMessage(mmsg)
-            End If
         End Sub
 
         Private Sub OutLog(ByVal [str] As String)
