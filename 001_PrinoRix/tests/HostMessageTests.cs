@@ -201,6 +201,8 @@ namespace PrinoRix.Tests
             Assert.Equal("S14F10 <L <A \"EQ\"> <L <L <A \"ObjID\"> <A \"CJ1\">> <L <A \"CarrierInputSpec\"> <L <A \"CAR01\"> <A \"CAR02\">>>> <L <U1 0> <L>>>", Send(S14F9));
             Shows("objid      = CJ1", "1. attrid  = CarrierInputSpec", "1. CAR02");
             Assert.Equal(2, new DshCj("CJ1").attr_count);
+            Send("S14F9 W <L <A \"EQ\"> <A \"ControlJob\"> <L <L <A \"ObjID\"> <A \"CJ2\">> <L <A \"PauseEvent\"> <L <U4 200>>>>>");
+            Shows("0. 200  AlarmOn");                                   // each pause event by its own name
         }
 
         [Fact]
