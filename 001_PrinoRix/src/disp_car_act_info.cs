@@ -13,7 +13,7 @@ namespace PrinoRix
         /// Writes a carrier action and its attributes; attr_index chooses which field of each list
         /// entry holds the value.
         /// </summary>
-        public static void disp_DshCardAction(ref DshEngClass.DshCarAction info)
+        public static void disp_DshCarAction(ref DshEngClass.DshCarAction info)
         {
             OutLog("----- DshCarAction Class Information -----");
             OutLog("    action    = " + info.caction);

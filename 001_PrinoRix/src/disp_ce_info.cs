@@ -27,7 +27,7 @@ namespace PrinoRix
             OutLog("  ceid      = " + info.ceid.ToString() + "  " + dc.name);
             // When disp_ce_mode is 0 only the ceid line is printed, and the method returns before
             // disposing dc.
-            if (formCE.disp_ce_mode == 0)
+            if (formCE.disp_ce_mode == (int)formMain.CE_CONTENT_KIND.CE_ID_ONLY)
             {
                 return;
             }
@@ -90,7 +90,7 @@ namespace PrinoRix
             OutLog(pads + "    " + i.ToString() + ". vid =" + info.vid.ToString() + "  " + dv.name);
             OutLog(pads + "       format = " + info.format.ToString());
             OutLog(pads + "       size   = " + info.size.ToString());
-            if (info.format == 0)
+            if (info.format == DshEngClass.HSMS.SECS2_FMT_LIST)
             {
                 if (SKIP_LIST_VID == 0)
                 {

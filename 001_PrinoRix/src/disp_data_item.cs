@@ -14,7 +14,6 @@ namespace PrinoRix
         /// </summary>
         public static void disp_item_data(IntPtr dptr, int format, int size)
         {
-            string sout = "";
             // Every buffer holds size elements.
             byte[] bdata = new byte[size];
             Int16[] i2data = new Int16[size];
@@ -25,135 +24,133 @@ namespace PrinoRix
             double[] r8data = new double[size];
             string fmrid = "";
             // Values start with a four-space indent; each wrapped line gets the same indent.
-            string temp = "    ";
+            string values = "    ";
 
             int rc;
-            int num = size;
-            int fmr = format;
-            switch (fmr)
+            switch (format)
             {
                 case 8:
                     fmrid = "B";
                     Marshal.Copy(dptr, bdata, 0, size);
-                    for (rc = 0; rc < num; rc++)
+                    for (rc = 0; rc < size; rc++)
                     {
-                        temp += bdata[rc].ToString();
-                        temp += " ";
+                        values += bdata[rc].ToString();
+                        values += " ";
                         // Breaks after every sixteenth value, e.g. 20 values give one line of 16
                         // and one of 4.
-                        if (((rc + 1) % 16) == 0) temp += "\r\n    ";
+                        if (((rc + 1) % 16) == 0) values += "\r\n    ";
                     }
                     break;
-                case 41:
+                case DV.U1:
                     fmrid = "U1";
                     Marshal.Copy(dptr, bdata, 0, size);
-                    for (rc = 0; rc < num; rc++)
+                    for (rc = 0; rc < size; rc++)
                     {
-                        temp += bdata[rc].ToString();
-                        temp += " ";
-                        if (((rc + 1) % 16) == 0) temp += "\r\n    ";
+                        values += bdata[rc].ToString();
+                        values += " ";
+                        if (((rc + 1) % 16) == 0) values += "\r\n    ";
                     }
                     break;
-                case 25:
+                case DV.I1:
                     fmrid = "I1";
                     Marshal.Copy(dptr, bdata, 0, size);
-                    for (rc = 0; rc < num; rc++)
+                    for (rc = 0; rc < size; rc++)
                     {
-                        temp += ((sbyte)bdata[rc]).ToString();
-                        temp += " ";
-                        if (((rc + 1) % 16) == 0) temp += "\r\n    ";
+                        values += ((sbyte)bdata[rc]).ToString();
+                        values += " ";
+                        if (((rc + 1) % 16) == 0) values += "\r\n    ";
                     }
                     break;
-                case 42:
+                case DV.U2:
                     fmrid = "U2";
                     // Marshal.Copy takes size as an element count, so a U2 item of 3 values reads
                     // 6 bytes.
                     Marshal.Copy(dptr, i2data, 0, size);
-                    for (rc = 0; rc < num; rc++)
+                    for (rc = 0; rc < size; rc++)
                     {
-                        temp += ((UInt16)i2data[rc]).ToString();
-                        temp += " ";
-                        if (((rc + 1) % 16) == 0) temp += "\r\n    ";
+                        values += ((UInt16)i2data[rc]).ToString();
+                        values += " ";
+                        if (((rc + 1) % 16) == 0) values += "\r\n    ";
                     }
                     break;
-                case 26:
+                case DV.I2:
                     fmrid = "I2";
                     Marshal.Copy(dptr, i2data, 0, size);
-                    for (rc = 0; rc < num; rc++)
+                    for (rc = 0; rc < size; rc++)
                     {
-                        temp += i2data[rc].ToString();
-                        temp += " ";
-                        if (((rc + 1) % 16) == 0) temp += "\r\n    ";
+                        values += i2data[rc].ToString();
+                        values += " ";
+                        if (((rc + 1) % 16) == 0) values += "\r\n    ";
                     }
                     break;
-                case 44:
+                case DV.U4:
                     fmrid = "U4";
                     Marshal.Copy(dptr, i4data, 0, size);
-                    for (rc = 0; rc < num; rc++)
+                    for (rc = 0; rc < size; rc++)
                     {
-                        temp += ((UInt32)i4data[rc]).ToString();
-                        temp += " ";
-                        if (((rc + 1) % 16) == 0) temp += "\r\n    ";
+                        values += ((UInt32)i4data[rc]).ToString();
+                        values += " ";
+                        if (((rc + 1) % 16) == 0) values += "\r\n    ";
                     }
                     break;
-                case 28:
+                case DV.I4:
                     fmrid = "I4";
                     Marshal.Copy(dptr, i4data, 0, size);
-                    for (rc = 0; rc < num; rc++)
+                    for (rc = 0; rc < size; rc++)
                     {
-                        temp += i4data[rc].ToString();
-                        temp += " ";
-                        if (((rc + 1) % 16) == 0) temp += "\r\n    ";
+                        values += i4data[rc].ToString();
+                        values += " ";
+                        if (((rc + 1) % 16) == 0) values += "\r\n    ";
                     }
                     break;
-                case 40:
+                case DV.U8:
                     fmrid = "U8";
                     Marshal.Copy(dptr, i8data, 0, size);
-                    for (rc = 0; rc < num; rc++)
+                    for (rc = 0; rc < size; rc++)
                     {
-                        temp += ((UInt64)i8data[rc]).ToString();
-                        temp += " ";
-                        if (((rc + 1) % 16) == 0) temp += "\r\n    ";
+                        values += ((UInt64)i8data[rc]).ToString();
+                        values += " ";
+                        if (((rc + 1) % 16) == 0) values += "\r\n    ";
                     }
                     break;
-                case 24:
+                case DV.I8:
                     fmrid = "I8";
                     Marshal.Copy(dptr, i8data, 0, size);
-                    for (rc = 0; rc < num; rc++)
+                    for (rc = 0; rc < size; rc++)
                     {
-                        temp += i8data[rc].ToString();
-                        temp += " ";
-                        if (((rc + 1) % 16) == 0) temp += "\r\n    ";
+                        values += i8data[rc].ToString();
+                        values += " ";
+                        if (((rc + 1) % 16) == 0) values += "\r\n    ";
                     }
                     break;
-                case 36:
+                case DV.F4:
                     fmrid = "F4";
                     Marshal.Copy(dptr, r4data, 0, size);
-                    for (rc = 0; rc < num; rc++)
+                    for (rc = 0; rc < size; rc++)
                     {
-                        temp += r4data[rc].ToString();
-                        temp += " ";
-                        if (((rc + 1) % 16) == 0) temp += "\r\n    ";
+                        values += r4data[rc].ToString();
+                        values += " ";
+                        if (((rc + 1) % 16) == 0) values += "\r\n    ";
                     }
                     break;
-                case 32:
+                case DV.F8:
                     fmrid = "F8";
                     Marshal.Copy(dptr, r8data, 0, size);
-                    for (rc = 0; rc < num; rc++)
+                    for (rc = 0; rc < size; rc++)
                     {
-                        temp += r8data[rc].ToString();
-                        temp += " ";
-                        if (((rc + 1) % 16) == 0) temp += "\r\n    ";
+                        values += r8data[rc].ToString();
+                        values += " ";
+                        if (((rc + 1) % 16) == 0) values += "\r\n    ";
                     }
                     break;
-                case 9:
+                case DV.BO:
                     fmrid = "BOOLEAN";
                     Marshal.Copy(dptr, bdata, 0, size);
-                    for (rc = 0; rc < num; rc++)
+                    for (rc = 0; rc < size; rc++)
                     {
-                        temp += bdata[rc].ToString();
-                        temp += " ";
-                        if (((rc + 1) % 16) == 0) temp += "\r\n    ";
+                        values += bdata[rc].ToString();
+                        values += " ";
+                        if (((rc + 1) % 16) == 0) values += "\r\n    ";
                     }
                     break;
                 // An unknown format code prints an empty format name and only the indent as the
@@ -161,9 +158,8 @@ namespace PrinoRix
                 default:
                     break;
             }
-            sout = "    " + fmrid.PadRight(10) + "value : ";
-            OutLog(sout);
-            OutLog(temp);
+            OutLog("    " + fmrid.PadRight(10) + "value : ");
+            OutLog(values);
             OutLog("");
         }
 

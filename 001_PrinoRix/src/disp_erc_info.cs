@@ -20,43 +20,42 @@ namespace PrinoRix
             OutLog("    command    = " + info.cmd);
             OutLog("    para count = " + info.count.ToString());
 
-            int rc = 0;
-            int i4, cc;
+            int j = 0;
+            int i;
             string sout = "";
-            for (i4 = 0; i4 < info.count; i4++)
+            for (i = 0; i < info.count; i++)
             {
                 // The name always comes from the first entry of para_list, whatever the
                 // multi_flag.
-                OutLog("      " + i4.ToString() + ". cpname = " + info.list[i4].para_list[0].name);
-                cc = info.list[i4].count;
+                OutLog("      " + i.ToString() + ". cpname = " + info.list[i].para_list[0].name);
                 // A parameter with count zero prints only its name.
-                if (cc == 0) continue;
+                if (info.list[i].count == 0) continue;
                 // multi_flag 0 with no sub_list entry means a single value; multi_flag 0 with a
                 // sub_list entry means a list of values under one name.
-                if (info.list[i4].multi_flag == 0 && info.sub_list[i4] == null)
+                if (info.list[i].multi_flag == 0 && info.sub_list[i] == null)
                 {
-                    sout = DshEngClass.DshLib.DshPtrToFmtDataString(info.list[i4].para_list[0].value, info.list[i4].para_list[0].format,
-                        info.list[i4].para_list[0].size);
+                    sout = DshEngClass.DshLib.DshPtrToFmtDataString(info.list[i].para_list[0].value, info.list[i].para_list[0].format,
+                        info.list[i].para_list[0].size);
                     OutLog("         cpval  = " + sout);
                 }
-                else if (info.list[i4].multi_flag == 0 && info.sub_list[i4] != null)
+                else if (info.list[i].multi_flag == 0 && info.sub_list[i] != null)
                 {
-                    OutLog("         multi data count = " + info.sub_list[i4].count.ToString());
-                    for (rc = 0; rc < info.sub_list[i4].count; rc++)
+                    OutLog("         multi data count = " + info.sub_list[i].count.ToString());
+                    for (j = 0; j < info.sub_list[i].count; j++)
                     {
-                        sout = DshLib.DshPtrToFmtDataString(info.sub_list[i4].data_list[rc].value, info.sub_list[i4].data_list[rc].format,
-                            info.sub_list[i4].data_list[rc].size);
-                        OutLog("           " + rc.ToString() + ", cpval  = " + sout);
+                        sout = DshLib.DshPtrToFmtDataString(info.sub_list[i].data_list[j].value, info.sub_list[i].data_list[j].format,
+                            info.sub_list[i].data_list[j].size);
+                        OutLog("           " + j.ToString() + ", cpval  = " + sout);
                     }
                 }
-                else if (info.list[i4].multi_flag == 1)
+                else if (info.list[i].multi_flag == 1)
                 {
-                    OutLog("         multi para count = " + info.mlist[i4].count.ToString());
-                    for (rc = 0; rc < info.mlist[i4].count; rc++)
+                    OutLog("         multi para count = " + info.mlist[i].count.ToString());
+                    for (j = 0; j < info.mlist[i].count; j++)
                     {
-                        OutLog("        " + rc.ToString() + ". cpname = " + info.mlist[i4].para_list[rc].name);
-                        sout = DshLib.DshPtrToFmtDataString(info.mlist[i4].para_list[rc].value, info.mlist[i4].para_list[rc].format,
-                            info.mlist[i4].para_list[rc].size);
+                        OutLog("        " + j.ToString() + ". cpname = " + info.mlist[i].para_list[j].name);
+                        sout = DshLib.DshPtrToFmtDataString(info.mlist[i].para_list[j].value, info.mlist[i].para_list[j].format,
+                            info.mlist[i].para_list[j].size);
                         OutLog("            cpval  = " + sout);
                     }
                 }

@@ -19,7 +19,7 @@ namespace PrinoRix
             OutLog("    vid count  = " + info.count.ToString());
             for (int i = 0; i < info.count; i++)
             {
-                DshEngClass.DshLimit item = (DshEngClass.DshLimit)info.list[i];
+                DshEngClass.DshLimit item = info.list[i];
                 disp_DshLimit(ref item);
             }
             OutLog("");
@@ -59,8 +59,8 @@ namespace PrinoRix
             for (int i = 0; i < info.count; i++)
             {
                 // A DshV is built from the variable id only to show its name beside the number.
-                DshV vid = new DshV(info.list[i].vid);
-                OutLog("    " + i.ToString() + ". vid    = " + info.list[i].vid.ToString() + "  " + vid.name);
+                DshV dv = new DshV(info.list[i].vid);
+                OutLog("    " + i.ToString() + ". vid    = " + info.list[i].vid.ToString() + "  " + dv.name);
                 OutLog("       lvack  = " + info.list[i].lvack.ToString());
                 OutLog("       idcount= " + info.list[i].count.ToString());
                 for (int j = 0; j < info.list[i].count; j++)

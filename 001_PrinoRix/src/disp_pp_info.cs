@@ -51,10 +51,8 @@ namespace PrinoRix
         public static void disp_TPP_INFO(ref DshEngClass.TPP_INFO info)
         {
             OutLog("----- PP Information -----");
-            string str = Marshal.PtrToStringAnsi(info.ppid);
-            OutLog("   ppid   = " + str);
-            string str2 = Marshal.PtrToStringAnsi(info.ppbody);
-            OutLog("   ppbody = " + str2);
+            OutLog("   ppid   = " + Marshal.PtrToStringAnsi(info.ppid));
+            OutLog("   ppbody = " + Marshal.PtrToStringAnsi(info.ppbody));
         }
    }
 }

@@ -24,7 +24,7 @@ namespace PrinoRix
                 OutLog("      " + i.ToString() + ". cp name = " + info.list[i].name);
                 string str = DshEngClass.DshLib.DshPtrToFmtDataString(info.list[i].value, info.list[i].format, info.list[i].size);
                 OutLog("         cp val  = " + str);
-                if (info.list[i].format == 0)
+                if (info.list[i].format == HSMS.SECS2_FMT_LIST)
                 {
                     // For a list parameter size is the item count, and sub_list[i] must hold that
                     // many entries.

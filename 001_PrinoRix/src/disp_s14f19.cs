@@ -82,8 +82,7 @@ namespace PrinoRix
                 case DshEngClass.TRACT_PARA_TYPE.SPT_FLOAT:
                     // The float kind is also read as an integer from the pointer field, so any
                     // fraction does not show.
-                    int num = (int)para.sp_val;
-                    OutLog("        sp_val    = " + num.ToString());
+                    OutLog("        sp_val    = " + ((int)para.sp_val).ToString());
                     break;
                 default:
                     break;

@@ -108,7 +108,7 @@ namespace PrinoRix
                     // For these attributes the pointer field holds the number directly, so it is
                     // cast rather than dereferenced; with a 64-bit pointer the cast to int keeps
                     // only what fits in 32 bits.
-                    OutLog("      attrdata = " + ((int)(IntPtr)info.attrdata).ToString());
+                    OutLog("      attrdata = " + ((int)info.attrdata).ToString());
                     break;
                 case TRTC_ATTR_HOST_INFO.CONTENT_MAP:
                     // A null map pointer logs nothing for the data, not even a count.

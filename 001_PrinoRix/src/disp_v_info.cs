@@ -150,10 +150,10 @@ namespace PrinoRix
             if (SKIP_LIST_VID == 1) return;
             string data;
             string blank = "      ";
-            string blank1;
+            string indent;
             int i;
             // Indent grows two spaces per level, e.g. level 2 gives six plus four spaces.
-            for (i = lvl, blank1 = blank; i > 0; i--) blank1 += "  ";
+            for (i = lvl, indent = blank; i > 0; i--) indent += "  ";
             for (i = 0; i < v_count; i++)
             {
                 DshV info = new DshV(v_list[i]);
@@ -176,8 +176,8 @@ namespace PrinoRix
                     {
                         data = DshEngClass.DshLib.DshPtrToFmtDataString(info.value, info.format, info.size);
                     }
-                    OutLog(blank1 + i.ToString() + ". vid = " + info.id.ToString() + "  " + info.name);
-                    OutLog(blank1 + "         value = " + data);
+                    OutLog(indent + i.ToString() + ". vid = " + info.id.ToString() + "  " + info.name);
+                    OutLog(indent + "         value = " + data);
                 }
                 if (info.format == HSMS.SECS2_FMT_LIST)
                 {

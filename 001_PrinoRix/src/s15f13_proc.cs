@@ -23,18 +23,18 @@ namespace PrinoRix
             int err_cnt = 0;
 
             DshS15Rsp ack_rcp;
-            DshRecipe rcp_body = new DshRecipe();
-            int ei = rcp_body.decode(ref smsg);
+            DshRecipe rcp = new DshRecipe();
+            int ei = rcp.decode(ref smsg);
             if(ei == 0)
             {
-                wk_rcpid = rcp_body.rcpid;
+                wk_rcpid = rcp.rcpid;
                 // The return value of set() is ignored, so the acknowledge code comes only from
                 // the screen setting.
-                rcp_body.set();
+                rcp.set();
                 int current_st = DshWpInfo.get_proc_state();
                 if (DshWpInfo.PROC_STATE_RCP_CREATING != current_st)
                 {
-                    disp_rcp_info.disp_DshRecipe(ref rcp_body);
+                    disp_rcp_info.disp_DshRecipe(ref rcp);
                 }
                 ack_c15 = formAckSet.get_ack_data(graph_com_info.GRAPH_RCP_REQ);
 

@@ -12,14 +12,14 @@ namespace PrinoRix
             formMain.fm.OutLog(str + "\n");
         }
         /// <summary>
-        /// Answers a recipe retrieve with the fixed name "rcp_body"; ei carries the status, 0 when
+        /// Answers a recipe retrieve with the fixed name "rcp_body" and a status of 0 when
         /// decoding works and 5 when it fails.
         /// </summary>
         static public void s15f17(uint trid, ref DSHMSG smsg)
         {
             OutLog("  S15F17 : Recipe Retrieve Request");
 
-            int ei = 0;
+            int status = 0;
             int err_cnt = 0;
 
             DshRcpS15F18Rsp rcp_rec_dt;
@@ -33,7 +33,7 @@ namespace PrinoRix
                 rcp_rec_dt = new DshRcpS15F18Rsp();
                 rcp_rec_dt.set_init_info(WinAPI.OP_YES, // OP_YES / OP_NO
                                            "rcp_body",				// file name
-                                           ei);				// status(sync mode:0)
+                                           status);				// status(sync mode:0)
                 // err_cnt is always 0 on this path, so no errors are added.
                 for (int i = 0; i < err_cnt; i++)
                 {
@@ -42,12 +42,12 @@ namespace PrinoRix
             }
             else
             {
-                ei = 5;
+                status = 5;
                 err_cnt = 1;
                 rcp_rec_dt = new DshRcpS15F18Rsp();
                 rcp_rec_dt.set_init_info(WinAPI.OP_YES, // OP_YES / OP_NO
                                        "rcp_body",				// file name
-                                       ei);				// status(sync mode:0)
+                                       status);				// status(sync mode:0)
                 // On a decode failure one error is added, with code 2.
                 for (int i = 0; i < err_cnt; i++)
                 {

@@ -21,10 +21,10 @@ namespace PrinoRix
 
             int err_count = 0;
             int ack_c16 = 0;
-            int[] err_idx = new int[256];
+            int[] err_code = new int[256];
             string[] err_str = new string[256];
             int prjid_count = 0;
-            string[] ok_prjid = new string[256];;
+            string[] ok_prjid = new string[256];
 
 		int ei = pid.decode(ref smsg);
 
@@ -35,9 +35,9 @@ namespace PrinoRix
                     {
                         // The arrays grow to the list size so err_count and prjid_count cannot run
                         // past them.
-                        if (pid.count > err_idx.Length)
+                        if (pid.count > err_code.Length)
                         {
-                            err_idx = new int[pid.count];
+                            err_code = new int[pid.count];
                             err_str = new string[pid.count];
                             ok_prjid = new string[pid.count];
                         }
@@ -47,7 +47,7 @@ namespace PrinoRix
                             ei = dp.delete(pid.list[i]);
                             if (ei < 0)
                             {
-                                err_idx[err_count] = i;
+                                err_code[err_count] = i;
                                 err_str[err_count] = pid.list[i];
                                 err_count++;
 
@@ -65,7 +65,7 @@ namespace PrinoRix
                             if (ack_c16 == 0)
                             {
                                 err_count = 1;
-                                err_idx[0] = 5;
+                                err_code[0] = 5;
                                 err_str[0] = "TestError";
                             }
                         }
@@ -75,7 +75,7 @@ namespace PrinoRix
                         {
                             for(int i=0; i<err_count; i++) 
                             {
-                                rp.add_error(err_idx[i], err_str[i]);
+                                rp.add_error(err_code[i], err_str[i]);
                             }
                         }
                         for(int i=0; i<prjid_count; i++) 
@@ -89,21 +89,21 @@ namespace PrinoRix
                         // indexes stay in range.
                         OutLog("  delete all prj");
 			DshPrj tp = new DshPrj();
-                        string[] str1 = new string[256];
-                        string[] str2 = new string[256];
+                        string[] id_list = new string[256];
+                        string[] name_list = new string[256];
                         int j, count;
-                        count = tp.get_id_list(str1, str2, 256);
+                        count = tp.get_id_list(id_list, name_list, 256);
                         for(j=0; j<count; j++) 
                         {
-                            ei = tp.delete(str1[j]);
+                            ei = tp.delete(id_list[j]);
                             if (ei < 0)
                             {
-                                err_idx[err_count] = 1;
-                                err_str[err_count++] = str1[j];
+                                err_code[err_count] = 1;
+                                err_str[err_count++] = id_list[j];
                             }
                             else 
                             {
-                                ok_prjid[prjid_count++] = str1[j];
+                                ok_prjid[prjid_count++] = id_list[j];
                             }
                         }
                         // When every delete succeeds the code is 1; otherwise it stays 0 and the
@@ -124,7 +124,7 @@ namespace PrinoRix
 
                     for(int i=0; i<err_count; i++) 
                     {
-                        rp.add_error(err_idx[i], err_str[i]);
+                        rp.add_error(err_code[i], err_str[i]);
                     }
 
                 }

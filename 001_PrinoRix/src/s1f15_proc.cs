@@ -13,7 +13,7 @@ namespace PrinoRix
         formMain.fm.OutLog(" S1F15 : Offline Request\n");
         int control_mode = 0;
 
-        DshSV sv = new DshSV(8194u);
+        DshSV sv = new DshSV(eng_id.SV_ControlState);
         int ackc1 = sv.set_value(control_mode);
 	// A failed status change is only logged, and the local mode and reply go ahead anyway.
 	if (ackc1 < 0)

@@ -14,7 +14,7 @@ namespace PrinoRix
         formMain.fm.OutLog(" S1F17 : Online Request\n");
         int control_mode = 1;
 
-        DshSV sv = new DshSV(8194u);
+        DshSV sv = new DshSV(eng_id.SV_ControlState);
         int ackc1 = sv.set_value(control_mode);
 	// A failed status change is logged only, and the mode change and reply still go ahead.
 	if (ackc1 < 0)

@@ -16,10 +16,10 @@ namespace PrinoRix
         /// </summary>
         static public void s1f1(uint trid, ref DSHMSG smsg)
         {
-            DshEC dec_ec = new DshEC(1u);
+            DshEC dec_ec = new DshEC(eng_id.EC_Mdln);
             string mdl = DshLib.ptr_to_string(dec_ec.value, dec_ec.format);
 
-            dec_ec.set_id(2u);
+            dec_ec.set_id(eng_id.EC_SoftRev);
             string swver = DshLib.ptr_to_string(dec_ec.value, dec_ec.format);
             dec_ec.Dispose();
 
@@ -35,9 +35,9 @@ namespace PrinoRix
             ms.length = 64;
 
             HSMS.D_InitItemPut(ref ms);
-            HSMS.D_PutItem(ref ms, 0, IntPtr.Zero, 2);
-            HSMS.D_PutItem(ref ms, 16, mdl, 6);
-            HSMS.D_PutItem(ref ms, 16, swver, 6);
+            HSMS.D_PutItem(ref ms, HSMS.SECS2_FMT_LIST, IntPtr.Zero, 2);
+            HSMS.D_PutItem(ref ms, DV.A, mdl, 6);
+            HSMS.D_PutItem(ref ms, DV.A, swver, 6);
 
             DshEngine.send_response(trid, ref ms);
 

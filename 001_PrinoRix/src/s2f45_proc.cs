@@ -29,7 +29,7 @@ namespace PrinoRix
         {
           for (int i = 0; i < list_class.count; i++)
           {
-            DshEngClass.DshLimit limit = (DshEngClass.DshLimit)list_class.list[i];
+            DshEngClass.DshLimit limit = list_class.list[i];
             ei = limit.set();
             if (ei < 0)
             {

@@ -12,20 +12,20 @@ namespace PrinoRix
     {
       OutLog("  S2F49 : Enhanced Remote Command Received");
 
-      DshEngClass.DshERCmd recive = new DshEngClass.DshERCmd();
+      DshEngClass.DshERCmd received = new DshEngClass.DshERCmd();
       DshEngClass.DshRCmdRsp ack_info;
       int result = 0;
       int ack_count = 0;
 
-      int ei = recive.decode(ref smsg);
+      int ei = received.decode(ref smsg);
       if (ei == 0)
       {
-        disp_erc_info.disp_DshERCmd(ref recive);
+        disp_erc_info.disp_DshERCmd(ref received);
         result = formAckSet.get_ack_data(6);
         if(result != 0)
         {
           // With a nonzero operator code, one error entry goes out for each received parameter.
-          ack_count = recive.count;
+          ack_count = received.count;
         }
         ack_info = new DshEngClass.DshRCmdRsp(result);
         if (ack_count > 0)
@@ -35,20 +35,20 @@ namespace PrinoRix
             string str = "?????";
             // A parameter holding one value is reported by that value's name, and otherwise by its
             // parameter name.
-            if (recive.list[i].count == 1)
+            if (received.list[i].count == 1)
             {
-              if (recive.count > i)
+              if (received.count > i)
               {
-                str = recive.list[i].para_list[0].name;
+                str = received.list[i].para_list[0].name;
               }
               // Error numbering starts at 2, so the first parameter is reported as 2.
               ack_info.add_ack(str, i+2);
             }
             else
             {
-              if (recive.count > i)
+              if (received.count > i)
               {
-                str = recive.list[i].cp_name;
+                str = received.list[i].cp_name;
               }
               ack_info.add_ack(str, i+2);
             }

@@ -36,7 +36,7 @@ namespace PrinoRix
       int ei = received_tx.decode(ref smsg);         
       if (ei == 0)
       {               
-        disp_car_act_info.disp_DshCardAction(ref received_tx);
+        disp_car_act_info.disp_DshCarAction(ref received_tx);
         // The operator code decides the reply whatever the action was; only action 11 does any
         // work.
         result = formAckSet.get_ack_data (7);
@@ -102,7 +102,7 @@ namespace PrinoRix
       {
         int load_state = DshWpInfo.get_load_state();
         if (load_state == (int)formMain.CYCLE.CS_WAIT_FOR_HOST || load_state == (int)formMain.CYCLE.CS_WAIT_FOR_CARRIERREMOVED)
-          DshWpInfo.send_wp_msg(1, 785, 0, 0, IntPtr.Zero, IntPtr.Zero);
+          DshWpInfo.send_wp_msg(DshWpInfo.ATTR_LOAD, DshWpInfo.REQ_MSG_S3F17, 0, 0, IntPtr.Zero, IntPtr.Zero);
       }
       return;
     }
@@ -167,26 +167,26 @@ namespace PrinoRix
     // Only the first lot ID and first substrate ID are published as status values.
     if (ListLength(info.list[pos].content_map.lotid_list) > 0)
     {
-      sv = new DshEngClass.DshSV(8207u);
+      sv = new DshEngClass.DshSV(eng_id.SV_LotId);
       sv.set_value(info.list[pos].content_map.lotid_list[0]);
     }
 
     if (ListLength(info.list[pos].content_map.subst_list) > 0)
     {
-      sv = new DshEngClass.DshSV(8208u);
+      sv = new DshEngClass.DshSV(eng_id.SV_SubstID);
       sv.set_value(info.list[pos].content_map.subst_list[0]);
     }
 
     pos = info.get_attr_pos(10);
     if (pos >= 0)
     {
-      sv = new DshEngClass.DshSV(8211u);
+      sv = new DshEngClass.DshSV(eng_id.SV_CarUsage);
       sv.set_value(info.list[pos].usage);
     }
     pos = info.get_attr_pos(6);
     if (pos >= 0)
     {
-      sv = new DshEngClass.DshSV(8212u);
+      sv = new DshEngClass.DshSV(eng_id.SV_CarLocation);
       sv.set_value(info.list[pos].location);
     }
 
@@ -244,7 +244,7 @@ namespace PrinoRix
         OutLog("  Do_ProceedWithCarrier capacity=" + car_class.capacity);
         // Slot entries are made only up to the smallest of the capacity and the three list
         // lengths; for example a capacity of 25 with 12 slot IDs gives 12.
-        int map_count = Math.Min((int)pinfo.capacity, ListLength(pinfo.slot_map.slotid_list));
+        int map_count = Math.Min(pinfo.capacity, ListLength(pinfo.slot_map.slotid_list));
         map_count = Math.Min(map_count, ListLength(pinfo.content_map.lotid_list));
         map_count = Math.Min(map_count, ListLength(pinfo.content_map.subst_list));
         for (int i = 0; i < map_count; i++)

@@ -17,12 +17,12 @@ namespace PrinoRix
       int err_count = 0;
       DshEngClass.DshPortActionRsp err_info;
 
-      DshEngClass.DshPortGroupAction recive_tx = new DshEngClass.DshPortGroupAction();
+      DshEngClass.DshPortGroupAction received_tx = new DshEngClass.DshPortGroupAction();
 
-      int ei = recive_tx.decode(ref smsg);
+      int ei = received_tx.decode(ref smsg);
       if (ei == 0)
       {
-        disp_port.disp_DshPortGroupAction(ref recive_tx);
+        disp_port.disp_DshPortGroupAction(ref received_tx);
 
         result = formAckSet.get_ack_data(8);
         if (result != 0)

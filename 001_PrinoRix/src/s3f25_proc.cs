@@ -16,12 +16,12 @@ namespace PrinoRix
       int err_count = 0;
       DshEngClass.DshPortActionRsp err_info;
 
-      DshEngClass.DshPortAction recive_tx = new DshEngClass.DshPortAction();
+      DshEngClass.DshPortAction received_tx = new DshEngClass.DshPortAction();
 
-      int ei = recive_tx.decode(ref smsg);
+      int ei = received_tx.decode(ref smsg);
       if (ei == 0)
       {
-        disp_port.disp_DshPortAction(ref recive_tx);
+        disp_port.disp_DshPortAction(ref received_tx);
 
         result = formAckSet.get_ack_data(9);
         if (result != 0)

@@ -37,9 +37,9 @@ namespace PrinoRix
           // An empty port list means both load ports take the new mode.
           if (received_tx.count == 0) // update two lp s
           {
-            sv.set_id(8221u);
+            sv.set_id(eng_id.SV_Access1ModeStatus);
             sv.set_value(mode);
-            sv.set_id(8222u);
+            sv.set_id(eng_id.SV_Access2ModeStatus);
             sv.set_value(mode);
           }
           else
@@ -49,12 +49,12 @@ namespace PrinoRix
               // Only ports 1 and 2 map to status values; other port numbers are ignored.
               if (received_tx.port_list[i] == 1)
               {
-                sv.set_id(8221u);
+                sv.set_id(eng_id.SV_Access1ModeStatus);
                 sv.set_value(mode);
               }
               else if (received_tx.port_list[i] == 2)
               {
-                sv.set_id(8222u);
+                sv.set_id(eng_id.SV_Access2ModeStatus);
                 sv.set_value(mode);
               }
             }

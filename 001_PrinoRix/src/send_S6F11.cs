@@ -104,16 +104,16 @@ namespace PrinoRix
     {
       formMain.fm.OutLog("  ! callback_send_S6f11() end_status = " + end_status + "\n");
 
-      DshEngClass.DshCE obj = new DshEngClass.DshCE();
-      obj.set_ceid(ceid);
+      DshEngClass.DshCE ce = new DshEngClass.DshCE();
+      ce.set_ceid(ceid);
 
-      formMain.fm.OutLog("    ceid = " + ceid.ToString() + "  " + obj.name + "\n");
+      formMain.fm.OutLog("    ceid = " + ceid.ToString() + "  " + ce.name + "\n");
 
       // confirm Setting of Display information after event transfer
       if ((end_status == 0) && (formCE.disp_ce_mode == (int)(formMain.CE_CONTENT_KIND.CE_INOUT_BIT)))
       {
         DshEngClass.DshCeContent content_class = new DshEngClass.DshCeContent();
-        int ret = obj.get_content(out content_class);
+        int ret = ce.get_content(out content_class);
         if (ret == 0)
         {
           disp_ce_info.disp_DshCeContent(ref content_class);
@@ -122,7 +122,7 @@ namespace PrinoRix
         content_class.Dispose();        // release
       }
 
-      obj.Dispose();
+      ce.Dispose();
       formMain.fm.OutLog("\n");
 
     }

@@ -818,8 +818,8 @@ namespace PrinoRix
         // For S6F11 ---------------------------------------
         private void setup_CE_group()
         {
-            DshEngClass.DshCE   v = new DshEngClass.DshCE();
-            ceid_count = v.get_id_list(ceid_list, ce_name_list, MAX_ID);
+            DshEngClass.DshCE   ce = new DshEngClass.DshCE();
+            ceid_count = ce.get_id_list(ceid_list, ce_name_list, MAX_ID);
 
             cbCE.Items.Clear();
             if(ceid_count > 0)
@@ -828,7 +828,7 @@ namespace PrinoRix
                     cbCE.Items.Add(ce_name_list[x]);
                 cbCE.Text = ce_name_list[0];
             }
-            v.Dispose();
+            ce.Dispose();
         }
 
         private void btnCEList_Click(object sender, EventArgs e)
@@ -932,7 +932,7 @@ namespace PrinoRix
             m_class.Dispose();
         }
 
-        // For S5F11 ---------------------------------------
+        // For S5F1 ---------------------------------------
         private void setup_AL_group()
         {
             DshEngClass.DshAlarm al = new DshEngClass.DshAlarm();
@@ -970,11 +970,11 @@ namespace PrinoRix
         private void send_s5f1(int alid_index)
         {
             uint alid = alid_list[alid_index];
-            DshEngClass.DshS5F1Send m_str = new DshEngClass.DshS5F1Send(alid);
-            int ei = m_str.send(DshEngClass.DshAlarm.ALCD_SET, cback_s5f1, 611);
+            DshEngClass.DshS5F1Send s5f1_msg = new DshEngClass.DshS5F1Send(alid);
+            int ei = s5f1_msg.send(DshEngClass.DshAlarm.ALCD_SET, cback_s5f1, 611);
             OutLog("  send_s5f1() alid  = " + alid.ToString() + "  " + al_name_list[alid_index]);
             OutLog("    ei = " + ei.ToString());
-            m_str.Dispose();
+            s5f1_msg.Dispose();
         }
 
         private static int callback_AlarmSend(int end_status, uint alid ,uint upara)
@@ -1004,11 +1004,11 @@ namespace PrinoRix
         {
             uint alid = Convert.ToUInt32(para);
 
-            DshEngClass.DshAlarm       m_ce = new DshEngClass.DshAlarm(alid);
-            DshEngClass.DshS5F1Send    m_str = new DshEngClass.DshS5F1Send(alid);
-            int ei = m_str.send_wait(alid,  DshEngClass.DshAlarm.ALCD_SET);
+            DshEngClass.DshAlarm       al = new DshEngClass.DshAlarm(alid);
+            DshEngClass.DshS5F1Send    send_s5f1_wait = new DshEngClass.DshS5F1Send(alid);
+            int ei = send_s5f1_wait.send_wait(alid,  DshEngClass.DshAlarm.ALCD_SET);
 
-            IntPtr ip = Marshal.StringToCoTaskMemAnsi("  S5F1 send_wait() alid =" + alid.ToString() + "  " + m_ce.name);
+            IntPtr ip = Marshal.StringToCoTaskMemAnsi("  S5F1 send_wait() alid =" + alid.ToString() + "  " + al.name);
             SendMessage(h_main, WM_log, ip, 0);
             Marshal.FreeCoTaskMem(ip);
 
@@ -1016,8 +1016,8 @@ namespace PrinoRix
             SendMessage(h_main, WM_log, ip, 0);
             Marshal.FreeCoTaskMem(ip);
 
-            m_ce.Dispose();
-            m_str.Dispose();
+            al.Dispose();
+            send_s5f1_wait.Dispose();
         }
 
         // For Disp Id List Ver2.2 ---------------
