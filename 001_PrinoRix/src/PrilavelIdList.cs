@@ -24,9 +24,9 @@ namespace PrinoRix
         /// <summary>
         /// Sizes are fixed here; nothing grows the arrays later.
         /// </summary>
-        public PrilavelIdList(int n1, int n2, int n3)
+        public PrilavelIdList(int id_size, int str_id_size, int name_size)
         {
-            init_list(n1, n2, n3);
+            init_list(id_size, str_id_size, name_size);
         }
 
         ~PrilavelIdList()
@@ -37,19 +37,19 @@ namespace PrinoRix
         /// A count of zero or less leaves that array unallocated, so it stays null or keeps its
         /// previous contents.
         /// </summary>
-        public void init_list(int n1, int n2, int n3)
+        public void init_list(int id_size, int str_id_size, int name_size)
         {
-            id_count = n1;
-            if(n1 > 0)
-                id_list = new UInt32[n1];
+            id_count = id_size;
+            if(id_size > 0)
+                id_list = new UInt32[id_size];
 
-            str_id_count = n2;
-            if (n2 > 0)
-                str_id_list = new string[n2];
+            str_id_count = str_id_size;
+            if (str_id_size > 0)
+                str_id_list = new string[str_id_size];
 
-            name_count = n3;
-            if (n3 > 0)
-                name_list = new string[n3];
+            name_count = name_size;
+            if (name_size > 0)
+                name_list = new string[name_size];
         }
 
         /// <summary>
@@ -85,10 +85,10 @@ namespace PrinoRix
             if (!ck_i(i, str_id_count)) return "";
             return str_id_list[i];
         }
-        public void set_name(int i, string id)
+        public void set_name(int i, string name)
         {
             if (!ck_i(i, name_count)) return;
-            name_list[i] = id;
+            name_list[i] = name;
         }
         public string get_name(int i)
         {
@@ -127,17 +127,17 @@ namespace PrinoRix
 
         public UInt32 get_id_by_name(string name)
         {
-            int b = search_name(name);
-            if (ck_i(b, id_count)) return id_list[b];
+            int index = search_name(name);
+            if (ck_i(index, id_count)) return id_list[index];
             // UInt32.MaxValue is the same not-found value get_id uses.
             return UInt32.MaxValue;
         }
         public string get_name_by_id(UInt32 id)
         {
-            int b = search_id(id);
+            int index = search_id(id);
             // The id's index is reused in name_list, so both arrays must be filled in the same
             // order.
-            if (ck_i(b, name_count)) return name_list[b];
+            if (ck_i(index, name_count)) return name_list[index];
             return "";
         }
 

@@ -83,18 +83,17 @@ namespace PrinoRix
         public const int REQ_MSG_S1F17 = 273; /* select user equipment constants */
         public const int REQ_MSG_S3F17 = 785; /* start process */
         public const int REQ_MSG_S3F23 = 791; /* material ready event */
-        public const int REQ_MSG_S15F13 = 3853; /* pause */
-        public const int REQ_MSG_S16F11 = 4107; /* stop */
-        public const int REQ_MSG_S14F9 = 3593; /* Continue verify ID request */
-        public const int REQ_MSG_S14F11 = 3595; /* Continue read slotmap request */
+        public const int REQ_MSG_S15F13 = 3853; /* recipe create */
+        public const int REQ_MSG_S16F11 = 4107; /* process job create */
+        public const int REQ_MSG_S14F9 = 3593; /* control job create */
+        public const int REQ_MSG_S14F11 = 3595; /* control job delete */
         public const int RSP_MSG_S6F12 = 1547; /* event report ack */
         public const int REQ_LOAD = 0x8000;
         public const int REQ_PROC = 0x8001;
         public const int REQ_UNLOAD = 0x8002;
         public const int REQ_STOP = 0xfffe;
         public const int REQ_ERR_STOP = 0xffff;
-        // ホストメッセージから WP へ送るイベント (送り先 STATE_2 = Proc WP)
-        public const int STATE_2 = ATTR_PROC;
+        // ホストメッセージから WP へ送るイベント (送り先 ATTR_PROC = Proc WP)
         public const int EV_RCP_SET = REQ_MSG_S15F13;
         public const int EV_PRJ_REQ = REQ_MSG_S16F11;
         public const int EV_CJ_WAIT = REQ_MSG_S14F9;
@@ -319,10 +318,10 @@ namespace PrinoRix
             info.para2 = para2;
             info.para3 = para3;
 
-            IntPtr strP;
+            IntPtr msg_ptr;
             int size = Marshal.SizeOf(info);
-            strP = Marshal.AllocCoTaskMem(size);
-            Marshal.StructureToPtr(info, strP, false);
+            msg_ptr = Marshal.AllocCoTaskMem(size);
+            Marshal.StructureToPtr(info, msg_ptr, false);
 
 
 
@@ -330,7 +329,7 @@ namespace PrinoRix
             switch (attr)
             {
                 case DshWpInfo.ATTR_LOAD:
-                    DshWpInfo.wp_load.msg_queue.put(strP);
+                    DshWpInfo.wp_load.msg_queue.put(msg_ptr);
                     // After stop_load the thread has ended, so the message only stays queued.
                     if (DshWpInfo.wp_load.trigEvent != null)
                     {
@@ -339,7 +338,7 @@ namespace PrinoRix
                     break;
 
                 case DshWpInfo.ATTR_PROC:
-                    DshWpInfo.wp_proc.msg_queue.put(strP);
+                    DshWpInfo.wp_proc.msg_queue.put(msg_ptr);
                     if (DshWpInfo.wp_proc.trigEvent != null)
                     {
                         DshWpInfo.wp_proc.trigEvent.Set();
@@ -347,7 +346,7 @@ namespace PrinoRix
                     break;
 
                 case DshWpInfo.ATTR_UNLOAD:
-                    DshWpInfo.wp_unload.msg_queue.put(strP);
+                    DshWpInfo.wp_unload.msg_queue.put(msg_ptr);
                     if (DshWpInfo.wp_unload.trigEvent != null)
                     {
                         DshWpInfo.wp_unload.trigEvent.Set();
@@ -362,23 +361,23 @@ namespace PrinoRix
     public class wp_func
     {
         // メッセージ待ち(メッセージを受け取る)
-        public static int wait_msg(ref int abort_flag, ref DshList msg_queue, ref DshWpInfo.DSH_WP_MSG wp_info)
+        public static int wait_msg(ref int abort_flag, ref DshList msg_queue, ref DshWpInfo.DSH_WP_MSG msg)
         {
-            IntPtr qmsg;
-            qmsg = new IntPtr();
+            IntPtr msg_ptr;
+            msg_ptr = new IntPtr();
             while (abort_flag == 0)
             {
                 // Polls every 10 ms instead of blocking, so that a change to abort_flag is noticed
                 // even when no message comes in.
-                qmsg = msg_queue.get();
-                if (qmsg != IntPtr.Zero) break;
+                msg_ptr = msg_queue.get();
+                if (msg_ptr != IntPtr.Zero) break;
 
                 Thread.Sleep(10);
             }
             if (abort_flag != 0) return (-1);
 
-            wp_info = (DshWpInfo.DSH_WP_MSG)Marshal.PtrToStructure(qmsg, typeof(DshWpInfo.DSH_WP_MSG));
-            Marshal.FreeCoTaskMem(qmsg);
+            msg = (DshWpInfo.DSH_WP_MSG)Marshal.PtrToStructure(msg_ptr, typeof(DshWpInfo.DSH_WP_MSG));
+            Marshal.FreeCoTaskMem(msg_ptr);
 
             return 0;
         }
@@ -567,7 +566,7 @@ namespace PrinoRix
 
                             System.Threading.Thread.Sleep(1000);    // SIM用 端子ﾊｰﾄﾞｳｪｱの挙動模擬
 
-                            WinAPI.SendMessage(h_main, 3020, 1, 0);
+                            WinAPI.SendMessage(h_main, formMain.WM_WP_LOAD, 1, 0);
                             // Ports alternate on each load request: 1, 2, 1, 2 and so on.
                             // next_port starts at 1, so the first load uses port 1.
                             port = next_port;
@@ -576,13 +575,13 @@ namespace PrinoRix
                             else
                                 next_port = 1;
                             // Monitor表示 初期化
-                            send_monitor_msg(3007, -1);
-                            send_monitor_msg(3008, "");
-                            send_monitor_msg(3009, "");
-                            send_monitor_msg(3010, "");
-                            send_monitor_msg(3011, "");
-                            send_monitor_msg(3012, "");
-                            send_monitor_msg(3029, 0);
+                            send_monitor_msg(formMonitor.WM_CARID_INDEX, -1);
+                            send_monitor_msg(formMonitor.WM_RCPID, "");
+                            send_monitor_msg(formMonitor.WM_PRJID, "");
+                            send_monitor_msg(formMonitor.WM_CJID, "");
+                            send_monitor_msg(formMonitor.WM_CAR_USAGE, "");
+                            send_monitor_msg(formMonitor.WM_CAR_LOCATION, "");
+                            send_monitor_msg(formMonitor.WM_RESET, 0);
                             send_monitor_msg(3020, port);
                             DshWpInfo.set_port(port);
                             // VAR_PORT must be set before each port event so that the event report
@@ -630,7 +629,7 @@ namespace PrinoRix
                     // message. Docking is shown with the carrier ID still unknown.
                     case DshWpInfo.SOPE_LOAD_END:
                         send_monitor_msg(3021, 0);
-                        WinAPI.SendMessage(h_monitor, 3001, 1, port);
+                        WinAPI.SendMessage(h_monitor, formMonitor.WM_PORT_LAMP, 1, port);
                         send_monitor_pt_dock("???", " ", " ");
                         ei = send_s6f11_wait(DshEngClass.CEID.CE_LoadMaterialArrived);
                         if (ei != 0)
@@ -663,7 +662,7 @@ namespace PrinoRix
                         sv_class.set_value(carid);
                         // The index is sent rather than the ID text, so the receiving side
                         // identifies the carrier by its position in the cycle.
-                        send_monitor_msg(3007, index);// RW 側に CARID を通知
+                        send_monitor_msg(formMonitor.WM_CARID_INDEX, index);// RW 側に CARID を通知
 
                         ei = send_s6f11_wait(DshEngClass.CEID.CE_LoadWaitingForHost);
                         if (ei != 0)
@@ -685,8 +684,8 @@ namespace PrinoRix
                             // car_class is replaced by an instance for this carrier ID, and that
                             // instance is disposed right after its location and usage are read.
                             car_class = new DshEngClass.DshCar(carid);
-                            send_monitor_msg(3012, car_class.location); // RW 側に CARINFO を通知
-                            send_monitor_msg(3011, car_class.usage);  // RW 側に CARINFO を通知
+                            send_monitor_msg(formMonitor.WM_CAR_LOCATION, car_class.location); // RW 側に CARINFO を通知
+                            send_monitor_msg(formMonitor.WM_CAR_USAGE, car_class.usage);  // RW 側に CARINFO を通知
                             car_class.Dispose();
 
                             // The association status must be set before set_SV_value so that the
@@ -783,7 +782,7 @@ namespace PrinoRix
                             set_state(DshWpInfo.SOPE_LOAD_IDLE);
                             // Sends 3020 with wParam 0 to the main form; the start of the sequence
                             // sent it with 1.
-                            WinAPI.SendMessage(h_main, 3020, 0, 0);
+                            WinAPI.SendMessage(h_main, formMain.WM_WP_LOAD, 0, 0);
                             disp_state(" SlotMap照合完了, ﾎｽﾄ Process Program待ち");
                         }
                         break;
@@ -849,15 +848,15 @@ namespace PrinoRix
             IntPtr strP;
 
             strP = Marshal.StringToCoTaskMemAnsi(pt_txt);
-            WinAPI.SendMessage(h_monitor, 3030, strP, port);
+            WinAPI.SendMessage(h_monitor, formMonitor.WM_PT_TEXT, strP, port);
             Marshal.FreeCoTaskMem(strP);
 
             strP = Marshal.StringToCoTaskMemAnsi(dock_txt);
-            WinAPI.SendMessage(h_monitor, 3031, strP, port);
+            WinAPI.SendMessage(h_monitor, formMonitor.WM_DOCK_TEXT, strP, port);
             Marshal.FreeCoTaskMem(strP);
 
             strP = Marshal.StringToCoTaskMemAnsi(work_txt);
-            WinAPI.SendMessage(h_monitor, 3032, strP, port);
+            WinAPI.SendMessage(h_monitor, formMonitor.WM_WORK_TEXT, strP, port);
             Marshal.FreeCoTaskMem(strP);
         }
 
@@ -869,7 +868,7 @@ namespace PrinoRix
 
             IntPtr strP;
             strP = Marshal.StringToCoTaskMemAnsi(str);
-            WinAPI.SendMessage(h_monitor, 3003, strP, 0);
+            WinAPI.SendMessage(h_monitor, formMonitor.WM_STATE, strP, 0);
             Marshal.FreeCoTaskMem(strP);
         }
 
@@ -900,7 +899,6 @@ namespace PrinoRix
             if (state >= DshWpInfo.SOPE_READ_CARID &&
                 state <= DshWpInfo.SOPE_UNLOAD_START)
             {
-                car_class.id = carid;
                 car_class.id = carid;
                 ei = car_class.set_id_status(load_carid_status);
                 OutLog("      SetCarIdStatus ei=" + ei.ToString());

@@ -174,42 +174,42 @@ namespace PrinoRix
 
                 wait_flag = 0;
                 DshCj
-                    cj_class2;
+                    cj_class;
 
                 switch (state)
                 {
                     case (int)DshWpInfo.DSH_STATE.DOSE_MAP_WAIT:
                         // Any other code leaves the state unchanged and the loop waits again.
-                        if (qmsg.code == 3853)
+                        if (qmsg.code == DshWpInfo.EV_RCP_SET)
                         {
                             // 1 here and 0 after the control job is deleted bracket one carrier on
                             // the main form.
-                            WinAPI.SendMessage(h_main, 3021, 1, 0);
+                            WinAPI.SendMessage(h_main, formMain.WM_WP_PROC, 1, 0);
                             port = DshWpInfo.get_port();
                             carid = DshWpInfo.get_carid();
                             send_monitor_pt_dock("", "", carid);
                             rcpid = DshWpInfo.get_rcpid();
-                            sv_class.set_id(8226u);
+                            sv_class.set_id(eng_id.SV_PPID);
                             sv_class.set_value(rcpid);
-                            send_monitor_msg(3008, rcpid);
+                            send_monitor_msg(formMonitor.WM_RCPID, rcpid);
                             set_state((int)DshWpInfo.DSH_STATE.DOSE_MAP_READY);
                             disp_state(" Process Program Ready, ﾎｽﾄ Process Job待ち");
                         }
                         break;
                     case (int)DshWpInfo.DSH_STATE.DOSE_MAP_READY:
-                        if (qmsg.code == 4107)
+                        if (qmsg.code == DshWpInfo.EV_PRJ_REQ)
                         { 
                             prjid = DshWpInfo.get_prjid();
                             // Each set_id selects the variable that the next set_value writes.
                             // Both pairs are written before send_s6f11_wait; keep writes ahead of
                             // the event when adding reports.
-                            sv_class.set_id(8227u);
+                            sv_class.set_id(eng_id.SV_PrjID);
                             sv_class.set_value(prjid);
-                            send_monitor_msg(3009, prjid);
+                            send_monitor_msg(formMonitor.WM_PRJID, prjid);
                             prj_state = "PRJOBPOOLED";
-                            sv_class.set_id(8228u);
+                            sv_class.set_id(eng_id.SV_PrjState);
                             sv_class.set_value(prj_state);
-                            ei = send_s6f11_wait(15801u);
+                            ei = send_s6f11_wait(eng_id.CE_PrJobPooled);
                             // Any nonzero ei is a failure; the job stops in its current state.
                             if (ei != 0)
                             {
@@ -221,23 +221,23 @@ namespace PrinoRix
                         }
                         break;
                     case (int)DshWpInfo.DSH_STATE.PRJOB_CREATED:
-                        if (qmsg.code == 3593)
+                        if (qmsg.code == DshWpInfo.EV_CJ_WAIT)
                         {
                             cjid = DshWpInfo.get_cjid();
                             // The control job is stored as queued and disposed before its ID is
                             // reported.
-                            cj_class2 = new DshCj(cjid);
+                            cj_class = new DshCj(cjid);
                             cj_state = (int)DshWpInfo.DSH_CJOB_STATE.CJOB_QUEUED;
-                            cj_class2.state = cj_state;
-                            cj_class2.set();
-                            cj_class2.Dispose();
+                            cj_class.state = cj_state;
+                            cj_class.set();
+                            cj_class.Dispose();
                         
-                            sv_class.set_id(8229u);
+                            sv_class.set_id(eng_id.SV_CJID);
                             sv_class.set_value(cjid);
-                            send_monitor_msg(3010, cjid);
-                            sv_class.set_id(8230u);
+                            send_monitor_msg(formMonitor.WM_CJID, cjid);
+                            sv_class.set_id(eng_id.SV_CjState);
                             sv_class.set_value(cj_state);
-                            ei = send_s6f11_wait(15809u);
+                            ei = send_s6f11_wait(eng_id.CE_CJobSelected);
                             if (ei != 0)
                             {
                                 error_abort("S6F11 send error CEID = CE_CJobSelected");
@@ -254,40 +254,40 @@ namespace PrinoRix
                         // returned 0; the first failure stops the rest of the chain.
                         send_monitor_msg(3025, 0);
                         cj_state = (int)DshWpInfo.DSH_CJOB_STATE.CJOB_EXECUTING;
-                        sv_class.set_id(8230u);
+                        sv_class.set_id(eng_id.SV_CjState);
                         sv_class.set_value(cj_state);
                         disp_state(" 処理中, 処理終了待ち");
-                        ei = send_s6f11_wait(15810u);
+                        ei = send_s6f11_wait(eng_id.CE_ExecBegan);
                         if (ei != 0)
                         {
                             error_abort("S6F11 send error CEID = CE_ExecBegan");
                             break;
                         }
                         prj_state = "SETTINGUP";
-                        sv_class.set_id(8228u);
+                        sv_class.set_id(eng_id.SV_PrjState);
                         sv_class.set_value(prj_state);
-                        ei = send_s6f11_wait(15811u);
+                        ei = send_s6f11_wait(eng_id.CE_PrJobSetup);
                         if (ei != 0)
                         {
                             error_abort("S6F11 send error CEID = CE_PrJobSetup");
                             break;
                         }
-                        ei = send_s6f11_wait(15812u);
+                        ei = send_s6f11_wait(eng_id.CE_CarInAccess);
                         if (ei != 0)
                         {
                             error_abort("S6F11 send error CEID = CE_CarInAccess");
                             break;
                         }
-                        ei = send_s6f11_wait(15814u);
+                        ei = send_s6f11_wait(eng_id.CE_SubstInProcess);
                         if (ei != 0)
                         {
                             error_abort("S6F11 send error CEID = CE_SubstInProcess");
                             break;
                         }
                         prj_state = "PROCESSING";
-                        sv_class.set_id(8228u);
+                        sv_class.set_id(eng_id.SV_PrjState);
                         sv_class.set_value(prj_state);
-                        ei = send_s6f11_wait(15815u);
+                        ei = send_s6f11_wait(eng_id.CE_PrJobProcessing);
                         if (ei != 0)
                         {
                             error_abort("S6F11 send error CEID = CE_PrJobProcessing");
@@ -303,29 +303,29 @@ namespace PrinoRix
                         send_monitor_msg(3026, 0);
                         // Sends 2 with the port as lParam; WpUnload sends 0 for the same port when
                         // the carrier leaves.
-                        WinAPI.SendMessage(h_monitor, 3001, 2, port);
+                        WinAPI.SendMessage(h_monitor, formMonitor.WM_PORT_LAMP, 2, port);
                         load_car_access_status = 2;
                         sv_class.set_id(8221u);
                         sv_class.set_value(load_car_access_status);
-                        ei = send_s6f11_wait(15816u);
+                        ei = send_s6f11_wait(eng_id.CE_SubstProcessingComplete);
                         if (ei != 0)
                         {
                             error_abort("S6F11 send error CEID = CE_SubstProcessingComplete");
                             break;
                         }
                         prj_state = "PROCCOMPLETE";
-                        sv_class.set_id(8228u);
+                        sv_class.set_id(eng_id.SV_PrjState);
                         sv_class.set_value(prj_state);
-                        ei = send_s6f11_wait(15817u);
+                        ei = send_s6f11_wait(eng_id.CE_ProcessingComplete);
                         if (ei != 0)
                         {
                             error_abort("S6F11 send error CEID = CE_ProcessingComplete");
                             break;
                         }
                         prj_state = "PRJOBCOMPLETE";
-                        sv_class.set_id(8228u);
+                        sv_class.set_id(eng_id.SV_PrjState);
                         sv_class.set_value(prj_state);
-                        ei = send_s6f11_wait(15825u);
+                        ei = send_s6f11_wait(eng_id.CE_PrJobComplete);
                         if (ei != 0)
                         {
                             error_abort("S6F11 send error CEID = CE_PrJobComplete");
@@ -348,15 +348,15 @@ namespace PrinoRix
                         // wait_flag stays 0 after this step, so the next state waits for a host
                         // message.
                         cj_state = (int)DshWpInfo.DSH_CJOB_STATE.CJOB_COMPLETED;
-                        sv_class.set_id(8230u);
+                        sv_class.set_id(eng_id.SV_CjState);
                         sv_class.set_value(cj_state);
-                        cj_class2 = new DshCj();
-                        cj_class2.id = cjid;
-                        cj_class2.state = cj_state;
-                        cj_class2.set();
-                        cj_class2.Dispose();
+                        cj_class = new DshCj();
+                        cj_class.id = cjid;
+                        cj_class.state = cj_state;
+                        cj_class.set();
+                        cj_class.Dispose();
                         Thread.Sleep(10);
-                        ei = send_s6f11_wait(15826u);
+                        ei = send_s6f11_wait(eng_id.CE_CJobComplete);
                         if (ei != 0)
                         {
                             error_abort("S6F11 send error CEID = CE_CJobComplete");
@@ -367,29 +367,29 @@ namespace PrinoRix
                         Thread.Sleep(10);
                         break;
                     case (int)DshWpInfo.DSH_STATE.CJOB_COMPLETED:
-                        if (qmsg.code == 3595)
+                        if (qmsg.code == DshWpInfo.EV_CJ_DEL)
                         {
-                            cj_class2 = new DshCj();
-                            cj_class2.delete(cjid);
-                            cj_class2.Dispose();
+                            cj_class = new DshCj();
+                            cj_class.delete(cjid);
+                            cj_class.Dispose();
                             // After deletion, the control job variable reads queued again for the
                             // next carrier.
                             cj_state = (int)DshWpInfo.DSH_CJOB_STATE.CJOB_QUEUED;
-                            sv_class.set_id(8230u);
+                            sv_class.set_id(eng_id.SV_CjState);
                             sv_class.set_value(cj_state);
-                            ei = send_s6f11_wait(15827u);
+                            ei = send_s6f11_wait(eng_id.CE_CJobDeleted);
                             if (ei != 0)
                             {
                                 error_abort("S6F11 send error CEID = CE_CJobDeleted");
                                 break;
                             }
                          
-                            WinAPI.SendMessage(h_main, 3021, 0, 0);
-                            // Posts code 32770, the code WpUnload waits for in LOAD_UNLOCK_REQ;
+                            WinAPI.SendMessage(h_main, formMain.WM_WP_PROC, 0, 0);
+                            // Posts REQ_UNLOAD, the code WpUnload waits for in LOAD_UNLOCK_REQ;
                             // this hands the carrier to the unload worker.
                             DshWpInfo.send_wp_msg(
-                                3,
-                                32770,
+                                DshWpInfo.ATTR_UNLOAD,
+                                DshWpInfo.REQ_UNLOAD,
                                 0,
                                 0,
                                 IntPtr.Zero,
@@ -458,15 +458,15 @@ namespace PrinoRix
                 c_str;
 
             c_str = System.Runtime.InteropServices.Marshal.StringToCoTaskMemAnsi(pt_txt);
-            WinAPI.SendMessage(h_monitor, 3030, c_str, port);
+            WinAPI.SendMessage(h_monitor, formMonitor.WM_PT_TEXT, c_str, port);
             System.Runtime.InteropServices.Marshal.FreeCoTaskMem(c_str);
 
             c_str = System.Runtime.InteropServices.Marshal.StringToCoTaskMemAnsi(dock_txt);
-            WinAPI.SendMessage(h_monitor, 3031, c_str, port);
+            WinAPI.SendMessage(h_monitor, formMonitor.WM_DOCK_TEXT, c_str, port);
             System.Runtime.InteropServices.Marshal.FreeCoTaskMem(c_str);
 
             c_str = System.Runtime.InteropServices.Marshal.StringToCoTaskMemAnsi(work_txt);
-            WinAPI.SendMessage(h_monitor, 3032, c_str, port);
+            WinAPI.SendMessage(h_monitor, formMonitor.WM_WORK_TEXT, c_str, port);
             System.Runtime.InteropServices.Marshal.FreeCoTaskMem(c_str);
         }
         void
@@ -477,10 +477,10 @@ namespace PrinoRix
 
             // Monitor state -1 suppresses only the status text; other monitor messages still go
             // out.
-            if (DshWpInfo.get_monitor_state() == -1)
+            if (DshWpInfo.get_monitor_state() == DshWpInfo.SOPE_INACTIVE)
                 return;
             c_str = System.Runtime.InteropServices.Marshal.StringToCoTaskMemAnsi(str);
-            WinAPI.SendMessage(h_monitor, 3003, c_str, 0);
+            WinAPI.SendMessage(h_monitor, formMonitor.WM_STATE, c_str, 0);
             System.Runtime.InteropServices.Marshal.FreeCoTaskMem(c_str);
         }
         void

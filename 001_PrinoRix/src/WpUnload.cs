@@ -139,8 +139,8 @@ namespace PrinoRix
                     if (abort_flag != 0)
                         break;
                     ei = wp_func.wait_msg(ref abort_flag, ref msg_queue, ref qmsg);
-                    // Code 65534 ends the thread in any state, the same way stop_unload does.
-                    if (qmsg.code == 65534)
+                    // REQ_STOP ends the thread in any state, the same way stop_unload does.
+                    if (qmsg.code == DshWpInfo.REQ_STOP)
                         abort_flag = 1;
                     if (abort_flag != 0)
                         break;
@@ -153,13 +153,13 @@ namespace PrinoRix
                 switch (state)
                 {
                     case (int)DshWpInfo.DSH_STATE.LOAD_UNLOCK_REQ:
-                        // 32770 is the code WpProc posts after its control job is deleted; other
+                        // REQ_UNLOAD is the code WpProc posts after its control job is deleted; other
                         // codes are ignored here.
-                        if (qmsg.code == 32770)
+                        if (qmsg.code == DshWpInfo.REQ_UNLOAD)
                         {
                             // 1 here and 0 at the end of CARRIER_COMPLETED bracket one unload on
                             // the main form.
-                            WinAPI.SendMessage(h_main, 3022, 1, 0);
+                            WinAPI.SendMessage(h_main, formMain.WM_WP_UNLOAD, 1, 0);
                             carid = DshWpInfo.get_carid();
                             port = DshWpInfo.get_port();
                             send_monitor_pt_dock("", carid, "");
@@ -172,28 +172,28 @@ namespace PrinoRix
                         send_monitor_msg(3027, 0);
                         // Sent in this order, each only after the previous one returned 0; the
                         // first failure stops the chain and the thread.
-                        ei = send_s6f11_wait(15828u);
+                        ei = send_s6f11_wait(eng_id.CE_CloseFoup);
                         if (ei != 0)
                         {
                             error_abort("S6F11 send error CEID = CE_CloseFoup");
                             break;
                         }
-                        ei = send_s6f11_wait(15829u);
+                        ei = send_s6f11_wait(eng_id.CE_CarComplete);
                         if (ei != 0)
                         {
                             error_abort("S6F11 send error CEID = CE_CarComplete");
                             break;
                         }
-                        ei = send_s6f11_wait(15856u);
+                        ei = send_s6f11_wait(eng_id.CE_ReadyToUnload);
                         if (ei != 0)
                         {
                             error_abort("S6F11 send error CEID = CE_ReadyToUnload");
                             break;
                         }
                         // Written only after all three events went out.
-                        int cj_state0 = 3;
-                        sv_class.set_id(8206u);
-                        sv_class.set_value(cj_state0);
+                        int transfer_status = 3;
+                        sv_class.set_id(eng_id.SV_TransferStatus);
+                        sv_class.set_value(transfer_status);
                         set_state((int)DshWpInfo.DSH_STATE.CARRIER_COMPLETED);
                         disp_state(" 搬出開始");
                         wait_flag = 1;
@@ -203,45 +203,45 @@ namespace PrinoRix
                         send_monitor_pt_dock(carid, "", "");
                         // Each status value is written ahead of the event that follows it; keep
                         // that order.
-                        int pp_ex_status0 = 1;
-                        sv_class.set_id(8199u);
-                        sv_class.set_value(pp_ex_status0);
-                        ei = send_s6f11_wait(15792u);
+                        int load_transfer_status = 1;
+                        sv_class.set_id(eng_id.SV_LoadPortTransferStatus);
+                        sv_class.set_value(load_transfer_status);
+                        ei = send_s6f11_wait(eng_id.CE_LoadTransferBlocked);
                         if (ei != 0)
                         {
                             error_abort("S6F11 send error CEID = CE_LoadTransferBlocked");
                             break;
                         }
-                        ei = send_s6f11_wait(15858u);
+                        ei = send_s6f11_wait(eng_id.CE_MaterialRemoved);
                         if (ei != 0)
                         {
                             error_abort("S6F11 send error CEID = CE_MaterialRemoved");
                             break;
                         }
-                        load_port_association_status = 0;
-                        sv_class.set_id(8204u);
+                        load_port_association_status = ASSOCIATION_STATE.NOT_ASSOCIATED;
+                        sv_class.set_id(eng_id.SV_LoadPortAssociationStatus);
                         sv_class.set_value(load_port_association_status);
-                        ei = send_s6f11_wait(15861u);
+                        ei = send_s6f11_wait(eng_id.CE_LoadNotAssociated);
                         if (ei != 0)
                         {
                             error_abort("S6F11 send error CEID = CE_LoadNotAssociated");
                             break;
                         }
-                        WinAPI.SendMessage(h_monitor, 3001, 0, port);
+                        WinAPI.SendMessage(h_monitor, formMonitor.WM_PORT_LAMP, 0, port);
                         send_monitor_pt_dock("", "", "");
                         // Cycle time and count are shown before the state returns to
                         // LOAD_UNLOCK_REQ.
                         disp_cycle_time();
                         disp_state(" 搬出完了, Ready to load");
                         set_state((int)DshWpInfo.DSH_STATE.LOAD_UNLOCK_REQ);
-                        WinAPI.SendMessage(h_main, 3022, 0, 0);
-                        // With no end reservation, it posts 32768 and waits for the next carrier.
-                        // With one, it sends 3013 to the main form and ends this thread once the
+                        WinAPI.SendMessage(h_main, formMain.WM_WP_UNLOAD, 0, 0);
+                        // With no end reservation, it posts REQ_LOAD and waits for the next carrier.
+                        // With one, it sends WM_WP_END to the main form and ends this thread once the
                         // switch is left, with no log line.
                         if (DshWpInfo.get_end_reservation() == 0)
                             DshWpInfo.send_wp_msg(
-                                1,
-                                32768,
+                                DshWpInfo.ATTR_LOAD,
+                                DshWpInfo.REQ_LOAD,
                                 0,
                                 0,
                                 IntPtr.Zero,
@@ -249,7 +249,7 @@ namespace PrinoRix
                             );
                         else
                         {
-                            WinAPI.SendMessage(h_main, 3013, 0, 0);
+                            WinAPI.SendMessage(h_main, formMain.WM_WP_END, 0, 0);
                             abort_flag = 1;
                         }
                         break;
@@ -293,15 +293,15 @@ namespace PrinoRix
                 c_str;
 
             c_str = System.Runtime.InteropServices.Marshal.StringToCoTaskMemAnsi(pt_txt);
-            WinAPI.SendMessage(h_monitor, 3030, c_str, port);
+            WinAPI.SendMessage(h_monitor, formMonitor.WM_PT_TEXT, c_str, port);
             System.Runtime.InteropServices.Marshal.FreeCoTaskMem(c_str);
 
             c_str = System.Runtime.InteropServices.Marshal.StringToCoTaskMemAnsi(dock_txt);
-            WinAPI.SendMessage(h_monitor, 3031, c_str, port);
+            WinAPI.SendMessage(h_monitor, formMonitor.WM_DOCK_TEXT, c_str, port);
             System.Runtime.InteropServices.Marshal.FreeCoTaskMem(c_str);
 
             c_str = System.Runtime.InteropServices.Marshal.StringToCoTaskMemAnsi(work_txt);
-            WinAPI.SendMessage(h_monitor, 3032, c_str, port);
+            WinAPI.SendMessage(h_monitor, formMonitor.WM_WORK_TEXT, c_str, port);
             System.Runtime.InteropServices.Marshal.FreeCoTaskMem(c_str);
         }
         void
@@ -311,10 +311,10 @@ namespace PrinoRix
                 c_str;
 
             // Monitor state -1 suppresses only the status text.
-            if (DshWpInfo.get_monitor_state() == -1)
+            if (DshWpInfo.get_monitor_state() == DshWpInfo.SOPE_INACTIVE)
                 return;
             c_str = System.Runtime.InteropServices.Marshal.StringToCoTaskMemAnsi(str);
-            WinAPI.SendMessage(h_monitor, 3003, c_str, 0);
+            WinAPI.SendMessage(h_monitor, formMonitor.WM_STATE, c_str, 0);
             System.Runtime.InteropServices.Marshal.FreeCoTaskMem(c_str);
         }
         void
@@ -332,12 +332,12 @@ namespace PrinoRix
                 c_str;
 
             c_str = System.Runtime.InteropServices.Marshal.StringToCoTaskMemAnsi(str);
-            WinAPI.SendMessage(h_monitor, 3006, c_str, 0);
+            WinAPI.SendMessage(h_monitor, formMonitor.WM_CYCLE_TIME, c_str, 0);
             System.Runtime.InteropServices.Marshal.FreeCoTaskMem(c_str);
 
             // Bumped before it is read, so the monitor gets the new total: a count of 4 becomes 5.
             DshWpInfo.bump_wp_count();
-            WinAPI.SendMessage(h_monitor, 3004, DshWpInfo.get_wp_count(), 0);
+            WinAPI.SendMessage(h_monitor, formMonitor.WM_COUNT, DshWpInfo.get_wp_count(), 0);
         }
         void
             OutLog(string str)

@@ -8,7 +8,7 @@ namespace PrinoRix
 	{
 		//----- バックアップファイルの点検
 
-		public static void ExamineBackupFile(formMain fm, int x, string bkup_file_name)
+		public static void ExamineBackupFile(formMain fm, int check_kind, string bkup_file_name)
 		{
 
 		    int result = 0;
@@ -27,8 +27,8 @@ namespace PrinoRix
 		    fail_path = fail_path.PadRight(128, ' ');
 
 		    // Case 0 checks every backup and logs the result here; 1 to 11 each check one kind,
-		    // and any other x leaves result at 0.
-		    switch (x) {
+		    // and any other check_kind leaves result at 0.
+		    switch (check_kind) {
 		        case 0:
 		            result = DshEngine.check_backup_all(bkup_file_dir, ref fail_path);
 		            fm.OutLog(" Backup File Check Result = " + result.ToString());
@@ -85,12 +85,12 @@ namespace PrinoRix
 
 		    // The single checks are reported through disp_check_result, which also reads the file
 		    // details from DshEngine.
-		    if (x != 0) {
-		        disp_check_result(fm, x, result, bkup_file_name);
+		    if (check_kind != 0) {
+		        disp_check_result(fm, check_kind, result, bkup_file_name);
 		    }
 		}
 
-		private static void disp_check_result(formMain fm, int x, int ei, string bkup_file_name)
+		private static void disp_check_result(formMain fm, int check_kind, int ei, string bkup_file_name)
 		{
 		    fm.OutLog("");
 		    fm.OutLog("  check_backup_" + bkup_file_name + "  : result = " + ei.ToString());

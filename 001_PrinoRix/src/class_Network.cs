@@ -10,7 +10,7 @@ namespace PrinoRix
 
 		public class_Network()			// コンストラクタ
 		{
-			int nux = 0;
+			int address_count = 0;
 
 			// ホスト名を取得
 			host_name = System.Net.Dns.GetHostName();
@@ -20,12 +20,12 @@ namespace PrinoRix
 			System.Net.IPAddress[] host_address = System.Net.Dns.GetHostAddresses(host_name);
 
 			// The count and the addresses both come from GetHostEntry.
-			nux = host_entry.AddressList.Length;
+			address_count = host_entry.AddressList.Length;
 
-			if (nux > 0) {
-				ip_list = new string[nux];
+			if (address_count > 0) {
+				ip_list = new string[address_count];
 
-				for (int i = 0; i < nux; i++) {
+				for (int i = 0; i < address_count; i++) {
 					if (host_entry.AddressList[i].AddressFamily == System.Net.Sockets.AddressFamily.InterNetwork) {
 						// Only IPv4 addresses are kept, so ip_count can be smaller than
 						// ip_list.Length and entries past it stay null.

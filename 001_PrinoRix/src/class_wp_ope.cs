@@ -16,12 +16,11 @@ namespace PrinoRix
 
         public static void start_WP(formMain fm, DshEngClass.DshEngine eng_class)
         {
-            // Sends custom window messages 3020, 3021 and 3022 to the main form before the workers
-            // start.
-            IntPtr hancle = fm.Handle;
-            WinAPI.SendMessage(hancle, 3020, 0, 0);
-            WinAPI.SendMessage(hancle, 3021, 0, 0);
-            WinAPI.SendMessage(hancle, 3022, 0, 0);
+            // Tells the main form that the three workers are idle before they start.
+            IntPtr h_main = fm.Handle;
+            WinAPI.SendMessage(h_main, formMain.WM_WP_LOAD, 0, 0);
+            WinAPI.SendMessage(h_main, formMain.WM_WP_PROC, 0, 0);
+            WinAPI.SendMessage(h_main, formMain.WM_WP_UNLOAD, 0, 0);
             DshWpInfo.reset_end_reservation();
 
             // The monitor window is created once and kept for later runs.
@@ -49,7 +48,7 @@ namespace PrinoRix
             f_WpUnload.start_unload();
             /***** event *****/
             System.Threading.Thread.Sleep(10);
-            DshWpInfo.send_wp_msg(1, 32768, 0, 0, IntPtr.Zero, IntPtr.Zero);
+            DshWpInfo.send_wp_msg(DshWpInfo.ATTR_LOAD, DshWpInfo.REQ_LOAD, 0, 0, IntPtr.Zero, IntPtr.Zero);
             f_WpLoad.trigEvent.Set();
             return;
         }
@@ -67,18 +66,18 @@ namespace PrinoRix
             DshEngClass.DshSV sv = new DshEngClass.DshSV(8235);  /*** ControlState 	 ***/
             sv.set_value(mode);
 
-            WinAPI.SendMessage(f_monitor.Handle, 3013, mode, 0);
+            WinAPI.SendMessage(f_monitor.Handle, formMonitor.WM_CONTROL_MODE, mode, 0);
 
             mode = 1;
             DshWpInfo.set_access_mode(mode);
 
             // One DshSV object is reused for both ids by changing its id before each set_value.
-            sv.set_id(8221); /*** CarrierAccessing  ***/
+            sv.set_id(eng_id.SV_Access1ModeStatus);
             sv.set_value(mode);
-            sv.set_id(8222); /*** SlotMapStatus     ***/
+            sv.set_id(eng_id.SV_Access2ModeStatus);
             sv.set_value(mode);
 
-            WinAPI.SendMessage(f_monitor.Handle, 3014, mode, 0);
+            WinAPI.SendMessage(f_monitor.Handle, formMonitor.WM_ACCESS_MODE, mode, 0);
 
             sv.Dispose();
             return;
@@ -95,10 +94,10 @@ namespace PrinoRix
                 f_WpProc.stop_proc();
                 f_WpUnload.stop_unload();
 
-                // Sends message 65534 to workers 1, 2 and 3 after each one has been stopped.
-                DshWpInfo.send_wp_msg(1, 65534, 0, 0, IntPtr.Zero, IntPtr.Zero);
-                DshWpInfo.send_wp_msg(2, 65534, 0, 0, IntPtr.Zero, IntPtr.Zero);
-                DshWpInfo.send_wp_msg(3, 65534, 0, 0, IntPtr.Zero, IntPtr.Zero);
+                // Sends REQ_STOP to the load, proc and unload workers after each one has been stopped.
+                DshWpInfo.send_wp_msg(DshWpInfo.ATTR_LOAD, DshWpInfo.REQ_STOP, 0, 0, IntPtr.Zero, IntPtr.Zero);
+                DshWpInfo.send_wp_msg(DshWpInfo.ATTR_PROC, DshWpInfo.REQ_STOP, 0, 0, IntPtr.Zero, IntPtr.Zero);
+                DshWpInfo.send_wp_msg(DshWpInfo.ATTR_UNLOAD, DshWpInfo.REQ_STOP, 0, 0, IntPtr.Zero, IntPtr.Zero);
             }
         }
     }

@@ -129,46 +129,46 @@ namespace PrinoRix
             return no;
         }
 
-        public void dsh_stop_timer(int x)
+        public void dsh_stop_timer(int timer_no)
         {
             System.Threading.Monitor.Enter(syncObject);
-            do_stop_timer(x);
+            do_stop_timer(timer_no);
             System.Threading.Monitor.Exit(syncObject);
         }
 
         /// <summary>
-        /// Takes slot x out of the active list and puts the slot back on the free list; its event
+        /// Takes slot timer_no out of the active list and puts the slot back on the free list; its event
         /// stays open until the slot is used again. Callers must hold syncObject.
         /// </summary>
-        private static void do_stop_timer(int x)
+        private static void do_stop_timer(int timer_no)
         {
             int no = nil;
             int prev = nil;
             int ptr = top_ptr;
-            if (top_ptr == x)
+            if (top_ptr == timer_no)
             {
-                top_ptr = ctb[x].next;
-                no = x;
+                top_ptr = ctb[timer_no].next;
+                no = timer_no;
             }
             else if (ptr != nil)
             {
                 prev = top_ptr;
                 no = ctb[ptr].next;
-                while (no != nil && no != x)
+                while (no != nil && no != timer_no)
                 {
                     prev = no;
                     no = ctb[no].next;
                 }
             }
-            // When x is not in the active list nothing changes.
+            // When timer_no is not in the active list nothing changes.
             if (no != nil)
             {
                 if (prev != nil)
                 {
-                    ctb[prev].next = ctb[x].next;
+                    ctb[prev].next = ctb[timer_no].next;
                 }
-                ctb[x].next = free_ptr;
-                free_ptr = x;
+                ctb[timer_no].next = free_ptr;
+                free_ptr = timer_no;
             }
         }
 
@@ -190,14 +190,14 @@ namespace PrinoRix
         /// <summary>
         /// Blocks the caller until the tick signals this slot's event.
         /// </summary>
-        public void wait_event(int tn)
+        public void wait_event(int timer_no)
         {
-            ctb[tn].evid.WaitOne();
+            ctb[timer_no].evid.WaitOne();
         }
 
-        public void set_event(int tn)
+        public void set_event(int timer_no)
         {
-            ctb[tn].evid.Set();
+            ctb[timer_no].evid.Set();
         }
 
         /// <summary>

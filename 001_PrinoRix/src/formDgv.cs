@@ -203,7 +203,7 @@ namespace PrinoRix {
       protected override void WndProc(ref Message m) {
 
       switch(m.Msg) {
-      case 3018:
+      case formTimerValue.WM_TIMER_VALUE:
 	// WParam holds the interval in seconds.
 	time_interval	  			   =(int)m.WParam;
 	timer1.Interval	  			   =time_interval*1000;  // 秒

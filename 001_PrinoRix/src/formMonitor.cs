@@ -14,26 +14,26 @@ namespace PrinoRix
     public class formMonitor : Form
     {
         // text messages (wParam = ANSI string)
-        const int WM_STATE          = 3003;     // WP state text
-        const int WM_CYCLE_TIME     = 3006;     // "N sec"
-        const int WM_RCPID          = 3008;
-        const int WM_PRJID          = 3009;
-        const int WM_CJID           = 3010;
-        const int WM_CAR_USAGE      = 3011;
-        const int WM_CAR_LOCATION   = 3012;
-        const int WM_TERM_MSG       = 3015;     // S10F3 text
-        const int WM_PT_TEXT        = 3030;     // port lParam: pt / dock / work
-        const int WM_DOCK_TEXT      = 3031;
-        const int WM_WORK_TEXT      = 3032;
+        internal const int WM_STATE          = 3003;     // WP state text
+        internal const int WM_CYCLE_TIME     = 3006;     // "N sec"
+        internal const int WM_RCPID          = 3008;
+        internal const int WM_PRJID          = 3009;
+        internal const int WM_CJID           = 3010;
+        internal const int WM_CAR_USAGE      = 3011;
+        internal const int WM_CAR_LOCATION   = 3012;
+        internal const int WM_TERM_MSG       = 3015;     // S10F3 text
+        internal const int WM_PT_TEXT        = 3030;     // port lParam: pt / dock / work
+        internal const int WM_DOCK_TEXT      = 3031;
+        internal const int WM_WORK_TEXT      = 3032;
         // number messages (wParam = int)
-        const int WM_PORT_LAMP      = 3001;     // 0 empty, 1 arrived, 2 processed; lParam = port
-        const int WM_COUNT          = 3004;     // completed carriers
-        const int WM_CARID_INDEX    = 3007;     // -1 clear, 0..2
-        const int WM_CONTROL_MODE   = 3013;     // 0 off-line, 1 on-line
-        const int WM_ACCESS_MODE    = 3014;     // 0 manual, 1 auto
+        internal const int WM_PORT_LAMP      = 3001;     // 0 empty, 1 arrived, 2 processed; lParam = port
+        internal const int WM_COUNT          = 3004;     // completed carriers
+        internal const int WM_CARID_INDEX    = 3007;     // -1 clear, 0..2
+        internal const int WM_CONTROL_MODE   = 3013;     // 0 off-line, 1 on-line
+        internal const int WM_ACCESS_MODE    = 3014;     // 0 manual, 1 auto
         const int WM_STEP_FIRST     = 3020;     // load start (wParam = port) ..
         const int WM_STEP_LAST      = 3028;     // .. unload
-        const int WM_RESET          = 3029;
+        internal const int WM_RESET          = 3029;
 
         static readonly string[] step_text = {
             "Load start", "Docked", "CARID read", "FOUP open", "SlotMap read",

@@ -10,7 +10,7 @@ namespace PrinoRix
     /// </summary>
     public class formTimerValue : Form
     {
-        const int WM_TIMER_VALUE = 3018;        // formDgv.WndProc
+        internal const int WM_TIMER_VALUE = 3018;        // formDgv.WndProc
 
         public int cur_time_value;              // seconds, shown when the dialog opens
         public IntPtr f_h;                      // window that gets the new value

@@ -28,7 +28,7 @@ namespace PrinoRix
                     // The monitor window receives the text as an ANSI copy; the copy is freed once
                     // SendMessage returns, because SendMessage waits for the window to handle it.
                     IntPtr ptr = Marshal.StringToCoTaskMemAnsi(tmsg.text);
-                    WinAPI.SendMessage(DshWpInfo.wp_monitor.Handle, 3015, ptr, 0);
+                    WinAPI.SendMessage(DshWpInfo.wp_monitor.Handle, formMonitor.WM_TERM_MSG, ptr, 0);
                     Marshal.FreeCoTaskMem(ptr);
                 }
             }

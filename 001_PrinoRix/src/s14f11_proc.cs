@@ -34,7 +34,7 @@ namespace PrinoRix
                     // deletion; the deletion itself happens in any state.
                     if (proc_st == DshWpInfo.PROC_STATE_CJ_DEL_READY)
                     {
-                        DshWpInfo.send_wp_msg(DshWpInfo.STATE_2,
+                        DshWpInfo.send_wp_msg(DshWpInfo.ATTR_PROC,
                                                        DshWpInfo.EV_CJ_DEL,
                                                        0, 0,
                                                        IntPtr.Zero,

@@ -76,7 +76,7 @@ namespace PrinoRix
                 if (proc_st == DshWpInfo.PROC_STATE_CJ_CREATING)
                 {
                     DshWpInfo.set_cjid(wk_cjid);
-                    DshWpInfo.send_wp_msg(DshWpInfo.STATE_2,
+                    DshWpInfo.send_wp_msg(DshWpInfo.ATTR_PROC,
                                                    DshWpInfo.EV_CJ_WAIT,
                                                    0, 0,
                                                    IntPtr.Zero,

@@ -68,7 +68,7 @@ namespace PrinoRix
                 if (proc_st == DshWpInfo.PROC_STATE_RCP_CREATING)
                 {
                     DshWpInfo.set_rcpid(wk_rcpid);
-                    DshWpInfo.send_wp_msg(DshWpInfo.STATE_2,
+                    DshWpInfo.send_wp_msg(DshWpInfo.ATTR_PROC,
                                                     DshWpInfo.EV_RCP_SET,
                                                     0, 0,
                                                     IntPtr.Zero,

@@ -80,7 +80,7 @@ namespace PrinoRix
                 if (current_state == DshWpInfo.PROC_STATE_PRJ_CREATING)
                 {
                      DshWpInfo.set_prjid(wk_prjid);
-                     DshWpInfo.send_wp_msg(DshWpInfo.STATE_2,
+                     DshWpInfo.send_wp_msg(DshWpInfo.ATTR_PROC,
                                                     DshWpInfo.EV_PRJ_REQ,
                                                     0, 0,
                                                     IntPtr.Zero,

@@ -22,7 +22,7 @@ namespace PrinoRix
 	DshWpInfo.set_control_mode(control_mode);
         if(DshWpInfo.wp_monitor != null)
         {
-            WinAPI.SendMessage(DshWpInfo.wp_monitor.Handle, 3013, control_mode, 0);
+            WinAPI.SendMessage(DshWpInfo.wp_monitor.Handle, formMonitor.WM_CONTROL_MODE, control_mode, 0);
         }
 
         int ack = formAckSet.get_ack_data(0);

@@ -63,7 +63,7 @@ namespace PrinoRix
           // The monitor window is told of the mode only when it exists, and only on acceptance.
           if (DshWpInfo.wp_monitor != null)
           {
-            WinAPI.SendMessage(DshWpInfo.wp_monitor.Handle, 3014, mode, 0);
+            WinAPI.SendMessage(DshWpInfo.wp_monitor.Handle, formMonitor.WM_ACCESS_MODE, mode, 0);
           }
         }
         err_info = new DshEngClass.DshPortAccessRsp(result, err_count);

@@ -49,10 +49,10 @@ namespace PrinoRix
         /// 0 when it is idle again. WM_WP_END comes when the unload WP ended the cycle after an end
         /// reservation.
         /// </summary>
-        private const int WM_WP_END         = 3013;
-        private const int WM_WP_LOAD        = 3020;
-        private const int WM_WP_PROC        = 3021;
-        private const int WM_WP_UNLOAD      = 3022;
+        internal const int WM_WP_END         = 3013;
+        internal const int WM_WP_LOAD        = 3020;
+        internal const int WM_WP_PROC        = 3021;
+        internal const int WM_WP_UNLOAD      = 3022;
 
         // for Log Monitor2 start
         private const string LogMonEXE      = @"..\logmon2\logmon2.exe";
