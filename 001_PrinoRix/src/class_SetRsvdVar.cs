@@ -19,7 +19,7 @@ namespace PrinoRix
             int step = 0;
 
             step = step + 1;
-            err = eng_class.set_reserved_ceid(0, 2);
+            err = eng_class.set_reserved_ceid(DshEngClass.DV.CEX_RSV_COMMUNICATING, DshEngClass.DV.CEX_COMMUNICATING);
             // Here only a negative result counts as failure; zero and positive values both let the
             // chain go on.
             if (err >= 0)
@@ -35,11 +35,11 @@ namespace PrinoRix
                     if (err >= 0)
                     {
                         step = step + 1;
-                        err = eng_class.set_reserved_ecid(0, 1);
+                        err = eng_class.set_reserved_ecid(DshEngClass.DV.ECX_RSV_MDLN, DshEngClass.DV.ECX_MDLN);
                         if (err >= 0)
                         {
                             step = step + 1;
-                            err = eng_class.set_reserved_ecid(1, 2);
+                            err = eng_class.set_reserved_ecid(DshEngClass.DV.ECX_RSV_SOFTREV, DshEngClass.DV.ECX_SOFTREV);
                             if (err >= 0)
                             {
                                 step = step + 1;
@@ -62,11 +62,11 @@ namespace PrinoRix
                                                 // Status variable slots 0 through 10 are each bound
                                                 // once, but not in slot order: slot 10 is bound
                                                 // before 8 and 9.
-                                                err = eng_class.set_reserved_svid(0, 8192);
+                                                err = eng_class.set_reserved_svid(DshEngClass.DV.SVX_RSV_CLOCK, DshEngClass.DV.SVX_CLOCK);
                                                 if (err >= 0)
                                                 {
                                                     step = step + 1;
-                                                    err = eng_class.set_reserved_svid(1, 8193);
+                                                    err = eng_class.set_reserved_svid(DshEngClass.DV.SVX_RSV_COMMUNICATING, DshEngClass.DV.SVX_COMMUNICATING);
                                                     if (err >= 0)
                                                     {
                                                         step = step + 1;

@@ -130,15 +130,15 @@ namespace PrinoRix
 
 				//----- データ表示
 				vlist[0] = (i + 1).ToString();			//	番号
-				vlist[1] = al_class.name;				//	名前
-				vlist[2] = al_class.alid.ToString();		//	ID
+				vlist[CLM_NAME] = al_class.name;				//	名前
+				vlist[CLM_ID] = al_class.alid.ToString();		//	ID
 				if (al_class.enabled)
-					vlist[3] = "o";						//	ALED
+					vlist[CLM_ALED] = "o";						//	ALED
 				else
-					vlist[3] = "x";
+					vlist[CLM_ALED] = "x";
 
-				vlist[4] = al_class.alcd.ToString();		//	ALCD
-				vlist[5] = al_class.altx;					//	ALTX
+				vlist[CLM_ALCD] = al_class.alcd.ToString();		//	ALCD
+				vlist[CLM_ALTX] = al_class.altx;					//	ALTX
 
 				class_dgv.PutRowData(count, vlist);
 				count++;

@@ -137,19 +137,19 @@ namespace PrinoRix
 
 				//----- データ表示
 				vlist[0] = (i + 1).ToString();			//	番号
-				vlist[1] = ce_class.name;				//	名称
-				vlist[2] = ce_class.ceid.ToString();	//	ID
+				vlist[CLM_NAME] = ce_class.name;				//	名称
+				vlist[CLM_ID] = ce_class.ceid.ToString();	//	ID
 				if (ce_class.enabled)
-					vlist[3] = "o";						//	CEED
+					vlist[CLM_CEED] = "o";						//	CEED
 				else
-					vlist[3] = "x";
+					vlist[CLM_CEED] = "x";
 
 				// An event without reports still uses one row, with blank order and report cells.
 				int rp_count = ce_class.rp_count;
 				int j;
 				if (ce_class.rp_count == 0) {
-					vlist[4] = "";
-					vlist[5] = "";
+					vlist[CLM_ORDER] = "";
+					vlist[CLM_REPORT] = "";
 					class_dgv.PutRowData(cnt, vlist);
 					cnt++;
 				}
@@ -159,8 +159,8 @@ namespace PrinoRix
 						// reports fill only the order and report cells, so the name and ID stay
 						// blank on the following rows.
 						if (j == 0) {
-							vlist[4] = j.ToString();
-							vlist[5] = ce_class.rpname_list[j];
+							vlist[CLM_ORDER] = j.ToString();
+							vlist[CLM_REPORT] = ce_class.rpname_list[j];
 							class_dgv.PutRowData(cnt, vlist);
 						}
 						else {

@@ -137,17 +137,17 @@ namespace PrinoRix
 
 				//----- データ表示
 				vlist[0] = (i + 1).ToString();			//	番号
-				vlist[1] = rp_class.name;				//	名称
-				vlist[2] = rp_class.rpid.ToString();		//	ID
+				vlist[CLM_NAME] = rp_class.name;				//	名称
+				vlist[CLM_ID] = rp_class.rpid.ToString();		//	ID
 
 				int vid_count = rp_class.v_count;
 				int j;
 				// A report without variables still fills one row, with blank order, name and VID
 				// cells.
 				if (rp_class.v_count == 0) {
-					vlist[3] = "";
-					vlist[4] = "";
-					vlist[5] = "";
+					vlist[CLM_ORDER] = "";
+					vlist[CLM_VNAME] = "";
+					vlist[CLM_VID] = "";
 					class_dgv.PutRowData(cnt, vlist);
 					cnt++;
 				}
@@ -156,9 +156,9 @@ namespace PrinoRix
 						// Only the first variable row carries the report number, name and ID; the
 						// rows after it fill only the order, VName and VID columns.
 						if (j == 0) {
-							vlist[3] = j.ToString();
-							vlist[4] = rp_class.vname_list[j];
-							vlist[5] = rp_class.vid_list[j].ToString();
+							vlist[CLM_ORDER] = j.ToString();
+							vlist[CLM_VNAME] = rp_class.vname_list[j];
+							vlist[CLM_VID] = rp_class.vid_list[j].ToString();
 							class_dgv.PutRowData(cnt, vlist);
 						}
 						else {

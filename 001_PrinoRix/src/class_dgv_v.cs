@@ -127,7 +127,7 @@ namespace PrinoRix
 			}
 
 			//----- 指定された変数種別に従って取得する
-			DshV x = null;
+			DshV variable = null;
 
 			string[] vlist = new string[N_CLM];
 
@@ -135,21 +135,21 @@ namespace PrinoRix
 			for (i = 0; i < v_count; i++) {
 
 				//----- 名前・固定値取得
-				x = new DshV(id_list[i]);
+				variable = new DshV(id_list[i]);
 
 				//----- データ表示
 				vlist[0] = (i + 1).ToString();
-				vlist[1] = x.name;
-				vlist[2] = x.id.ToString();
-				// The format column and the value text both come from x.format, so each value is
+				vlist[CLM_NAME] = variable.name;
+				vlist[CLM_ID] = variable.id.ToString();
+				// The format column and the value text both come from variable.format, so each value is
 				// converted using its own format.
-				vlist[3] = HSMS.get_ic_name(x.format);
-				vlist[4] = DshLib.ptr_to_string(x.value, x.format);
+				vlist[CLM_FMT] = HSMS.get_ic_name(variable.format);
+				vlist[CLM_VAL] = DshLib.ptr_to_string(variable.value, variable.format);
 
 				class_dgv.PutRowData(i, vlist);
 
 				//----- 領域開放
-				x.Dispose();
+				variable.Dispose();
 			}
 		}
 
@@ -166,7 +166,7 @@ namespace PrinoRix
 			// values.
 			switch (v_index) {
 				//----- EC 変数
-				case 0:
+				case formDgv.XDGV_EC:
 					DshEC ec_class = new DshEC();
 					v_count = ec_class.id_count;
 					if (v_count > 0) {
@@ -178,7 +178,7 @@ namespace PrinoRix
 					break;
 
 				//----- SV 変数
-				case 1:
+				case formDgv.XDGV_SV:
 					DshSV sv_class = new DshSV();
 					v_count = sv_class.id_count;
 					if (v_count > 0) {
@@ -190,7 +190,7 @@ namespace PrinoRix
 					break;
 
 				//----- DV 変数
-				case 2:
+				case formDgv.XDGV_DV:
 					DshDV dv_class = new DshDV();
 					v_count = dv_class.id_count;
 					if (v_count > 0) {
@@ -202,7 +202,7 @@ namespace PrinoRix
 					break;
 
 				//----- V 変数
-				case 3:
+				case formDgv.XDGV_V:
 					DshV v_class = new DshV();
 					v_count = v_class.id_count;
 					if (v_count > 0) {

@@ -44,16 +44,16 @@ namespace PrinoRix
 		{
 		    DateTime dt;
 		    // Pads the name to 20 characters so the " : " separators line up in the log.
-		    string file_path = fname.PadRight(20, ' ');
+		    string padded_name = fname.PadRight(20, ' ');
 		    string path = dir + "\\" + fname;
 
 			// A missing file is logged as N/A and does not throw.
 			if (File.Exists(path)) {
 				dt = File.GetLastWriteTime(path);
-				fm.OutLog("     " + file_path + " : " + dt.ToString());
+				fm.OutLog("     " + padded_name + " : " + dt.ToString());
 			}
 			else {
-				fm.OutLog("     " + file_path + " : N/A");
+				fm.OutLog("     " + padded_name + " : N/A");
 			}
 		}
 	}

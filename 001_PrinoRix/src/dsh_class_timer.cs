@@ -53,7 +53,7 @@ namespace PrinoRix
         void setup_timer(int count)
         {
             MAX_TIMER = count;
-            top_ptr = -1;
+            top_ptr = nil;
             free_ptr = 0;
 
             ctb = new timer_ctb[MAX_TIMER];
@@ -214,8 +214,7 @@ namespace PrinoRix
                 // next is saved first because do_stop_timer below relinks this slot into the free
                 // list.
                 int next = ctb[ptr].next;
-                ref timer_ctb c = ref ctb[ptr];
-                c.t_count--;
+                ctb[ptr].t_count--;
                 // A count that starts at zero fires on the first tick.
                 if (ctb[ptr].t_count <= 0)
                 {

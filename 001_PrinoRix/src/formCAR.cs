@@ -342,12 +342,12 @@ namespace PrinoRix
 				slot_text_blk[index].Name = "txtSlot_" + (index + 1).ToString();
 				slot_text_blk[index].Text = (index + 1).ToString();
 				slot_text_blk[index].Width = 32;
-				int y = index / 10;
-				int x = index % 10;
+				int column = index / 10;
+				int row = index % 10;
 				// Ten boxes per column. For example, index 12 gives column 1, row 2, at X = 237 +
 				// 40 = 277 and Y = 190 + 48 = 238.
-				pos.X = 237 + (y * 40);
-				pos.Y = 190 + (x * 24);
+				pos.X = 237 + (column * 40);
+				pos.Y = 190 + (row * 24);
 				slot_text_blk[index].Location = pos;
 				slot_text_blk[index].TextAlign = HorizontalAlignment.Right;
 			}

@@ -18,7 +18,7 @@ namespace PrinoRix
         /// Receives the S7F23 reply code; it is static because it is passed by ref to the static
         /// callback path.
         /// </summary>
-        private static int ackc7 = (int)0;
+        private static int ackc7 = 0;
         private int id_count = 0;
 
         private DshFPP fpp_class;
@@ -79,8 +79,7 @@ namespace PrinoRix
 
         /// <summary>
         /// Rebuilds cbId from the store, with at most MAX_ID entries. With no IDs the combo shows
-        /// "----" and nothing is selected. Setting SelectedIndex to 0 raises SelectedIndexChanged,
-        /// which calls refresh_val.
+        /// "----" and nothing is selected.
         /// </summary>
         private void setup_list()
         {
@@ -90,11 +89,11 @@ namespace PrinoRix
 
             if (id_count > 0)
             {
-                for (int i = (int)0; i < id_count; i++)
+                for (int i = 0; i < id_count; i++)
                 {
                     this.cbId.Items.Add(id_list[i]);
                 }
-                this.cbId.SelectedIndex = (int)0;
+                this.cbId.SelectedIndex = 0;
             }
         }
 
@@ -127,7 +126,7 @@ namespace PrinoRix
                 ei = fpp_class.alloc_id(pid);
                 OutLog("  fpp_class.alloc_id() ei = " + ei.ToString());
                 setup_list();
-                for (int i = (int)0; i < id_count; i++)
+                for (int i = 0; i < id_count; i++)
                 {
                     if (id_list[i] == pid)
                     {
@@ -143,12 +142,12 @@ namespace PrinoRix
         {
             OutLog("----- ID List ------");
             id_count = fpp_class.get_id_list(id_list, name_list, MAX_ID);
-            if (id_count == (int)0)
+            if (id_count == 0)
             {
                 OutLog("   No ID available");
                 return;
             }
-            for (int i = (int)0; i < id_count; i++)
+            for (int i = 0; i < id_count; i++)
             {
                 OutLog("   " + DshLib.LeftPad(i.ToString(), 3) + ". = " + id_list[i] + "\n");
             }
@@ -167,7 +166,7 @@ namespace PrinoRix
             fpp_class.id = id_list[cbId.SelectedIndex];
             // A nonzero result from set_fppinfo stops the handler before anything is stored.
             int ei = set_fppinfo();
-            if (ei != (int)0)
+            if (ei != 0)
             {
                 return;
             }
@@ -228,7 +227,7 @@ namespace PrinoRix
             int ei = fpp_class.get(id_list[cbId.SelectedIndex]);
             OutLog("  fpp_class.get() ei=" + ei.ToString());
             // Results of 0 or more count as success here; negative results mean failure.
-            if (ei >= (int)0)
+            if (ei >= 0)
             {
                 disp_fpp_class();
             }
@@ -271,7 +270,7 @@ namespace PrinoRix
         /// </summary>
         private string get_id()
         {
-            if (id_count == (int)0)
+            if (id_count == 0)
             {
                 OutLog("  !! no PPID");
                 return "";
@@ -290,7 +289,7 @@ namespace PrinoRix
             }
             // The info is loaded into fpp_class first because the sender is built from it.
             int ei = fpp_class.get(id);
-            if (ei < (int)0)
+            if (ei < 0)
             {
                 OutLog("  ?? " + id + " not found");
                 return;
@@ -302,7 +301,7 @@ namespace PrinoRix
             if (this.cbBlock.SelectedIndex == 0)
             {
                 //userパラメータの値は任意
-                uint upara = (uint)(723);
+                uint upara = 723;
                 ei = s7f23_class.send(ref ackc7, cback_s7f23, upara);
                 OutLog("  s7f23_class.send() ei = " + ei.ToString());
             }
@@ -321,7 +320,7 @@ namespace PrinoRix
         private static int callback_S7F23(int end_status, ref int ackc7, uint upara)
         {
             formMain.fm.OutLog("  ! send s7f23 Callback() end_status = " + end_status.ToString() + "\n");
-            if (end_status == (int)0)
+            if (end_status == 0)
             {
                 formMain.fm.OutLog("     ackc7 = " + ackc7.ToString() + "\n");
             }
@@ -336,7 +335,7 @@ namespace PrinoRix
                 return;
             }
             int ei = this.fpp_class.get(id);
-            if (ei < (int)0)
+            if (ei < 0)
             {
                 OutLog("  ?? " + id + " not found");
                 return;
@@ -346,7 +345,7 @@ namespace PrinoRix
             DshS7F25Send s7f25_class = new DshS7F25Send(id);
 
             // This user value is handed to send and passed back to callback_S7F25.
-            uint upara = (uint)(725);
+            uint upara = 725;
 
             // A fresh buffer is created for every send, and the reply fills it.
             fpp_rsp = new DshFPP();
@@ -363,7 +362,7 @@ namespace PrinoRix
             {
                 ei = s7f25_class.send_wait(ref fpp_rsp);
                 OutLog("  S7F25 send_wait(block mode) ei=" + ei.ToString());
-                if(ei == (int)0)
+                if(ei == 0)
                 {
                    disp_fpp_info.disp_DshFPP(ref fpp_rsp);
                    OutLog("");
@@ -378,7 +377,7 @@ namespace PrinoRix
         private static int callback_S7F25(int end_status, ref DshFPP info, uint upara)
         {
             formMain.fm.OutLog("  ! s7f25_send callback() end_status = " + end_status.ToString() + "\n"); 
-            if (end_status == (int)0)
+            if (end_status == 0)
             {
                 disp_fpp_info.disp_DshFPP(ref info);
             }

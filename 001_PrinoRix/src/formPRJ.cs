@@ -110,9 +110,6 @@ namespace PrinoRix
             Close();
         }
 
-        /// <summary>
-        /// setup_list.
-
         private void setup_list()
         {
             id_count				= obj_info.get_id_list(id_list,name_list,MAX_ID);
@@ -166,25 +163,16 @@ namespace PrinoRix
             ce.Dispose();
         }
 
-        /// <summary>
-        /// OutLog.
-
         private void OutLog(string str)
         {
             formMain.fm.OutLog(str + "\n");
         }
-
-        /// <summary>
-        /// disp_obj_info.
 
         private void disp_obj_info()
         {
             disp_prj_info.disp_DshPrj(ref obj_info);
             OutLog("");
         }
-
-        /// <summary>
-        /// btnAlloc_Click.
 
         private void btnAlloc_Click(object sender, EventArgs e)
         {
@@ -206,9 +194,6 @@ namespace PrinoRix
             }
         }
 
-        /// <summary>
-        /// btnGetList_Click.
-
         private void btnGetList_Click(object sender, EventArgs e)
         {
             id_count				= obj_info.get_id_list(id_list,name_list,MAX_ID);
@@ -220,9 +205,6 @@ namespace PrinoRix
             // The reload resets the selection to the first ID.
             setup_list();
         }
-
-        /// <summary>
-        /// btnSetInfo_Click.
 
         private void btnSetInfo_Click(object sender, EventArgs e)
         {
@@ -247,9 +229,6 @@ namespace PrinoRix
             disp_obj_info();
         }
 
-        /// <summary>
-        /// btnGetInfo_Click.
-
         private void btnGetInfo_Click(object sender, EventArgs e)
         {            
             // This needs a selected ID.
@@ -270,9 +249,6 @@ namespace PrinoRix
 
         }
 
-        /// <summary>
-        /// btnDelIno_Click.
-
         private void btnDelIno_Click(object sender, EventArgs e)
         {            
             if (cbId.SelectedIndex < 0)
@@ -289,18 +265,14 @@ namespace PrinoRix
 
         private void btnSetState_Click(object sender, System.EventArgs e)
         {
-            obj_info.state = System.Convert.ToInt32(cbState.SelectedIndex);
+            obj_info.state = cbState.SelectedIndex;
         }
 
         private void btnGetState_Click(object sender, System.EventArgs e)
         {                        
-            int ei					= obj_info.state;                        
             // The logged prjid is the combo text, which need not be the job obj_info last loaded.
-            OutLog("    prjid = " + cbId.Text + "  state = "+ ei.ToString());
+            OutLog("    prjid = " + cbId.Text + "  state = "+ obj_info.state.ToString());
         }
-
-        /// <summary>
-        /// get_MF.
 
         private int get_MF()
         {
@@ -315,9 +287,6 @@ namespace PrinoRix
             }
             return (int)DshLib.PRJ_MF_TYPES.PMF_OTHERS;
         }
-
-        /// <summary>
-        /// set_prj_info.
 
         private int set_prj_info()
         {
@@ -393,9 +362,6 @@ namespace PrinoRix
                                     
             return 0;
         }
-
-        /// <summary>
-        /// setup_state_list.
 
         private void setup_state_list()
         {

@@ -1005,13 +1005,9 @@ namespace PrinoRix
 			//
 			// RCPstate設定
 			//
-			int state;
-
 			// The value follows the item order: 0 SETUP, 1 READY, 2 SELECTING, 3 STOP. It changes
 			// only the local rcp_class and sends nothing.
-			state = System.Convert.ToInt32(cbState.SelectedIndex);
-
-			rcp_class.state = state;
+			rcp_class.state = cbState.SelectedIndex;
 
 		}
 
@@ -1020,12 +1016,7 @@ namespace PrinoRix
 			//
 			// RCPstate取得
 			//
-			int state;
-
-
-			state = rcp_class.state;
-
-			this.OutLog("    rcpid = " + cbId.Text + "  state = " + state.ToString());
+			this.OutLog("    rcpid = " + cbId.Text + "  state = " + rcp_class.state.ToString());
 
 		}
 
@@ -1188,11 +1179,10 @@ namespace PrinoRix
 		{
 			// シーケンス9.3.2.13
 			int ei;
-			// This local recipe shadows the field. It is loaded fresh by the chosen ID, and the
-			// field's contents are left untouched.
-			DshEngClass.DshRecipe rcp_class = new DshEngClass.DshRecipe(cbId.Text);
+			// The recipe is loaded fresh by the chosen ID, and the field rcp_class is left untouched.
+			DshEngClass.DshRecipe rcp = new DshEngClass.DshRecipe(cbId.Text);
 
-			ei = rcp_class.get();
+			ei = rcp.get();
 			if (ei < 0)
 			{
 				this.OutLog("  !! rcp " + cbId.Text + " information not got");
@@ -1203,7 +1193,7 @@ namespace PrinoRix
 
 			// The message is built from the recipe just read, so the recipe must be fetched
 			// successfully before this line.
-			DshEngClass.DshS15F13Send s15f13_class = new DshEngClass.DshS15F13Send(0, ref rcp_class);
+			DshEngClass.DshS15F13Send s15f13_class = new DshEngClass.DshS15F13Send(0, ref rcp);
 
 			if (this.cbBlock.SelectedIndex == 0)
 			{
@@ -1229,7 +1219,7 @@ namespace PrinoRix
 				}
 			}
 			s15f13_class.Dispose();
-			rcp_class.Dispose();
+			rcp.Dispose();
 			return;
 		}
 

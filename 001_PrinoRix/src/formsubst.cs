@@ -197,18 +197,18 @@ namespace PrinoRix
             }
         }
 
-        private void set_loc_hist(DshSubst h_class)
+        private void set_loc_hist(DshSubst subst)
         {
             // This rebuilds h_list from the object's history starting at index 0. Entries added
             // locally with LocHist追加 are overwritten.
             h_count = 0;
-            int n = h_class.hist_count;
+            int n = subst.hist_count;
             for(int i=0; i< n; i++)
             {
                 h_list[h_count] = new DshLocHist(
-                    h_class.hist_list[i].location,
-                    h_class.hist_list[i].time_in,
-                    h_class.hist_list[i].time_out);
+                    subst.hist_list[i].location,
+                    subst.hist_list[i].time_in,
+                    subst.hist_list[i].time_out);
                 h_count++;
             }
             txtHCount.Text = h_count.ToString();
@@ -305,7 +305,7 @@ namespace PrinoRix
         {
             // The stored value is the list position, so the item order in setup_state_list is the
             // numeric code. "AtDestination" gives 2. With nothing selected, -1 is stored.
-            obj_info.state = Convert.ToInt32(cbStatus.SelectedIndex);
+            obj_info.state = cbStatus.SelectedIndex;
             OutLog("  obj_info.state(set) = " + obj_info.state.ToString());
         }
 
@@ -316,7 +316,7 @@ namespace PrinoRix
 
         private void btnSetIdStatus_Click(object sender, EventArgs e)
         {
-            obj_info.id_status = Convert.ToInt32(cbIdStatus.SelectedIndex);
+            obj_info.id_status = cbIdStatus.SelectedIndex;
             OutLog("  obj_info.id_status(set) = " + obj_info.id_status.ToString());
         }
 
@@ -327,7 +327,7 @@ namespace PrinoRix
 
         private void btnSetMateStat_Click(object sender, EventArgs e)
         {
-            obj_info.material_status = Convert.ToInt32(cbMaterialStatus.SelectedIndex);
+            obj_info.material_status = cbMaterialStatus.SelectedIndex;
             OutLog("  obj_info.material_status(set) = " + obj_info.material_status.ToString());
         }
 
@@ -338,7 +338,7 @@ namespace PrinoRix
 
         private void btnSetProcState_Click(object sender, EventArgs e)
         {
-            obj_info.proc_state = Convert.ToInt32(cbProcState.SelectedIndex);
+            obj_info.proc_state = cbProcState.SelectedIndex;
             OutLog("  obj_info.proc_state(set) = " + obj_info.proc_state.ToString());
         }
 
@@ -349,7 +349,7 @@ namespace PrinoRix
 
         private void btnSetLocStat_Click(object sender, EventArgs e)
         {
-            obj_info.loc_state = Convert.ToInt32(cbLocState.SelectedIndex);
+            obj_info.loc_state = cbLocState.SelectedIndex;
             OutLog("  obj_info.loc_state(set) = " + obj_info.loc_state.ToString());
         }
 
@@ -360,7 +360,7 @@ namespace PrinoRix
 
         private void btnSetType_Click(object sender, EventArgs e)
         {
-            obj_info.type = Convert.ToInt32(cbType.SelectedIndex);
+            obj_info.type = cbType.SelectedIndex;
             OutLog("  obj_info.type(set) = " + obj_info.type.ToString());
         }
 
@@ -371,7 +371,7 @@ namespace PrinoRix
 
         private void btnSetUsage_Click(object sender, EventArgs e)
         {
-            obj_info.usage = Convert.ToInt32(cbUsage.SelectedIndex);
+            obj_info.usage = cbUsage.SelectedIndex;
             OutLog("  obj_info.usage(set) = " + obj_info.usage.ToString());
         }
 
@@ -528,7 +528,7 @@ namespace PrinoRix
         /// This only returns the current time text from a temporary DshLocHist. The caller stores
         /// it in a text box.
         /// </summary>
-        private string get_and_set_time()
+        private string get_time_text()
         {
             DshLocHist w_hist = new DshLocHist();
             return w_hist.GetTime();
@@ -536,23 +536,23 @@ namespace PrinoRix
 
         private void btnUpdateIn_Click(object sender, EventArgs e)
         {
-            txtTimeIn.Text = get_and_set_time();
+            txtTimeIn.Text = get_time_text();
 
         }
 
         private void btnUpdateOut_Click(object sender, EventArgs e)
         {
-            txtTimeOut.Text = get_and_set_time();
+            txtTimeOut.Text = get_time_text();
         }
 
         private void txtTimeIn_DoubleClick_1(object sender, EventArgs e)
         {
-            txtTimeIn.Text = get_and_set_time();
+            txtTimeIn.Text = get_time_text();
         }
 
         private void txtTimeOut_DoubleClick_1(object sender, EventArgs e)
         {
-            txtTimeOut.Text = get_and_set_time();
+            txtTimeOut.Text = get_time_text();
         }
     }
 }
