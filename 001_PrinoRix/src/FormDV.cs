@@ -855,11 +855,9 @@ namespace PrinoRix
 		[System.Security.Permissions.PermissionSet(System.Security.Permissions.SecurityAction.Demand, Name="FullTrust")]
 		protected override void WndProc(ref System.Windows.Forms.Message m)
 		{
-			int msg;
-			msg = m.Msg;
-			// Message 3019 marks the table view as gone: the button is re-enabled and the
+			// WM_DGV_CLOSED marks the table view as gone: the button is re-enabled and the
 			// reference dropped, so post_closing no longer flags it.
-			if(msg == formDgv.WM_DGV_CLOSED)
+			if(m.Msg == formDgv.WM_DGV_CLOSED)
 			{
 				btnShowDgv.Enabled = true;
 				f_dgv = null;
@@ -951,9 +949,7 @@ namespace PrinoRix
 		private void get_array_value_by_format()
 		{
 			int sts;
-			int size;
 
-			size = dv_class.size;
 			// L and A variables are not fixed-size item arrays, so they are not read through the
 			// raw buffer.
 			if( (dv_class.format == DshLib.DSJD_LONG)
@@ -1044,11 +1040,9 @@ namespace PrinoRix
 
 		private void btnVidListSize_Click(object sender, System.EventArgs e)
 		{
-			int i;
 			// int.Parse throws on text that is not a number. The value is recorded and passed to
 			// resize_L_VidList.
-			i = int.Parse(txtListSize.Text.Trim());
-			max_list_size = i;
+			max_list_size = int.Parse(txtListSize.Text.Trim());
 			setup_vid_list();
 			get_id();
 			int sts;
@@ -1063,13 +1057,13 @@ namespace PrinoRix
 
 		private void btnSetListAll_Click(object sender, System.EventArgs e)
 		{
-			int i;
-			i = int.Parse(txtVidCount.Text.Trim());
+			int vid_count;
+			vid_count = int.Parse(txtVidCount.Text.Trim());
 			setup_vid_list();
 			get_id();
 			int sts;
-			// Passes the first i entries of list_vid in a single call. i must not exceed 8.
-			sts = dv_class.set_L_VidList(list_vid, i);
+			// Passes the first vid_count entries of list_vid in a single call. vid_count must not exceed 8.
+			sts = dv_class.set_L_VidList(list_vid, vid_count);
 			if(sts < 0)
 			{
 				OutLog("set_L_VidList() error");

@@ -625,7 +625,7 @@ namespace PrinoRix
 		{
 			for( int i=0; i<MAX_ARRAY_SIZE; i++ ) {
 				// Each element is its index plus 5: element 0 is 5 and element 4999 is 5004.
-				int4_list[i] = (int)(i+5);
+				int4_list[i] = i+5;
 			}
 		}
 
@@ -771,8 +771,7 @@ namespace PrinoRix
 		private void btnVidListSize_Click(object sender, System.EventArgs e)
 		{
 			// Non-numeric text makes Int32.Parse throw. The parsed size is kept in max_list_size.
-			int new_size = Int32.Parse( txtListSize.Text.Trim() );
-			max_list_size = new_size;
+			max_list_size = Int32.Parse( txtListSize.Text.Trim() );
 
 			setup_vid_list();
 

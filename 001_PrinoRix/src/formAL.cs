@@ -138,8 +138,8 @@ namespace PrinoRix
         {
             get_id();
 
-            // Refreshes id_list and name_list in place. The 256 matches MAX_ID.
-            int cnt = obj_info.get_id_list(id_list, name_list, 256);
+            // Refreshes id_list and name_list in place.
+            int cnt = obj_info.get_id_list(id_list, name_list, MAX_ID);
             OutLog("----- ALID List -----");
             for (int i = 0; i < cnt; i++)
             {
@@ -162,19 +162,19 @@ namespace PrinoRix
             get_id();
 
             // Index 0 is "OFF(0)"; any other index means on.
-            bool f = (cbOnOff.SelectedIndex == 0 ? false : true);
+            bool on = (cbOnOff.SelectedIndex == 0 ? false : true);
             // "全ALID" applies the setting to every ALID of the list.
             if (cbTarget.SelectedIndex == 1)
             {
                 for (int i = 0; i < id_count; i++)
                 {
                     obj_info.set_alid(id_list[i]);
-                    obj_info.set_enabled(f);
+                    obj_info.set_enabled(on);
                 }
             }
-            else obj_info.set_enabled(f);
+            else obj_info.set_enabled(on);
 
-            if (f == true)
+            if (on == true)
             {
                 OutLog("    ON");
             }
@@ -190,11 +190,9 @@ namespace PrinoRix
 
             get_id();
 
-            bool f = obj_info.enabled;
-
             string str;
 
-            if (f == true)
+            if (obj_info.enabled == true)
             {
                 str = "    ON";
             }
@@ -289,7 +287,7 @@ namespace PrinoRix
                     // The text is copied into unmanaged ANSI memory and freed as soon as
                     // SendMessage returns. The receiver must copy it before returning.
                     IntPtr wp = Marshal.StringToCoTaskMemAnsi(alarm.altx);
-                    WinAPI.SendMessage(DshWpInfo.wp_monitor.Handle, (int)TH2.ALC, wp, 0);
+                    WinAPI.SendMessage(DshWpInfo.wp_monitor.Handle, (int)AL_MSG.ALC, wp, 0);
                     Marshal.FreeCoTaskMem(wp);
                 }
 
@@ -323,12 +321,12 @@ namespace PrinoRix
                 Interlocked.Increment(ref s5f1_count);
 
                 //表示
-                eng_lib.SendMessage(h_AL, (int)TH2.AL, 0, 0);
+                eng_lib.SendMessage(h_AL, (int)AL_MSG.AL, 0, 0);
 
                 if (s5f1_loop_flag == 1)
                 {
                     //alid + index
-                    eng_lib.SendMessage(h_AL, (int)TH2.AL_NEXT_INDEX, 0, 0);
+                    eng_lib.SendMessage(h_AL, (int)AL_MSG.AL_NEXT_INDEX, 0, 0);
 
                 }
                 s5f1_end_flag = 1;
@@ -356,12 +354,12 @@ namespace PrinoRix
                 s5f1_count++;
 
                 //表示
-                eng_lib.SendMessage(h_AL, (int)TH2.AL, 0, 0);
+                eng_lib.SendMessage(h_AL, (int)AL_MSG.AL, 0, 0);
 
                 if (s5f1_loop_flag == 1)
                 {
                     //alid + index
-                    eng_lib.SendMessage(h_AL, (int)TH2.AL_NEXT_INDEX, 0, 0);
+                    eng_lib.SendMessage(h_AL, (int)AL_MSG.AL_NEXT_INDEX, 0, 0);
                 }
                 s5f1_end_flag = 1;
 
@@ -440,11 +438,11 @@ namespace PrinoRix
         {
             switch (m.Msg)
             {
-                case (int)TH2.AL_NEXT_INDEX:
+                case (int)AL_MSG.AL_NEXT_INDEX:
                     bump_alid_index();
                     break;
 
-                case (int)TH2.AL:
+                case (int)AL_MSG.AL:
                     txtS5F1Count.Text = s5f1_count.ToString();
                     break;
 
@@ -525,7 +523,7 @@ namespace PrinoRix
     /// formAL's own window messages (count box update, next ALID) and the alarm text it sends to
     /// the WP monitor.
     /// </summary>
-    enum TH2
+    enum AL_MSG
     {
         AL              = 3050,
         AL_NEXT_INDEX   = 3051,

@@ -47,7 +47,7 @@ namespace PrinoRix
         private int c_count = 0;
 
         private formDgv f_dgv;
-        private int t_x = 10;
+        private int timer_interval_ms = 10;
 
         public formCE()
         {
@@ -149,11 +149,11 @@ namespace PrinoRix
             // This local hides the field, so the field id_count and the combo boxes keep the
             // values from the last setup_list.
             int id_count = obj_info.get_id_list(id_list, name_list, MAX_ID);
-            for (int num = 0; num < id_count; num++)
+            for (int i = 0; i < id_count; i++)
             {
-                OutLog("   " + DshLib.LeftPad(num.ToString(), 3) + ". = "
-                        + DshLib.LeftPad(id_list[num].ToString(), 5) + " "
-                        + name_list[num] + "\n");
+                OutLog("   " + DshLib.LeftPad(i.ToString(), 3) + ". = "
+                        + DshLib.LeftPad(id_list[i].ToString(), 5) + " "
+                        + name_list[i] + "\n");
             }
         }
 
@@ -231,11 +231,11 @@ namespace PrinoRix
 
             OutLog("   rpcount = " + obj_info.rp_count.ToString());
 
-            for (int id = 0; id < obj_info.rp_count; id++)
+            for (int order = 0; order < obj_info.rp_count; order++)
             {
-                OutLog("  " + id.ToString() + ".  rpid="
-                    + DshLib.LeftPad(obj_info.rpid_list[id].ToString(), 5)
-                    + " " + obj_info.rpname_list[id]
+                OutLog("  " + order.ToString() + ".  rpid="
+                    + DshLib.LeftPad(obj_info.rpid_list[order].ToString(), 5)
+                    + " " + obj_info.rpname_list[order]
                   );
             }
         }
@@ -302,12 +302,12 @@ namespace PrinoRix
             int rval;
             // A separate DshCE only for the name, so obj_info, used by the UI thread, is not
             // touched here.
-            DshCE de = new DshCE(ceid);
+            DshCE ce_info = new DshCE(ceid);
 
             DshS6F11Send s6f11 = new DshS6F11Send(ceid);
             rval = s6f11.send_wait(ceid);
             OutLog("  S6F11 send_wait() ceid =" + ceid.ToString()
-                         + "  " + de.name);
+                         + "  " + ce_info.name);
             OutLog("    ei = " + rval.ToString());
             if (rval == DshEngine.EC_OK)
             {
@@ -324,14 +324,14 @@ namespace PrinoRix
                 }
                 s6f11_end_flag = 1;
             }
-            de.Dispose();
+            ce_info.Dispose();
             s6f11.Dispose();
         }
 
         private static int callback_NotifyEvent(int end_status, UInt32 ceid, UInt32 upara)
         {
             OutLog("  ! S6F11 send Callback() end_status = " + end_status.ToString() + "\n");
-            if (end_status == 0)
+            if (end_status == DshEngine.EC_COMPLETE)
             {
                 s6f11_count += 1;
                 eng_lib.SendMessage(h_ce, DshConst.WM_CE_END, 0, 0);
@@ -368,44 +368,44 @@ namespace PrinoRix
                 s6f11_end_flag = 0;
                 if (cbId.SelectedIndex >= (id_count - 1)) cbId.SelectedIndex = 0;
 
-                int cn = 0;
-                int rn = 0;
-                int m = cbWaitMode.SelectedIndex;
-                OutLog("m=" + m.ToString());
-                switch (m)  // "S6F12 待ちなしで  5 回で停止" など
+                int stop_count = 0;
+                int no_stop = 0;
+                int wait_mode = cbWaitMode.SelectedIndex;
+                OutLog("m=" + wait_mode.ToString());
+                switch (wait_mode)  // "S6F12 待ちなしで  5 回で停止" など
                 {
                     case 0:
                         s6f11_end_flag = 1;
                         s6f11_count = 0;
                         c_count = 0;
-                        rn = 1;
+                        no_stop = 1;
                         break;
                     case 1:
-                        cn = 5; break;
+                        stop_count = 5; break;
                     case 2:
-                        cn = 10; break;
+                        stop_count = 10; break;
                     case 3:
-                        cn = 20; break;
+                        stop_count = 20; break;
                     case 4:
-                        cn = 50; break;
+                        stop_count = 50; break;
                     case 5:
-                        cn = 100; break;
+                        stop_count = 100; break;
                     case 6:
-                        cn = 150; break;
+                        stop_count = 150; break;
                     case 7:
-                        cn = 200; break;
+                        stop_count = 200; break;
                     case 8:
-                        cn = 500; break;
+                        stop_count = 500; break;
                 }
 
                 // Reached only for wait modes 1 to 8, which send on every tick without waiting for
-                // a reply. With cn = 5, ticks 1 to 5 send with c_count 1 to 5, and tick 6 (c_count
+                // a reply. With stop_count = 5, ticks 1 to 5 send with c_count 1 to 5, and tick 6 (c_count
                 // 6 > 5) stops the loop without sending.
-                if (rn == 0)
+                if (no_stop == 0)
                 {
                     c_count += 1;
-                    OutLog("##c_count=" + c_count.ToString() + "  cn=" + cn.ToString());
-                    if (c_count > cn)
+                    OutLog("##c_count=" + c_count.ToString() + "  cn=" + stop_count.ToString());
+                    if (c_count > stop_count)
                     {
                         s6f11_loop_flag = 0;
                         s6f11_end_flag = 1;
@@ -443,8 +443,8 @@ namespace PrinoRix
                 // Set to 1 so the first tick in mode 0 sends at once instead of waiting for a
                 // completion.
                 s6f11_end_flag = 1;
-                // t_x is 10, so the timer asks for a tick every 10 milliseconds.
-                timer1.Interval = t_x;
+                // timer_interval_ms is 10, so the timer asks for a tick every 10 milliseconds.
+                timer1.Interval = timer_interval_ms;
                 timer1.Enabled = true;
             }
         }

@@ -195,7 +195,7 @@ namespace PrinoRix
             // Static variant that pushes all four engine-side options, while set_opt_data pushes
             // only the two DshDebug log flags.
             DshEngClass.DshEngine.engine_debug_mode = opt_eng_send_recv_log;
-            DshEngClass.HSMS.D_SetDebugMode((int)((opt_dshdr2_socket_log) ?1: 0));  // true:1 false:0
+            DshEngClass.HSMS.D_SetDebugMode(opt_dshdr2_socket_log ? 1 : 0);  // true:1 false:0
             DshEngClass.DshDebug.enable_log(opt_class_logA);
             DshEngClass.DshDebug.enable_trace_log(opt_master_trace_log);
 
@@ -392,13 +392,13 @@ namespace PrinoRix
         //---------------------------------------------------------------
         private void btnSet_Click(object sender, EventArgs e)
         {
-            bool bPas = true;
+            bool enabled = true;
             // Index 0 is "Disabled" and any other index enables.
             if (cbEnable.SelectedIndex == 0)
             {
-                bPas = false;
+                enabled = false;
             }
-            DshEngClass.DshDebug.set_trace_flag(cbDbgX.SelectedIndex, bPas);
+            DshEngClass.DshDebug.set_trace_flag(cbDbgX.SelectedIndex, enabled);
             OutLog(" set class " + cbDbgX.Text + " " + cbEnable.Text);
 
             // This prints the combo texts as chosen, not a flag read back from DshDebug.
@@ -411,11 +411,9 @@ namespace PrinoRix
         //---------------------------------------------------------------
         // class debug enable/disable を表示
         //---------------------------------------------------------------
-        private void disp_class_debug(int x)
+        private void disp_class_debug(int class_x)
         {
-            string bufx;
-            bufx = "  " + cbDbgX.Items[x].ToString() + " = " + cbEnable.Items[cbEnable.SelectedIndex].ToString();
-            OutLog(bufx);
+            OutLog("  " + cbDbgX.Items[class_x].ToString() + " = " + cbEnable.Items[cbEnable.SelectedIndex].ToString());
         }
         //---------------------------------------------------------------
         // ALL CLASS の ON (全 class の constructor /destructor の trace)
@@ -470,7 +468,7 @@ namespace PrinoRix
             str = str.PadRight(CLM_N, ' ');
 
             OutLog("<個別表示>");
-            OutLog(" " + str + " new=" + new_count.ToString().PadLeft(7) + "  dis=" + disp_count.ToString().PadLeft(7) + "  (fin=" + free_count.ToString().PadLeft(7) + ")" );
+            OutLog(" " + str + " new=" + new_count.ToString().PadLeft(DIGIT_N) + "  dis=" + disp_count.ToString().PadLeft(DIGIT_N) + "  (fin=" + free_count.ToString().PadLeft(DIGIT_N) + ")" );
 
             return;
         }
@@ -611,19 +609,19 @@ namespace PrinoRix
 
             for (int i = 0; i < 146; i++)
             {
-                bool bPas = DshEngClass.DshDebug.get_trace_flag(i);
-                int x;
-                if (bPas)
+                bool enabled = DshEngClass.DshDebug.get_trace_flag(i);
+                int enabled_value;
+                if (enabled)
                 {
-                    x = 1;
+                    enabled_value = 1;
                 }
                 else
                 {
-                    x = 0;
+                    enabled_value = 0;
                 }
 
                 strmOptW.Write(i.ToString() + "\n");
-                strmOptW.Write(x.ToString() + "\n");
+                strmOptW.Write(enabled_value.ToString() + "\n");
             }
             strmOptW.Close();
             return;
@@ -643,34 +641,34 @@ namespace PrinoRix
             for (int i = 0; i < 146; i++)
             {
                 string buf;
-                int c;
-                int cx;
+                int enabled_value;
+                int class_x;
 
                 buf = strmOptR.ReadLine();
                 // A short file stops the loop early, and indexes not yet read keep their current
                 // flags.
                 if (buf == null ) { break; }
                 // Convert.ToInt32 throws FormatException on a non-numeric line.
-                cx = Convert.ToInt32(buf);
+                class_x = Convert.ToInt32(buf);
 
                 buf = strmOptR.ReadLine();
                 if (buf == null) { break; }
-                c = Convert.ToInt32(buf);
+                enabled_value = Convert.ToInt32(buf);
 
-                bool bCase;
+                bool enabled;
                 // Any nonzero value means enabled. Because the index comes from the file, the
                 // pairs may be in any order.
-                if (c == 0)
+                if (enabled_value == 0)
                 {
-                    bCase = false;
+                    enabled = false;
                 }
                 else
                 {
-                    bCase = true;
+                    enabled = true;
                 }
 
                 // The index from the file is passed on as it is.
-                DshEngClass.DshDebug.set_trace_flag(cx, bCase);
+                DshEngClass.DshDebug.set_trace_flag(class_x, enabled);
             }
             strmOptR.Close();
             return;
@@ -871,7 +869,6 @@ namespace PrinoRix
         [System.Security.Permissions.PermissionSet(System.Security.Permissions.SecurityAction.Demand, Name = "FullTrust")]
         protected override void WndProc(ref Message m)
         {
-            IntPtr ptr1;
             const string crlf = "\r\n";
 
             switch (m.Msg)
@@ -879,12 +876,10 @@ namespace PrinoRix
                 // WParam points to an ANSI string held by the sender. It is read here during the
                 // message, before the handler returns.
                 case 3002:  // string Copy
-                    ptr1 = m.WParam;
-
                     DateTime dtx = DateTime.Now;
                     // Timestamp in 24-hour time with milliseconds, e.g. "14:05:09.123 ".
                     string tm = dtx.ToString("HH:mm:ss.fff") + " ";
-                    string str1 = Marshal.PtrToStringAnsi(ptr1);
+                    string str1 = Marshal.PtrToStringAnsi(m.WParam);
 
                     if (opt_class_logD)
                     {

@@ -3,11 +3,11 @@ using System.Windows.Forms;
 namespace PrinoRix {
   public partial class formDgv : Form {
 
-    public static System.Drawing.Color CLM_HEADER_BACK_COLOR = System.Drawing.Color.FromArgb( ( ( System.Int32 )( ( ( System.Byte )( 0 ) ) ) ), ( ( System.Int32 )( ( ( System.Byte )( 255 ) ) ) ), ( ( System.Int32 )( ( ( System.Byte )( 0 ) ) ) ) );
+    public static System.Drawing.Color CLM_HEADER_BACK_COLOR = System.Drawing.Color.FromArgb( 0, 255, 0 );
 
-    public static System.Drawing.Color CLM_HEADER_FORE_COLOR = System.Drawing.Color.FromArgb( ( ( System.Int32 )( ( ( System.Byte )( 0 ) ) ) ), ( ( System.Int32 )( ( ( System.Byte )( 0 ) ) ) ), ( ( System.Int32 )( ( ( System.Byte )( 0 ) ) ) ) );
+    public static System.Drawing.Color CLM_HEADER_FORE_COLOR = System.Drawing.Color.FromArgb( 0, 0, 0 );
 
-    public static System.Drawing.Color CLM0_BACK_COLOR  = System.Drawing.Color.FromArgb( ( ( System.Int32 )( ( ( System.Byte )( 235 ) ) ) ), ( ( System.Int32 )( ( ( System.Byte )( 235 ) ) ) ), ( ( System.Int32 )( ( ( System.Byte )( 235 ) ) ) ) );
+    public static System.Drawing.Color CLM0_BACK_COLOR  = System.Drawing.Color.FromArgb( 235, 235, 235 );
 
     /// <summary>
     /// Indexed by x_dgv, so the order must match XDGV_EC..XDGV_AL (0..6); for example, XDGV_SV
@@ -289,12 +289,12 @@ namespace PrinoRix {
     // --------------------------------------------------------------
     // Menuの設定
     // --------------------------------------------------------------
-    private void set_timer_menu_onoff(bool f) {
+    private void set_timer_menu_onoff(bool on) {
       // Exactly one of On and Off is enabled, and that state also records whether the timer is
       // running.
-      menuTimerOn.Enabled     =!f;
-      menuTimerOff.Enabled    =f;
-      timer1.Enabled          =f;
+      menuTimerOn.Enabled     =!on;
+      menuTimerOff.Enabled    =on;
+      timer1.Enabled          =on;
     }
 
 

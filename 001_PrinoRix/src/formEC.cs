@@ -99,7 +99,7 @@ namespace PrinoRix
 			cbId.Items.Clear();
 			if(id_count >0){
 			  for(int i=0; i< id_count; i++){
-				cbId.Items.Add((string)name_list[i]);
+				cbId.Items.Add(name_list[i]);
 			  }
 			  // Setting SelectedIndex fires cbId_SelectedIndexChanged, which runs refresh_val. The
 			  // call below runs it once more.
@@ -261,7 +261,7 @@ namespace PrinoRix
 			bool   bval = false;
 			//---
 			string FormatTypeName = "";
-			string ValueTypeName = "";
+			string ValueText = "";
 			int ret = 0;
 
 			OutLog("==== get_value() method ====");
@@ -269,71 +269,71 @@ namespace PrinoRix
 			case(DshLib.DSJD_LONG):
 				FormatTypeName = "L";
 				ret = ec_class.get_value(out i4val);
-				ValueTypeName = i4val.ToString();
+				ValueText = i4val.ToString();
 				break;
 			case(DshLib.DSJD_STRING):
 				FormatTypeName = "A";
-				ret = ec_class.get_value(out ValueTypeName);
+				ret = ec_class.get_value(out ValueText);
 				break;
 			case(DshLib.DSJD_BYTE):
 				FormatTypeName = "B";
 				ret = ec_class.get_value(out u1val);
-				ValueTypeName = u1val.ToString();
+				ValueText = u1val.ToString();
 				break;
 			case(DshLib.DSJD_BOOLEAN):
 				FormatTypeName = "BOOLEAN";
 				ret = ec_class.get_value(out bval);
-				ValueTypeName = bval.ToString();
+				ValueText = bval.ToString();
 				break;
 			case(DshLib.DSJD_U1):
 				FormatTypeName = "U1";
 				ret = ec_class.get_value(out u1val);
-				ValueTypeName = u1val.ToString();
+				ValueText = u1val.ToString();
 				break;
 			case(DshLib.DSJD_I1):
 				FormatTypeName = "I1";
 				ret = ec_class.get_value(out i1val);
-				ValueTypeName = i1val.ToString();
+				ValueText = i1val.ToString();
 				break;
 			case(DshLib.DSJD_U2):
 				FormatTypeName = "U2";
 				ret = ec_class.get_value(out u2val);
-				ValueTypeName = u2val.ToString();
+				ValueText = u2val.ToString();
 				break;
 			case(DshLib.DSJD_I2):
 				FormatTypeName = "I2";
 				ret = ec_class.get_value(out i2val);
-				ValueTypeName = i2val.ToString();
+				ValueText = i2val.ToString();
 				break;
 			case(DshLib.DSJD_U4):
 				FormatTypeName = "U4";
 				ret = ec_class.get_value(out u4val);
-				ValueTypeName = u4val.ToString();
+				ValueText = u4val.ToString();
 				break;
 			case(DshLib.DSJD_I4):
 				FormatTypeName = "I4";
 				ret = ec_class.get_value(out i4val);
-				ValueTypeName = i4val.ToString();
+				ValueText = i4val.ToString();
 				break;
 			case(DshLib.DSJD_U8):
 				FormatTypeName = "U8";
 				ret = ec_class.get_value(out u8val);
-				ValueTypeName = u8val.ToString();
+				ValueText = u8val.ToString();
 				break;
 			case(DshLib.DSJD_I8):
 				FormatTypeName = "I8";
 				ret = ec_class.get_value(out i8val);
-				ValueTypeName = i8val.ToString();
+				ValueText = i8val.ToString();
 				break;
 			case(DshLib.DSJD_F4):
 				FormatTypeName = "F4";
 				ret = ec_class.get_value(out f4val);
-				ValueTypeName = f4val.ToString();
+				ValueText = f4val.ToString();
 				break;
 			case(DshLib.DSJD_F8):
 				FormatTypeName = "F8";
 				ret = ec_class.get_value(out f8val);
-				ValueTypeName = f8val.ToString();
+				ValueText = f8val.ToString();
 				break;
 			default:
 				break;
@@ -350,7 +350,7 @@ namespace PrinoRix
 
 			// The format name is padded to 10 characters. For example, U4 holding 15 logs "    U4
 			// value = 15".
-			tmps = "    "+FormatTypeName.PadRight(10)+"value = "+ValueTypeName;
+			tmps = "    "+FormatTypeName.PadRight(10)+"value = "+ValueText;
 			OutLog(tmps);
 
 		}
@@ -471,9 +471,9 @@ namespace PrinoRix
 
 		private void refresh_val()
 		{
-			uint v=get_id();
+			uint id=get_id();
 			// On failure, txtVal keeps its previous text.
-			if(v==UNDEFID){
+			if(id==UNDEFID){
 				return;
 			}
 			txtVal.Text = DshLib.ptr_to_string(ec_class.value, ec_class.format);
@@ -563,7 +563,6 @@ namespace PrinoRix
 		void get_array_value_by_format()
 		{
 			int put_size=0;
-			int sz = ec_class.size;
 
 			// String and list variables are not read as arrays.
 			if(ec_class.format == DshLib.DSJD_STRING || ec_class.format == DshLib.DSJD_LONG){

@@ -135,7 +135,7 @@ namespace PrinoRix
         {
             int     ei = 0;
             int     cnt;
-            int     i;
+            int     limit_id;
             // The variable's format decides how the limit text is converted into data.
             int     format = obj_info.format;
             IntPtr  valUpp_ptr, valLow_ptr;
@@ -153,14 +153,14 @@ namespace PrinoRix
             for ( int j = 0 ; j < cnt ; ++j )
             {
                 // An id box that holds no number stops the set like a bad count.
-                if ( !int.TryParse( txtIdList[j].Text , out i ) )
+                if ( !int.TryParse( txtIdList[j].Text , out limit_id ) )
                 {
                     return ( -1 );
                 }
                 valUpp_ptr  = DshLib.StringToFormatData( txtUppList[j].Text , format );
                 valLow_ptr  = DshLib.StringToFormatData( txtLowList[j].Text , format );
                 
-                obj_info.add_limitid( i , valUpp_ptr , valLow_ptr );
+                obj_info.add_limitid( limit_id , valUpp_ptr , valLow_ptr );
 
                 // Each row's buffers are released as soon as add_limitid returns. Nothing here
                 // holds these pointers afterwards.

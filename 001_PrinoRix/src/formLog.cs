@@ -24,7 +24,7 @@ namespace PrinoRix
         StreamWriter strm;
         static public ListBox LogList = new ListBox();
         static int log_count = 0;
-        static IntPtr    h;
+        static IntPtr    h_log_form;
         static object syncObjectLog = new object();
         static public int dbg = 1;
         static public int dbg_N = 0;
@@ -115,7 +115,6 @@ namespace PrinoRix
         Name = "FullTrust")]
         protected override void WndProc(ref Message m)
         {
-            IntPtr  rcv_str_ptr;
             string  str, tim;
 
             switch (m.Msg)
@@ -123,9 +122,8 @@ namespace PrinoRix
                 // Message 3001 comes from log(). WParam points to an ANSI string that the sender
                 // frees after SendMessage returns, so it is read only here.
                 case 3001:
-                    rcv_str_ptr = m.WParam;
                     {
-                        str = Marshal.PtrToStringAnsi( rcv_str_ptr );
+                        str = Marshal.PtrToStringAnsi( m.WParam );
                         if ( m.Msg == 3001 )
                         {
                             this.display_log( str );
@@ -197,7 +195,7 @@ namespace PrinoRix
         }
         public void init_log( IntPtr h_log )
         {
-            h = h_log;
+            h_log_form = h_log;
             return;
         }
 
@@ -214,7 +212,7 @@ namespace PrinoRix
             lock ( syncObjectLog )
             {
                 str_ptr = Marshal.StringToCoTaskMemAnsi( str );
-                WinAPI.SendMessage( h , 3001 , str_ptr , 0 );
+                WinAPI.SendMessage( h_log_form , 3001 , str_ptr , 0 );
                 Marshal.FreeCoTaskMem( str_ptr );
             }
         }

@@ -166,7 +166,7 @@ namespace PrinoRix
                 case WM_CAR_USAGE:      lblUsage.Text = wp_text(m.WParam); break;
                 case WM_CAR_LOCATION:   lblLocation.Text = wp_text(m.WParam); break;
                 case WM_TERM_MSG:       lblTerm.Text = wp_text(m.WParam); break;
-                case (int)TH2.ALC:      lblAlarm.Text = wp_text(m.WParam); break;
+                case (int)AL_MSG.ALC:      lblAlarm.Text = wp_text(m.WParam); break;
 
                 case WM_PT_TEXT:
                 case WM_DOCK_TEXT:

@@ -182,12 +182,12 @@ namespace PrinoRix
 			// cbId is filled in the same order as id_list and name_list, so its selected index
 			// maps into both arrays. With nothing selected no variable has the id, so sv_class is
 			// invalid.
-			uint	idx = ( cbId.SelectedIndex < 0 ) ? UInt32.MaxValue : id_list[cbId.SelectedIndex];
+			uint	id = ( cbId.SelectedIndex < 0 ) ? UInt32.MaxValue : id_list[cbId.SelectedIndex];
 
 			// set_id repoints sv_class at this variable. Every property read after it (valid,
 			// format, value, limits, size) refers to this id, which is why each handler calls
 			// get_id first.
-			sv_class.set_id( idx );
+			sv_class.set_id( id );
 
 			// On an invalid id the list buttons keep whatever enabled state the previous selection
 			// left.
@@ -196,11 +196,11 @@ namespace PrinoRix
 				OutLog("!! svid invalid");
 				return UNDEFID;
 			}
-			OutLog ("** svid = " + idx.ToString () + " " + name_list[cbId.SelectedIndex]);
+			OutLog ("** svid = " + id.ToString () + " " + name_list[cbId.SelectedIndex]);
 
-			// The four linked-VID list buttons are enabled only for format value 0 and disabled
+			// The four linked-VID list buttons are enabled only for format L and disabled
 			// for every other format.
-			if( sv_class.format == 0 )
+			if( sv_class.format == DshLib.DSJD_LONG )
 			{
 				btnVidListSize.Enabled = true;
 				btnVidListSizeZero.Enabled = true;
@@ -214,7 +214,7 @@ namespace PrinoRix
 				btnSetListAll.Enabled  = false;
 			}
 
-			return idx;
+			return id;
 		}
 
 
@@ -454,8 +454,8 @@ namespace PrinoRix
 
 		private void btnGetNominal_Click(object sender, System.EventArgs e)
 		{
-			uint   idx = get_id();
-			sv_class.set_id(idx);
+			uint   id = get_id();
+			sv_class.set_id(id);
 			if( !sv_class.valid )  return;
 
 			string  str;
@@ -495,8 +495,8 @@ namespace PrinoRix
 
 		private void btnGetFormat_Click(object sender, System.EventArgs e)
 		{
-			uint idx = get_id();
-			sv_class.set_id(idx);
+			uint id = get_id();
+			sv_class.set_id(id);
 			if( !sv_class.valid )  return;
 
 			OutLog("    vname = " +  sv_class.name );
@@ -573,8 +573,8 @@ namespace PrinoRix
 		/// </summary>
 		private void refresh_val()
 		{
-			uint   idx = get_id();
-			if( idx == UNDEFID )  return;
+			uint   id = get_id();
+			if( id == UNDEFID )  return;
 
 			// get & refresh current val to txtVal
 			txtVal.Text = DshLib.ptr_to_string(sv_class.value, sv_class.format);
@@ -690,8 +690,6 @@ namespace PrinoRix
 		private void    get_array_value_by_format()
 		{
 			int    ret=0;
-
-			int    asize   = sv_class.size;
 			
 			// if also STRING then ERROR check
 			// if num then get_value(), but str then get_text()
@@ -773,7 +771,7 @@ namespace PrinoRix
 			// Only the first 5000 of the 8000 slots get ids (20000 to 24999); the rest stay 0.
 			for(int i=0; i< 5000; i++)
 			{
-				list_vid[i] = (uint) 20000 + (uint) i;
+				list_vid[i] = 20000 + (uint) i;
 			}
 		}
 
@@ -783,8 +781,7 @@ namespace PrinoRix
 		private void btnVidListSize_Click(object sender, System.EventArgs e)
 		{
 			// int.Parse throws on empty or non-numeric text in txtListSize.
-			int  max_size = int.Parse( txtListSize.Text.Trim() );
-			max_list_size = max_size;
+			max_list_size = int.Parse( txtListSize.Text.Trim() );
 
 			setup_vid_list();
 
