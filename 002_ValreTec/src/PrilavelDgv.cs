@@ -507,13 +507,13 @@ namespace ValreTec
             // columns and leaves the rest unchanged.
             if (row < 0 || row >= row_count) return false;
 
-            int column = column_count;
-            if (data.Count() < column)
+            int count = column_count;
+            if (data.Count() < count)
             {
-                column = data.Count();
+                count = data.Count();
             }
 
-            for (int i = 0; i < column; i++)
+            for (int i = 0; i < count; i++)
             {
                 dgv[i, row].Value = data[i];
                 dgv[i, row].Style.ForeColor = this.fore_color;
@@ -527,20 +527,20 @@ namespace ValreTec
             if (!state) return -1;
             if (row < 0 || row >= row_count) return -1;
 
-            int column = column_count;
-            if (data.Count() < column)
+            int count = column_count;
+            if (data.Count() < count)
             {
-                column = data.Count();
+                count = data.Count();
             }
 
-            for (int i = 0; i < column; i++)
+            for (int i = 0; i < count; i++)
             {
                 // Null cell values read back as empty strings; the return value is how many
                 // columns were copied.
                 data[i] = (dgv[i, row].Value == null) ? "" : dgv[i, row].Value.ToString();
             }
 
-            return column;
+            return count;
         }
 
         //---------- set whole column data  (PutColumnData - V-2.26)
@@ -549,14 +549,14 @@ namespace ValreTec
             if (!state) return false;
             if (clm < 0 || clm >= column_count) return false;
 
-            int row = row_count;
+            int count = row_count;
             // A shorter array fills only the top rows; the rest of the column is left unchanged.
-            if (data.Count() < row)
+            if (data.Count() < count)
             {
-                row = data.Count();
+                count = data.Count();
             }
 
-            for (int i = 0; i < row; i++)
+            for (int i = 0; i < count; i++)
             {
                 dgv[clm, i].Value = data[i];
                 dgv[clm, i].Style.ForeColor = this.fore_color;
@@ -571,18 +571,18 @@ namespace ValreTec
             if (column < 0 || column >= column_count) return -1;
 
  
-            int row = row_count;
-            if (data.Count() < row)
+            int count = row_count;
+            if (data.Count() < count)
             {
-                row = data.Count();
+                count = data.Count();
             }
 
-            for (int i = 0; i < row; i++)
+            for (int i = 0; i < count; i++)
             {
                 data[i] = (dgv[column, i].Value == null) ? "" : dgv[column, i].Value.ToString();
             }
 
-            return row;
+            return count;
         }
 
         //---------- check cell position 
@@ -655,9 +655,7 @@ namespace ValreTec
         {
             if (!check_cell_pos(column, row)) return false;
 
-            float d_size = size;
-            Font d_font = new Font(name, d_size);
-            dgv[column, row].Style.Font = d_font;
+            dgv[column, row].Style.Font = new Font(name, size);
 
             return true;
         }

@@ -29,10 +29,9 @@ namespace ValreTec
 				return;
 			}
 
-			String filePath = path;
 			Process p = new System.Diagnostics.Process();
 			p.StartInfo.FileName = excel_program;
-			p.StartInfo.Arguments = "\"" + filePath + "\"";
+			p.StartInfo.Arguments = "\"" + path + "\"";
 			// The path is wrapped in double quotes so that a path containing spaces reaches the
 			// program as one argument.
 			p.Start();

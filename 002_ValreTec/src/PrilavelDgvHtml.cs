@@ -30,7 +30,7 @@ namespace ValreTec
 		/// Each array is read until its empty terminator string. Element 5 holds the bar text, and
 		/// the title is inserted between it and element 6.
 		/// </summary>
-		private static string[] default_phase = new string[]
+		private static string[] title_bar = new string[]
 		{
             "<DIV style=\"width : 1000px;height : 14px;top : 4px;left : 4px;",
             "position : absolute;",
@@ -87,10 +87,9 @@ namespace ValreTec
 				return;
 			}
 
-			String filePath = path;
 			Process p = new System.Diagnostics.Process();
 			p.StartInfo.FileName = ie_program;
-			p.StartInfo.Arguments = "\"" + filePath + "\"";
+			p.StartInfo.Arguments = "\"" + path + "\"";
 			p.Start();
 		}
 
@@ -181,19 +180,19 @@ namespace ValreTec
 				strm.WriteLine("<BODY>");
 				    // The loop stops after element 5, because that line already includes element 6
 				    // together with the title.
-				    for (int i = 0; default_phase[i] != ""; i++)
+				    for (int i = 0; title_bar[i] != ""; i++)
 				    {
 						string ss;
 						if ( i == 5)
 						{
 							// Gives the title a margin of four non-breaking spaces on the left and
 							// three on the right.
-							ss = default_phase[i] + "&nbsp &nbsp &nbsp &nbsp" +
-								title + "&nbsp &nbsp &nbsp" + default_phase[i + 1];
+							ss = title_bar[i] + "&nbsp &nbsp &nbsp &nbsp" +
+								title + "&nbsp &nbsp &nbsp" + title_bar[i + 1];
 						}
 						else
 						{
-							ss = default_phase[i];
+							ss = title_bar[i];
 						}
 		    		    strm.WriteLine(ss);
 						if(i == 5)break;
@@ -271,7 +270,7 @@ namespace ValreTec
 							color = get_cell_color(dgv.ColumnHeadersDefaultCellStyle.BackColor);
 
 							wstr = "<TD " + align + " " + width + " height=\"16\" bgcolor=" + color + ">";
-							string my_exp = "<FONT size=\"2\" face=\"ＭＳ 明朝\">";
+							string font_tag = "<FONT size=\"2\" face=\"ＭＳ 明朝\">";
 
 							if (dgv.Columns[i].HeaderText == null)
 							{
@@ -284,7 +283,7 @@ namespace ValreTec
 							// "&nbsp" has no trailing semicolon. Text is not HTML-escaped, so any
 							// markup in a header is passed through unchanged.
 							ss = ss.Replace(" ", "&nbsp"); 
-							strm.WriteLine(wstr + my_exp + ss + "</FONT></TD>");
+							strm.WriteLine(wstr + font_tag + ss + "</FONT></TD>");
 
 					}
 					strm.WriteLine("</TR>");
@@ -328,7 +327,7 @@ namespace ValreTec
 								width = width_tab[icol];
 
 								wstr = "<TD " + align + " " + width + " height=\"16\" bgcolor=" + color_tab[icol] + ">";
-								string my_exp = "<FONT size=\"2\" face=\"ＭＳ 明朝\">";
+								string font_tag = "<FONT size=\"2\" face=\"ＭＳ 明朝\">";
 								// Null and empty cells become a single non-breaking space, so the
 								// cell keeps its border.
 								if (dgv[icol, ir].Value == null || dgv[icol, ir].Value.ToString() == "")
@@ -341,7 +340,7 @@ namespace ValreTec
 								}
 
 								ss = ss.Replace(" ", "&nbsp"); 
-								strm.WriteLine(wstr + my_exp + ss + "</FONT></TD>");
+								strm.WriteLine(wstr + font_tag + ss + "</FONT></TD>");
 
 						}
 						strm.WriteLine("</TR>");		
@@ -387,8 +386,7 @@ namespace ValreTec
 		{
 			// Adds 4 px to the column width. For example, a 100 px column gives width="104".
 			int size = dgv.Columns[c].Width + 4;
-			string ws = "width=\"" + size.ToString() + "\"";
-			return ws;
+			return "width=\"" + size.ToString() + "\"";
 		}
 
 		private static string get_cell_color(Color cl)
