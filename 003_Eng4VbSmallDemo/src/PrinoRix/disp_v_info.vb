@@ -12,7 +12,7 @@ Friend Class disp_v_info
     ''' blank line.
     ''' </summary>
     Private Shared Sub OutLog(ByVal str As String)
-        formMain.fm.OutLog(str + Convert.ToString(ControlChars.Lf))
+        formMain.fm.OutLog(str + ControlChars.Lf)
     End Sub
 
     '
@@ -32,18 +32,18 @@ Friend Class disp_v_info
         OutLog("    fmt   = " + HSMS.get_ic_name(info.format))
         OutLog("    size  = " + info.size.ToString())
         str = DshLib.DshPtrToFmtDataString(info.value, info.format, info.size)
-        OutLog("    value = " + Convert.ToString(str))
+        OutLog("    value = " + str)
         str = DshLib.DshPtrToFmtDataString(info.nominal, info.format, info.size)
-        OutLog("    nominal " + Convert.ToString(str))
+        OutLog("    nominal " + str)
         str = DshLib.DshPtrToFmtDataString(info.max_value, info.format, info.size)
-        OutLog("    max   = " + Convert.ToString(str))
+        OutLog("    max   = " + str)
         str = DshLib.DshPtrToFmtDataString(info.min_value, info.format, info.size)
-        OutLog("    min   = " + Convert.ToString(str))
+        OutLog("    min   = " + str)
         OutLog("    units = " + info.units)
         OutLog("")
-        ' Format 0 is treated as a list: instead of a scalar value, the members are printed by vid
+        ' A list format is treated as a list: instead of a scalar value, the members are printed by vid
         ' through disp_linked_var, starting at indent level 0.
-        If 0 = info.format Then
+        If HSMS.SECS2_FMT_LIST = info.format Then
             disp_linked_var(info.list_vcount, info.list_vid_list, 0)
         End If
     End Sub
@@ -63,17 +63,17 @@ Friend Class disp_v_info
         OutLog("    fmt   = " + HSMS.get_ic_name(info.format))
         OutLog("    size  = " + info.size.ToString())
         str = DshLib.DshPtrToFmtDataString(info.value, info.format, info.size)
-        OutLog("    value = " + Convert.ToString(str))
+        OutLog("    value = " + str)
         str = DshLib.DshPtrToFmtDataString(info.nominal, info.format, info.size)
-        OutLog("    nominal " + Convert.ToString(str))
+        OutLog("    nominal " + str)
         str = DshLib.DshPtrToFmtDataString(info.max_value, info.format, info.size)
-        OutLog("    max   = " + Convert.ToString(str))
+        OutLog("    max   = " + str)
         str = DshLib.DshPtrToFmtDataString(info.min_value, info.format, info.size)
-        OutLog("    min   = " + Convert.ToString(str))
+        OutLog("    min   = " + str)
         OutLog("    units = " + info.units)
         OutLog("")
         ' Same list handling as disp_DshEC.
-        If 0 = info.format Then
+        If HSMS.SECS2_FMT_LIST = info.format Then
             disp_linked_var(info.list_vcount, info.list_vid_list, 0)
         End If
     End Sub
@@ -93,16 +93,16 @@ Friend Class disp_v_info
         OutLog("    fmt   = " + HSMS.get_ic_name(info.format))
         OutLog("    size  = " + info.size.ToString())
         str = DshLib.DshPtrToFmtDataString(info.value, info.format, info.size)
-        OutLog("    value = " + Convert.ToString(str))
+        OutLog("    value = " + str)
         str = DshLib.DshPtrToFmtDataString(info.nominal, info.format, info.size)
-        OutLog("    nominal " + Convert.ToString(str))
+        OutLog("    nominal " + str)
         str = DshLib.DshPtrToFmtDataString(info.max_value, info.format, info.size)
-        OutLog("    max   = " + Convert.ToString(str))
+        OutLog("    max   = " + str)
         str = DshLib.DshPtrToFmtDataString(info.min_value, info.format, info.size)
-        OutLog("    min   = " + Convert.ToString(str))
+        OutLog("    min   = " + str)
         OutLog("    units = " + info.units)
         OutLog("")
-        If 0 = info.format Then
+        If HSMS.SECS2_FMT_LIST = info.format Then
             disp_linked_var(info.list_vcount, info.list_vid_list, 0)
         End If
     End Sub
@@ -122,16 +122,16 @@ Friend Class disp_v_info
         OutLog("    fmt   = " + HSMS.get_ic_name(info.format))
         OutLog("    size  = " + info.size.ToString())
         str = DshLib.DshPtrToFmtDataString(info.value, info.format, info.size)
-        OutLog("    value = " + Convert.ToString(str))
+        OutLog("    value = " + str)
         str = DshLib.DshPtrToFmtDataString(info.nominal, info.format, info.size)
-        OutLog("    nominal " + Convert.ToString(str))
+        OutLog("    nominal " + str)
         str = DshLib.DshPtrToFmtDataString(info.max_value, info.format, info.size)
-        OutLog("    max   = " + Convert.ToString(str))
+        OutLog("    max   = " + str)
         str = DshLib.DshPtrToFmtDataString(info.min_value, info.format, info.size)
-        OutLog("    min   = " + Convert.ToString(str))
+        OutLog("    min   = " + str)
         OutLog("    units = " + info.units)
         OutLog("")
-        If 0 = info.format Then
+        If HSMS.SECS2_FMT_LIST = info.format Then
             disp_linked_var(info.list_vcount, info.list_vid_list, 0)
         End If
     End Sub
@@ -150,7 +150,7 @@ Friend Class disp_v_info
         OutLog("         format = " + info.format.ToString())
         OutLog("         size   = " + info.size.ToString())
         str = DshLib.DshPtrToFmtDataString(info.value, info.format, info.size)
-        OutLog("         v value= " + Convert.ToString(str))
+        OutLog("         v value= " + str)
         OutLog("")
     End Sub
     '
@@ -162,17 +162,16 @@ Friend Class disp_v_info
     Public Shared Sub disp_linked_var(ByVal v_count As Integer, ByVal v_list() As UInteger, ByVal lvl As Integer)
         ' Prints the first v_count vids of v_list, so v_list must hold at least that many entries.
         ' A v_count of 0 or less prints nothing.
-        Dim str, tmp As String
+        Dim str, indent As String
         Dim i, j, MAX As Integer
         Dim v As DshV
-        Dim msg As String()
 
         ' Linked variable Information
-        tmp = "      "
+        indent = "      "
 
         ' The indent is six spaces plus two per level: lvl 0 gives 6, lvl 2 gives 10.
         For j = lvl To 1 Step -1
-            tmp += Convert.ToString("  ")
+            indent += "  "
         Next j
 
         i = 0
@@ -189,15 +188,14 @@ Friend Class disp_v_info
             End If
             ' For a nested list the value line holds the member count, for example 3. The members
             ' follow at lvl + 1.
-            If 0 = v.format Then
+            If HSMS.SECS2_FMT_LIST = v.format Then
                 str = v.list_vcount.ToString()
             Else
                 str = DshLib.DshPtrToFmtDataString(v.value, v.format, v.size)
             End If
-            msg = New String() {tmp, i.ToString(), ". vid = ", v.id.ToString(), "  ", v.name}
-            OutLog(String.Concat(msg))
-            OutLog(Convert.ToString(tmp + Convert.ToString("         value = ")) + str)
-            If 0 = v.format Then
+            OutLog(indent + i.ToString() + ". vid = " + v.id.ToString() + "  " + v.name)
+            OutLog(indent + "         value = " + str)
+            If HSMS.SECS2_FMT_LIST = v.format Then
                 disp_linked_var(v.list_vcount, v.list_vid_list, lvl + 1)
             End If
             ' Disposed only after the recursive call, which reads v.list_vid_list.

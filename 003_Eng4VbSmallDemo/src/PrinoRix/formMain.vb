@@ -197,7 +197,6 @@ Public Class formMain
 
         btnEnableControl()
 
-        Dim flg As Boolean = btnDisable.Enabled
 
     End Sub
 
@@ -332,20 +331,20 @@ Public Class formMain
         Do
             '------ CEID ------
             ' reserved ce setting
-            ei = eng_class.set_reserved_ceid(0, 2)          ' RSV_COMMUNICATING
+            ei = eng_class.set_reserved_ceid(DV.CEX_RSV_COMMUNICATING, DV.CEX_COMMUNICATING)
             If ei < 0 Then
                 error_str = "CEX_RSV_COMMUNICATING"
                 Exit Do
             End If
 
             '------ ECID ------
-            ei = eng_class.set_reserved_ecid(0, 1)          ' RSV_MDLN
+            ei = eng_class.set_reserved_ecid(DV.ECX_RSV_MDLN, DV.ECX_MDLN)
             If ei < 0 Then
                 error_str = "ECX_RSV_MDLN"
                 Exit Do
             End If
 
-            ei = eng_class.set_reserved_ecid(1, 2)          ' RSV_SOFTREV
+            ei = eng_class.set_reserved_ecid(DV.ECX_RSV_SOFTREV, DV.ECX_SOFTREV)
             If ei < 0 Then
                 error_str = "ECX_RSV_SOFTREV"
                 Exit Do
@@ -354,13 +353,13 @@ Public Class formMain
 
             '------ SVID ------
             ' reserved sv setting
-            ei = eng_class.set_reserved_svid(0, 8192)       ' RSV_CLOCK
+            ei = eng_class.set_reserved_svid(DV.SVX_RSV_CLOCK, DV.SVX_CLOCK)
             If ei < 0 Then
                 error_str = "SVX_RSV_CLOCK"
                 Exit Do
             End If
 
-            ei = eng_class.set_reserved_svid(1, 8193)       ' RSV_COMMUNICATING
+            ei = eng_class.set_reserved_svid(DV.SVX_RSV_COMMUNICATING, DV.SVX_COMMUNICATING)
             If ei < 0 Then
                 error_str = "SVX_RSV_COMMUNICATING"
                 Exit Do
@@ -371,7 +370,7 @@ Public Class formMain
         Loop While False
 
         If ei < 0 Then
-            OutLog(Convert.ToString("予約変数設定ｴﾗｰ : ") + error_str)
+            OutLog("予約変数設定ｴﾗｰ : " + error_str)
         End If
 
         ' Reached only through Exit Do, so ei is negative here and the message above is always
@@ -387,11 +386,11 @@ Public Class formMain
         ' Runs every 1000 ms (timer_monitor.Interval) while the timer is enabled. It reads
         ' eng_class on every tick, so the timer is turned on only after start_engine has
         ' succeeded.
-        Dim n As Integer
+        Dim state As Integer
 
         '--- lampHSMS ---------------
-        n = eng_class.HSMS_selection_state
-        If n = 0 Then                       ' SELECTED
+        state = eng_class.HSMS_selection_state
+        If state = DshEngine.HSMS_SEL_SELECTED Then
             lampHSMS.BackColor = Color.Lime
         Else
             lampHSMS.BackColor = Color.DarkGray
@@ -451,19 +450,19 @@ Public Class formMain
         ' Case Else covers index 3 (V), and also -1 when nothing is selected.
         Select Case sel
 
-            Case 0
+            Case X_EC
                 For i = 0 To ecid_count - 1
                     cbV.Items.Add(ec_name_list(i))
                 Next
                 cbV.Text = ec_name_list(0)
 
-            Case 1
+            Case X_SV
                 For i = 0 To svid_count - 1
                     cbV.Items.Add(sv_name_list(i))
                 Next
                 cbV.Text = sv_name_list(0)
 
-            Case 2
+            Case X_DV
                 For i = 0 To dvid_count - 1
                     cbV.Items.Add(dv_name_list(i))
                 Next
@@ -484,11 +483,11 @@ Public Class formMain
     '----------------------------------------------------------------------------------------------------
     Private Sub disp_v_list()
         Select Case cbVSel.SelectedIndex
-            Case 0
+            Case X_EC
                 disp_id_list("EC", ecid_list, ec_name_list, ecid_count)
-            Case 1
+            Case X_SV
                 disp_id_list("SV", svid_list, sv_name_list, svid_count)
-            Case 2
+            Case X_DV
                 disp_id_list("DV", dvid_list, dv_name_list, dvid_count)
             Case Else
                 disp_id_list("V ", vid_list, v_name_list, vid_count)
@@ -496,11 +495,11 @@ Public Class formMain
     End Sub
 
     '----------------------------------------------------------------------------------------------------
-    '   cbVSel_SelectedValueChanged() - when V select changed, cbV setting & V-value get
+    '   cbVSel_Click() - when V select clicked, cbV setting & V-value get
     '----------------------------------------------------------------------------------------------------
-    Private Sub cbVSel_SelectedValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cbVSel.Click
-        ' Handles Click, not SelectedValueChanged. cbVSel_SelectedValueChanged_1 below runs the
-        ' same steps for value changes, so one user action can run both.
+    Private Sub cbVSel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cbVSel.Click
+        ' cbVSel_SelectedValueChanged below runs the same steps for value changes, so one user
+        ' action can run both.
         If eng_active = False Then Return
 
         setup_cbV()
@@ -597,8 +596,8 @@ Public Class formMain
             Else
                 OutLog("----- Value SET -----")
             End If
-            OutLog(Convert.ToString(" name  = ") + name)
-            OutLog(Convert.ToString(" value = ") + ret_str)
+            OutLog(" name  = " + name)
+            OutLog(" value = " + ret_str)
         End If
 
         Return ret_str
@@ -793,7 +792,7 @@ Public Class formMain
 
         ' Index 0 is non-block. Any other index, including -1 with no selection, takes the waiting
         ' path.
-        If sel = 0 Then
+        If sel = X_MODE_CALLBACK Then
             send_s6f11(index)
         Else
             send_wait_s6f11(index)
@@ -932,7 +931,7 @@ Public Class formMain
         Dim index As Integer = cbAL.SelectedIndex
 
         ' As in btnS6F11_Click, any send mode other than index 0 waits on a worker thread.
-        If sel = 0 Then
+        If sel = X_MODE_CALLBACK Then
             send_s5f1(index)
         Else
             send_wait_s5f1(index)
@@ -951,7 +950,7 @@ Public Class formMain
         s5f1_msg = New DshS5F1Send(alid)
         ' This is the non-blocking send. Its final status comes back on callback_AlarmSend with
         ' upara 611.
-        ei = s5f1_msg.send(1, cback_s5f1, 611)         ' 1 : SET_ALARM
+        ei = s5f1_msg.send(DshAlarm.ALCD_SET, cback_s5f1, 611)
 
         OutLog("  send_s5f1() alid  = " + alid.ToString + "  " + al_name_list(alid_index))
         OutLog("    ei = " + ei.ToString)
@@ -1007,7 +1006,7 @@ Public Class formMain
 
         send_s5f1_wait = New DshS5F1Send(alid)
 
-        ei = send_s5f1_wait.send_wait(alid, 1)      ' 1 : SET_ALARM
+        ei = send_s5f1_wait.send_wait(alid, DshAlarm.ALCD_SET)
 
         msg = Marshal.StringToCoTaskMemAnsi("  S5F1 send_wait() alid =" + alid.ToString() + "  " + al.name)
         ' Logging from the worker goes through SendMessage to h_main, not through OutLog on
@@ -1032,7 +1031,7 @@ Public Class formMain
                              ByVal count As Integer)
         Dim i As Integer
 
-        OutLog(Convert.ToString(" === ") + caption + " ID & Name list ===")
+        OutLog(" === " + caption + " ID & Name list ===")
         ' One line per filled entry, so a count of 0 logs only the caption.
         For i = 0 To count - 1
             OutLog( _
@@ -1331,7 +1330,7 @@ Public Class formMain
             Case X_EC
                 Dim ec_class As DshEC = New DshEC(id)
                 str = DshLib.ptr_to_string(ec_class.value, ec_class.format)
-                fm.OutLog(Convert.ToString("value now   = ") + str)
+                fm.OutLog("value now   = " + str)
 
                 ' The cached value is read, and after 1000 ms refresh() re-reads it, so the two
                 ' log lines show whether the value changed meanwhile. The sleep runs on the UI
@@ -1339,7 +1338,7 @@ Public Class formMain
                 Threading.Thread.Sleep(T_DELAY)
                 ec_class.refresh()
                 str = DshLib.ptr_to_string(ec_class.value, ec_class.format)
-                fm.OutLog(Convert.ToString("value after = ") + str)
+                fm.OutLog("value after = " + str)
 
                 ec_class.Dispose()
 
@@ -1347,39 +1346,39 @@ Public Class formMain
             Case X_SV
                 Dim sv_class As DshSV = New DshSV(id)
                 str = DshLib.ptr_to_string(sv_class.value, sv_class.format)
-                fm.OutLog(Convert.ToString("value now   = ") + str)
+                fm.OutLog("value now   = " + str)
 
                 Threading.Thread.Sleep(T_DELAY)
 
                 sv_class.refresh()
                 str = DshLib.ptr_to_string(sv_class.value, sv_class.format)
-                fm.OutLog(Convert.ToString("value after = ") + str)
+                fm.OutLog("value after = " + str)
 
                 sv_class.Dispose()
 
             Case X_DV
                 Dim dv_class As DshDV = New DshDV(id)
                 str = DshLib.ptr_to_string(dv_class.value, dv_class.format)
-                fm.OutLog(Convert.ToString("value now   = ") + str)
+                fm.OutLog("value now   = " + str)
 
                 Threading.Thread.Sleep(T_DELAY)
 
                 dv_class.refresh()
                 str = DshLib.ptr_to_string(dv_class.value, dv_class.format)
-                fm.OutLog(Convert.ToString("value after = ") + str)
+                fm.OutLog("value after = " + str)
 
                 dv_class.Dispose()
 
             Case X_V
                 Dim v_class As DshV = New DshV(id)
                 str = DshLib.ptr_to_string(v_class.value, v_class.format)
-                fm.OutLog(Convert.ToString("value now   = ") + str)
+                fm.OutLog("value now   = " + str)
 
                 Threading.Thread.Sleep(T_DELAY)
 
                 v_class.refresh()
                 str = DshLib.ptr_to_string(v_class.value, v_class.format)
-                fm.OutLog(Convert.ToString("value after = ") + str)
+                fm.OutLog("value after = " + str)
 
                 v_class.Dispose()
 
@@ -1445,15 +1444,15 @@ Public Class formMain
         Dim str As String = ""
 
         Select Case format
-            ' Format 16 is read straight as a null-terminated ANSI string. Every other format is
+            ' Format A is read straight as a null-terminated ANSI string. Every other format is
             ' turned into text by ptr_to_string.
-            Case 16                     ' CHARSTR
+            Case DV.A                     ' CHARSTR
                 str = Marshal.PtrToStringAnsi(ptr)
             Case Else
                 str = DshLib.ptr_to_string(ptr, format)
         End Select
 
-        fm.OutLog(Convert.ToString(title + Convert.ToString(" = ")) + str)
+        fm.OutLog(title + " = " + str)
     End Sub
 
     '/////////////////////////////////////////////////////////////////////////////////////////////////
@@ -1489,15 +1488,15 @@ Public Class formMain
             Case X_EC
                 Dim ec_class As DshEC = New DshEC(id)
                 Select Case ec_class.format
-                    Case 16                 ' CHARSTR
+                    Case DV.A                 ' CHARSTR
                         ei = ec_class.get_value(str)
                         If ei >= 0 Then
-                            fm.OutLog(Convert.ToString("value now    = ") + str)
+                            fm.OutLog("value now    = " + str)
                             Threading.Thread.Sleep(T_DELAY)
                             ei = ec_class.get_value(str)
-                            fm.OutLog(Convert.ToString("value after  = ") + str)
+                            fm.OutLog("value after  = " + str)
                         End If
-                    Case 41, 8              ' U1, BINARY
+                    Case DV.U1, 8              ' U1, BINARY
                         ei = ec_class.get_value(v_a)
                         If ei >= 0 Then
                             fm.OutLog("value now    = " + v_a.ToString)
@@ -1505,7 +1504,7 @@ Public Class formMain
                             ei = ec_class.get_value(v_a)
                             fm.OutLog("value after  = " + v_a.ToString)
                         End If
-                    Case 25                 ' I1
+                    Case DV.I1                 ' I1
                         ei = ec_class.get_value(v_i1)
                         If ei >= 0 Then
                             fm.OutLog("value now    = " + v_i1.ToString)
@@ -1513,7 +1512,7 @@ Public Class formMain
                             ei = ec_class.get_value(v_i1)
                             fm.OutLog("value after  = " + v_i1.ToString)
                         End If
-                    Case 42                 ' U2
+                    Case DV.U2                 ' U2
                         ei = ec_class.get_value(v_u2)
                         If ei >= 0 Then
                             fm.OutLog("value now    = " + v_u2.ToString)
@@ -1521,7 +1520,7 @@ Public Class formMain
                             ei = ec_class.get_value(v_u2)
                             fm.OutLog("value after  = " + v_u2.ToString)
                         End If
-                    Case 26                 ' I2
+                    Case DV.I2                 ' I2
                         ei = ec_class.get_value(v_i2)
                         If ei >= 0 Then
                             fm.OutLog("value now    = " + v_i2.ToString)
@@ -1529,7 +1528,7 @@ Public Class formMain
                             ei = ec_class.get_value(v_i2)
                             fm.OutLog("value after  = " + v_i2.ToString)
                         End If
-                    Case 44                 ' U4
+                    Case DV.U4                 ' U4
                         ei = ec_class.get_value(v_u4)
                         If ei >= 0 Then
                             fm.OutLog("value now    = " + v_u4.ToString)
@@ -1537,7 +1536,7 @@ Public Class formMain
                             ei = ec_class.get_value(v_u4)
                             fm.OutLog("value after  = " + v_u4.ToString)
                         End If
-                    Case 28, 0              ' I4, INTEGER
+                    Case DV.I4, 0              ' I4, INTEGER
                         ei = ec_class.get_value(v_i4)
                         If ei >= 0 Then
                             fm.OutLog("value now    = " + v_i4.ToString)
@@ -1545,7 +1544,7 @@ Public Class formMain
                             ei = ec_class.get_value(v_i4)
                             fm.OutLog("value after  = " + v_i4.ToString)
                         End If
-                    Case 40                 ' U8
+                    Case DV.U8                 ' U8
                         ei = ec_class.get_value(v_u8)
                         If ei >= 0 Then
                             fm.OutLog("value now    = " + v_u8.ToString)
@@ -1553,7 +1552,7 @@ Public Class formMain
                             ei = ec_class.get_value(v_u8)
                             fm.OutLog("value after  = " + v_u8.ToString)
                         End If
-                    Case 24                 ' I8
+                    Case DV.I8                 ' I8
                         ei = ec_class.get_value(v_i8)
                         If ei >= 0 Then
                             fm.OutLog("value now    = " + v_i8.ToString)
@@ -1561,7 +1560,7 @@ Public Class formMain
                             ei = ec_class.get_value(v_i8)
                             fm.OutLog("value after  = " + v_i8.ToString)
                         End If
-                    Case 36                 ' F4
+                    Case DV.F4                 ' F4
                         ei = ec_class.get_value(v_f4)
                         If ei >= 0 Then
                             fm.OutLog("value now    = " + v_f4.ToString)
@@ -1569,7 +1568,7 @@ Public Class formMain
                             ei = ec_class.get_value(v_f4)
                             fm.OutLog("value after  = " + v_f4.ToString)
                         End If
-                    Case 32                 ' F8
+                    Case DV.F8                 ' F8
                         ei = ec_class.get_value(v_f8)
                         If ei >= 0 Then
                             fm.OutLog("value now    = " + v_f8.ToString)
@@ -1577,7 +1576,7 @@ Public Class formMain
                             ei = ec_class.get_value(v_f8)
                             fm.OutLog("value after  = " + v_f8.ToString)
                         End If
-                    Case 9                  ' BOOLEAN
+                    Case DV.BO                  ' BOOLEAN
                         v_boolean = False
                         ei = ec_class.get_value(v_boolean)
                         If ei >= 0 Then
@@ -1594,21 +1593,21 @@ Public Class formMain
                 Dim sv_class As DshSV = New DshSV(id)
 
                 Select Case sv_class.format
-                    Case 16                 ' CHARSTR
+                    Case DV.A                 ' CHARSTR
                         ei = sv_class.get_value(str)
                         If ei >= 0 Then
-                            fm.OutLog(Convert.ToString("value now    = ") + str)
+                            fm.OutLog("value now    = " + str)
                             Threading.Thread.Sleep(T_DELAY)
                             ei = sv_class.get_value(str)
-                            fm.OutLog(Convert.ToString("value after  = ") + str)
+                            fm.OutLog("value after  = " + str)
 
                             ' Only the SV string case also reads the value property directly as an
                             ' ANSI string. This shows it next to the get_value result.
                             str = Marshal.PtrToStringAnsi(sv_class.value)
-                            fm.OutLog(Convert.ToString("value prop   = ") + str)
+                            fm.OutLog("value prop   = " + str)
 
                         End If
-                    Case 41, 8              ' U1, BINARY
+                    Case DV.U1, 8              ' U1, BINARY
                         ei = sv_class.get_value(v_a)
                         If ei >= 0 Then
                             fm.OutLog("value now    = " + v_a.ToString)
@@ -1616,7 +1615,7 @@ Public Class formMain
                             ei = sv_class.get_value(v_a)
                             fm.OutLog("value after  = " + v_a.ToString)
                         End If
-                    Case 25                 ' I1
+                    Case DV.I1                 ' I1
                         ei = sv_class.get_value(v_i1)
                         If ei >= 0 Then
                             fm.OutLog("value now    = " + v_i1.ToString)
@@ -1624,7 +1623,7 @@ Public Class formMain
                             ei = sv_class.get_value(v_i1)
                             fm.OutLog("value after  = " + v_i1.ToString)
                         End If
-                    Case 42                 ' U2
+                    Case DV.U2                 ' U2
                         ei = sv_class.get_value(v_u2)
                         If ei >= 0 Then
                             fm.OutLog("value now    = " + v_u2.ToString)
@@ -1632,7 +1631,7 @@ Public Class formMain
                             ei = sv_class.get_value(v_u2)
                             fm.OutLog("value after  = " + v_u2.ToString)
                         End If
-                    Case 26                 ' I2
+                    Case DV.I2                 ' I2
                         ei = sv_class.get_value(v_i2)
                         If ei >= 0 Then
                             fm.OutLog("value now    = " + v_i2.ToString)
@@ -1640,7 +1639,7 @@ Public Class formMain
                             ei = sv_class.get_value(v_i2)
                             fm.OutLog("value after  = " + v_i2.ToString)
                         End If
-                    Case 44                 ' U4
+                    Case DV.U4                 ' U4
                         ei = sv_class.get_value(v_u4)
                         If ei >= 0 Then
                             fm.OutLog("value now    = " + v_u4.ToString)
@@ -1648,7 +1647,7 @@ Public Class formMain
                             ei = sv_class.get_value(v_u4)
                             fm.OutLog("value after  = " + v_u4.ToString)
                         End If
-                    Case 28, 0              ' I4, INTEGER
+                    Case DV.I4, 0              ' I4, INTEGER
                         ei = sv_class.get_value(v_i4)
                         If ei >= 0 Then
                             fm.OutLog("value now    = " + v_i4.ToString)
@@ -1656,7 +1655,7 @@ Public Class formMain
                             ei = sv_class.get_value(v_i4)
                             fm.OutLog("value after  = " + v_i4.ToString)
                         End If
-                    Case 40                 ' U8
+                    Case DV.U8                 ' U8
                         ei = sv_class.get_value(v_u8)
                         If ei >= 0 Then
                             fm.OutLog("value now    = " + v_u8.ToString)
@@ -1664,7 +1663,7 @@ Public Class formMain
                             ei = sv_class.get_value(v_u8)
                             fm.OutLog("value after  = " + v_u8.ToString)
                         End If
-                    Case 24                 ' I8
+                    Case DV.I8                 ' I8
                         ei = sv_class.get_value(v_i8)
                         If ei >= 0 Then
                             fm.OutLog("value now    = " + v_i8.ToString)
@@ -1672,7 +1671,7 @@ Public Class formMain
                             ei = sv_class.get_value(v_i8)
                             fm.OutLog("value after  = " + v_i8.ToString)
                         End If
-                    Case 36                 ' F4
+                    Case DV.F4                 ' F4
                         ei = sv_class.get_value(v_f4)
                         If ei >= 0 Then
                             fm.OutLog("value now    = " + v_f4.ToString)
@@ -1680,7 +1679,7 @@ Public Class formMain
                             ei = sv_class.get_value(v_f4)
                             fm.OutLog("value after  = " + v_f4.ToString)
                         End If
-                    Case 32                 ' F8
+                    Case DV.F8                 ' F8
                         ei = sv_class.get_value(v_f8)
                         If ei >= 0 Then
                             fm.OutLog("value now    = " + v_f8.ToString)
@@ -1688,7 +1687,7 @@ Public Class formMain
                             ei = sv_class.get_value(v_f8)
                             fm.OutLog("value after  = " + v_f8.ToString)
                         End If
-                    Case 9                  ' BOOLEAN
+                    Case DV.BO                  ' BOOLEAN
                         Dim v_bl As Boolean = False
                         ei = sv_class.get_value(v_bl)
                         If ei >= 0 Then
@@ -1705,15 +1704,15 @@ Public Class formMain
                 Dim dv_class As DshDV = New DshDV(id)
 
                 Select Case dv_class.format
-                    Case 16                 ' CHARSTR
+                    Case DV.A                 ' CHARSTR
                         ei = dv_class.get_value(str)
                         If ei >= 0 Then
-                            fm.OutLog(Convert.ToString("value now    = ") + str)
+                            fm.OutLog("value now    = " + str)
                             Threading.Thread.Sleep(T_DELAY)
                             ei = dv_class.get_value(str)
-                            fm.OutLog(Convert.ToString("value after  = ") + str)
+                            fm.OutLog("value after  = " + str)
                         End If
-                    Case 41, 8              ' U1, BINARY
+                    Case DV.U1, 8              ' U1, BINARY
                         ei = dv_class.get_value(v_a)
                         If ei >= 0 Then
                             fm.OutLog("value now    = " + v_a.ToString)
@@ -1721,7 +1720,7 @@ Public Class formMain
                             ei = dv_class.get_value(v_a)
                             fm.OutLog("value after  = " + v_a.ToString)
                         End If
-                    Case 25                 ' I1
+                    Case DV.I1                 ' I1
                         ei = dv_class.get_value(v_i1)
                         If ei >= 0 Then
                             fm.OutLog("value now    = " + v_i1.ToString)
@@ -1729,7 +1728,7 @@ Public Class formMain
                             ei = dv_class.get_value(v_i1)
                             fm.OutLog("value after  = " + v_i1.ToString)
                         End If
-                    Case 42                 ' U2
+                    Case DV.U2                 ' U2
                         ei = dv_class.get_value(v_u2)
                         If ei >= 0 Then
                             fm.OutLog("value now    = " + v_u2.ToString)
@@ -1737,7 +1736,7 @@ Public Class formMain
                             ei = dv_class.get_value(v_u2)
                             fm.OutLog("value after  = " + v_u2.ToString)
                         End If
-                    Case 26                 ' I2
+                    Case DV.I2                 ' I2
                         ei = dv_class.get_value(v_i2)
                         If ei >= 0 Then
                             fm.OutLog("value now    = " + v_i2.ToString)
@@ -1745,7 +1744,7 @@ Public Class formMain
                             ei = dv_class.get_value(v_i2)
                             fm.OutLog("value after  = " + v_i2.ToString)
                         End If
-                    Case 44                 ' U4
+                    Case DV.U4                 ' U4
                         ei = dv_class.get_value(v_u4)
                         If ei >= 0 Then
                             fm.OutLog("value now    = " + v_u4.ToString)
@@ -1753,7 +1752,7 @@ Public Class formMain
                             ei = dv_class.get_value(v_u4)
                             fm.OutLog("value after  = " + v_u4.ToString)
                         End If
-                    Case 28, 0              ' I4, INTEGER
+                    Case DV.I4, 0              ' I4, INTEGER
                         ei = dv_class.get_value(v_i4)
                         If ei >= 0 Then
                             fm.OutLog("value now    = " + v_i4.ToString)
@@ -1761,7 +1760,7 @@ Public Class formMain
                             ei = dv_class.get_value(v_i4)
                             fm.OutLog("value after  = " + v_i4.ToString)
                         End If
-                    Case 40                 ' U8
+                    Case DV.U8                 ' U8
                         ei = dv_class.get_value(v_u8)
                         If ei >= 0 Then
                             fm.OutLog("value now    = " + v_u8.ToString)
@@ -1769,7 +1768,7 @@ Public Class formMain
                             ei = dv_class.get_value(v_u8)
                             fm.OutLog("value after  = " + v_u8.ToString)
                         End If
-                    Case 24                 ' I8
+                    Case DV.I8                 ' I8
                         ei = dv_class.get_value(v_i8)
                         If ei >= 0 Then
                             fm.OutLog("value now    = " + v_i8.ToString)
@@ -1777,7 +1776,7 @@ Public Class formMain
                             ei = dv_class.get_value(v_i8)
                             fm.OutLog("value after  = " + v_i8.ToString)
                         End If
-                    Case 36                 ' F4
+                    Case DV.F4                 ' F4
                         ei = dv_class.get_value(v_f4)
                         If ei >= 0 Then
                             fm.OutLog("value now    = " + v_f4.ToString)
@@ -1785,7 +1784,7 @@ Public Class formMain
                             ei = dv_class.get_value(v_f4)
                             fm.OutLog("value after  = " + v_f4.ToString)
                         End If
-                    Case 32                 ' F8
+                    Case DV.F8                 ' F8
                         ei = dv_class.get_value(v_f8)
                         If ei >= 0 Then
                             fm.OutLog("value now    = " + v_f8.ToString)
@@ -1793,7 +1792,7 @@ Public Class formMain
                             ei = dv_class.get_value(v_f8)
                             fm.OutLog("value after  = " + v_f8.ToString)
                         End If
-                    Case 9                  ' BOOLEAN
+                    Case DV.BO                  ' BOOLEAN
                         v_boolean = False
                         ei = dv_class.get_value(v_boolean)
                         If ei >= 0 Then
@@ -1809,15 +1808,15 @@ Public Class formMain
                 Dim v_class As DshV = New DshV(id)
 
                 Select Case v_class.format
-                    Case 16                 ' CHARSTR
+                    Case DV.A                 ' CHARSTR
                         ei = v_class.get_value(str)
                         If ei >= 0 Then
-                            fm.OutLog(Convert.ToString("value now    = ") + str)
+                            fm.OutLog("value now    = " + str)
                             Threading.Thread.Sleep(T_DELAY)
                             ei = v_class.get_value(str)
-                            fm.OutLog(Convert.ToString("value after  = ") + str)
+                            fm.OutLog("value after  = " + str)
                         End If
-                    Case 41, 8              ' U1, BINARY
+                    Case DV.U1, 8              ' U1, BINARY
                         ei = v_class.get_value(v_a)
                         If ei >= 0 Then
                             fm.OutLog("value now    = " + v_a.ToString)
@@ -1825,7 +1824,7 @@ Public Class formMain
                             ei = v_class.get_value(v_a)
                             fm.OutLog("value after  = " + v_a.ToString)
                         End If
-                    Case 25                 ' I1
+                    Case DV.I1                 ' I1
                         ei = v_class.get_value(v_i1)
                         If ei >= 0 Then
                             fm.OutLog("value now    = " + v_i1.ToString)
@@ -1833,7 +1832,7 @@ Public Class formMain
                             ei = v_class.get_value(v_i1)
                             fm.OutLog("value after  = " + v_i1.ToString)
                         End If
-                    Case 42                 ' U2
+                    Case DV.U2                 ' U2
                         ei = v_class.get_value(v_u2)
                         If ei >= 0 Then
                             fm.OutLog("value now    = " + v_u2.ToString)
@@ -1841,7 +1840,7 @@ Public Class formMain
                             ei = v_class.get_value(v_u2)
                             fm.OutLog("value after  = " + v_u2.ToString)
                         End If
-                    Case 26                 ' I2
+                    Case DV.I2                 ' I2
                         ei = v_class.get_value(v_i2)
                         If ei >= 0 Then
                             fm.OutLog("value now    = " + v_i2.ToString)
@@ -1849,7 +1848,7 @@ Public Class formMain
                             ei = v_class.get_value(v_i2)
                             fm.OutLog("value after  = " + v_i2.ToString)
                         End If
-                    Case 44                 ' U4
+                    Case DV.U4                 ' U4
                         ei = v_class.get_value(v_u4)
                         If ei >= 0 Then
                             fm.OutLog("value now    = " + v_u4.ToString)
@@ -1857,7 +1856,7 @@ Public Class formMain
                             ei = v_class.get_value(v_u4)
                             fm.OutLog("value after  = " + v_u4.ToString)
                         End If
-                    Case 28, 0              ' I4, INTEGER
+                    Case DV.I4, 0              ' I4, INTEGER
                         ei = v_class.get_value(v_i4)
                         If ei >= 0 Then
                             fm.OutLog("value now    = " + v_i4.ToString)
@@ -1865,7 +1864,7 @@ Public Class formMain
                             ei = v_class.get_value(v_i4)
                             fm.OutLog("value after  = " + v_i4.ToString)
                         End If
-                    Case 40                 ' U8
+                    Case DV.U8                 ' U8
                         ei = v_class.get_value(v_u8)
                         If ei >= 0 Then
                             fm.OutLog("value now    = " + v_u8.ToString)
@@ -1873,7 +1872,7 @@ Public Class formMain
                             ei = v_class.get_value(v_u8)
                             fm.OutLog("value after  = " + v_u8.ToString)
                         End If
-                    Case 24                 ' I8
+                    Case DV.I8                 ' I8
                         ei = v_class.get_value(v_i8)
                         If ei >= 0 Then
                             fm.OutLog("value now    = " + v_i8.ToString)
@@ -1881,7 +1880,7 @@ Public Class formMain
                             ei = v_class.get_value(v_i8)
                             fm.OutLog("value after  = " + v_i8.ToString)
                         End If
-                    Case 36                 ' F4
+                    Case DV.F4                 ' F4
                         ei = v_class.get_value(v_f4)
                         If ei >= 0 Then
                             fm.OutLog("value now    = " + v_f4.ToString)
@@ -1889,7 +1888,7 @@ Public Class formMain
                             ei = v_class.get_value(v_f4)
                             fm.OutLog("value after  = " + v_f4.ToString)
                         End If
-                    Case 32                 ' F8
+                    Case DV.F8                 ' F8
                         ei = v_class.get_value(v_f8)
                         If ei >= 0 Then
                             fm.OutLog("value now    = " + v_f8.ToString)
@@ -1897,7 +1896,7 @@ Public Class formMain
                             ei = v_class.get_value(v_f8)
                             fm.OutLog("value after  = " + v_f8.ToString)
                         End If
-                    Case 9                  ' BOOLEAN
+                    Case DV.BO                  ' BOOLEAN
                         v_boolean = False
                         ei = v_class.get_value(v_boolean)
                         If ei >= 0 Then
@@ -1916,7 +1915,7 @@ Public Class formMain
     ''' <summary>
     ''' Returns early during setup_V_group, which sets SelectedIndex before eng_active is True.
     ''' </summary>
-    Private Sub cbVSel_SelectedValueChanged_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbVSel.SelectedValueChanged
+    Private Sub cbVSel_SelectedValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbVSel.SelectedValueChanged
         If eng_active = False Then Return
 
         setup_cbV()

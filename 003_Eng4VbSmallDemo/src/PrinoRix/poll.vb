@@ -48,10 +48,10 @@ Namespace PrinoRix
         Private Shared Sub poll_event_handler(ByVal trid As UInt32, ByRef mmsg As DSHMSG)
             Dim tpmsg As DSHMSG
             Dim tp As New POLL_MSG
-            Dim pclk As IntPtr
+            Dim tp_ptr As IntPtr
             Dim pmsg As IntPtr
 
-            pclk = System.Runtime.InteropServices.Marshal.AllocCoTaskMem(System.Runtime.InteropServices.Marshal.SizeOf(tp))
+            tp_ptr = System.Runtime.InteropServices.Marshal.AllocCoTaskMem(System.Runtime.InteropServices.Marshal.SizeOf(tp))
             pmsg = System.Runtime.InteropServices.Marshal.AllocCoTaskMem(System.Runtime.InteropServices.Marshal.SizeOf(mmsg))
 
             tpmsg = mmsg
@@ -69,8 +69,8 @@ Namespace PrinoRix
             System.Runtime.InteropServices.Marshal.StructureToPtr(tpmsg, pmsg, False)
             tp.mmsg = pmsg
 
-            System.Runtime.InteropServices.Marshal.StructureToPtr(tp, pclk, False)
-            mlist.put(pclk)
+            System.Runtime.InteropServices.Marshal.StructureToPtr(tp, tp_ptr, False)
+            mlist.put(tp_ptr)
 
             ' From here on only the copy queued above may be used, not mmsg.
             If (DshEngine.msg_free_mode = False) Then
@@ -80,19 +80,19 @@ Namespace PrinoRix
 
         Private Sub poll_thread()
             While (abort_flag = 0)
-                Dim tpclk As IntPtr
+                Dim tp_ptr As IntPtr
                 Dim tmsg As DSHMSG
 
                 ' An empty queue gives IntPtr.Zero, and the 10 ms sleep keeps the loop from
                 ' spinning.
-                tpclk = mlist.get()
+                tp_ptr = mlist.get()
 
-                If tpclk = IntPtr.Zero Then
+                If tp_ptr = IntPtr.Zero Then
                     System.Threading.Thread.Sleep(10)
                     Continue While
                 End If
 
-                Dim tp As POLL_MSG = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(tpclk, GetType(POLL_MSG)), POLL_MSG)
+                Dim tp As POLL_MSG = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(tp_ptr, GetType(POLL_MSG)), POLL_MSG)
 
                 tmsg = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(tp.mmsg, GetType(DshEngClass.DSHMSG)), DSHMSG)
 
@@ -104,15 +104,15 @@ Namespace PrinoRix
                     System.Runtime.InteropServices.Marshal.FreeCoTaskMem(tmsg.buffer)
                 End If
                 System.Runtime.InteropServices.Marshal.FreeCoTaskMem(tp.mmsg)
-                System.Runtime.InteropServices.Marshal.FreeCoTaskMem(tpclk)
+                System.Runtime.InteropServices.Marshal.FreeCoTaskMem(tp_ptr)
 
             End While
 
         End Sub
 
         Private Sub do_poll_msg_proc(ByVal trid As UInt32, ByRef mmsg As DSHMSG)
-            Dim smf As Integer = CType(mmsg.stream, Integer)
-            Dim smc As Integer = CType(mmsg.function, Integer)
+            Dim smf As Integer = mmsg.stream
+            Dim smc As Integer = mmsg.function
 
             ' Only S7F3 and S10F3 reach a handler and get a reply. Every other message is dropped
             ' without an answer.
@@ -137,7 +137,7 @@ Namespace PrinoRix
         End Sub
 
         Private Sub OutLog(ByVal [str] As String)
-            formMain.fm.OutLog([str] + Convert.ToString(vbLf))
+            formMain.fm.OutLog([str] + vbLf)
         End Sub
     End Class
 End Namespace

@@ -3,7 +3,7 @@ Imports DshEngClass
 Namespace PrinoRix
     Public Class s10f3_proc
         Private Shared Sub OutLog(ByVal [str] As String)
-            formMain.fm.OutLog([str] + Convert.ToString(vbLf))
+            formMain.fm.OutLog([str] + vbLf)
         End Sub
 
         ''' <summary>
