@@ -41,8 +41,8 @@ Friend Class disp_v_info
         OutLog("    min   = " + str)
         OutLog("    units = " + info.units)
         OutLog("")
-        ' A list format is treated as a list: instead of a scalar value, the members are printed by vid
-        ' through disp_linked_var, starting at indent level 0.
+        ' For a list, instead of a scalar value, the members are printed by vid through
+        ' disp_linked_var, starting at indent level 0.
         If HSMS.SECS2_FMT_LIST = info.format Then
             disp_linked_var(info.list_vcount, info.list_vid_list, 0)
         End If
