@@ -74,7 +74,7 @@ namespace PrinoRix
         /// </summary>
         public WpProc()
         {
-            set_state(0);
+            set_state(DshWpInfo.SOPE_IDLE);
             fm = formMain.fm;
             h_main = fm.Handle;
             trigEvent = new AutoResetEvent(false);

@@ -62,7 +62,7 @@ namespace PrinoRix
 
         public WpUnload()
         {
-            set_state(0);
+            set_state(DshWpInfo.SOPE_IDLE);
             fm = formMain.fm;
             h_main = fm.Handle;
             trigEvent = new AutoResetEvent(false);

@@ -604,7 +604,6 @@ namespace PrinoRix
 
 		private void get_value_by_format()
 		{
-			string disp_str = "";
 			int sts;
 			Byte val_U1 = 0;
 			SByte val_I1 = 0;
@@ -710,8 +709,7 @@ namespace PrinoRix
 				OutLog(" >> value not set");
 				return;
 			}
-			disp_str = "    "+data_format_name.PadRight(10)+"value = "+data_value_str;
-			OutLog(disp_str);
+			OutLog("    "+data_format_name.PadRight(10)+"value = "+data_value_str);
 		}
 
 		private void btnGetNominal_Click(object sender, System.EventArgs e)

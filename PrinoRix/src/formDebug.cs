@@ -876,9 +876,8 @@ namespace PrinoRix
                 // WParam points to an ANSI string held by the sender. It is read here during the
                 // message, before the handler returns.
                 case 3002:  // string Copy
-                    DateTime dtx = DateTime.Now;
                     // Timestamp in 24-hour time with milliseconds, e.g. "14:05:09.123 ".
-                    string tm = dtx.ToString("HH:mm:ss.fff") + " ";
+                    string tm = DateTime.Now.ToString("HH:mm:ss.fff") + " ";
                     string str1 = Marshal.PtrToStringAnsi(m.WParam);
 
                     if (opt_class_logD)

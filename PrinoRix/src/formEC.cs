@@ -246,7 +246,6 @@ namespace PrinoRix
 			// Reads the value again through the typed get_value overload that matches
 			// ec_class.format. A negative ret is an error and 0 means not set. A format not listed
 			// leaves ret at 0, so it is logged as not set.
-			string tmps="";
 			//--- ALL type variable (can change input data no aline) ---
 			byte   u1val = 0;
 			sbyte  i1val = 0;
@@ -350,8 +349,7 @@ namespace PrinoRix
 
 			// The format name is padded to 10 characters. For example, U4 holding 15 logs "    U4
 			// value = 15".
-			tmps = "    "+FormatTypeName.PadRight(10)+"value = "+ValueText;
-			OutLog(tmps);
+			OutLog("    "+FormatTypeName.PadRight(10)+"value = "+ValueText);
 
 		}
 

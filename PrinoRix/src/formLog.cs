@@ -133,8 +133,7 @@ namespace PrinoRix
                         // A bare line break is written without a timestamp.
                         if ( str != "\n" && str != "\r\n" )
                         {
-                            DateTime t = DateTime.Now;
-                            tim = t.ToString( "yyyy/MM/dd HH:mm:ss.fff" ) + " ";
+                            tim = DateTime.Now.ToString( "yyyy/MM/dd HH:mm:ss.fff" ) + " ";
                         }
 
                         // The file gets every message even when display is Off. Flushing each time

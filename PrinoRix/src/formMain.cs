@@ -687,7 +687,7 @@ namespace PrinoRix
             string name = get_vid_name(index, n, out id);
 
             int ei = -1;
-            IntPtr tp = IntPtr.Zero;
+            IntPtr value_ptr = IntPtr.Zero;
 
             DshEngClass.DshEC ec;
             DshEngClass.DshSV sv;
@@ -700,29 +700,29 @@ namespace PrinoRix
                     ec = new DshEngClass.DshEC(id);
                     // StringToFormatData returns unmanaged memory. It is freed below with
                     // FreeCoTaskMem only when it is non-zero.
-                    tp = DshEngClass.DshLib.StringToFormatData(v, ec.format);           // 型変換
-                    ei = ec.set_value(tp);                                           // 変数値設定
+                    value_ptr = DshEngClass.DshLib.StringToFormatData(v, ec.format);           // 型変換
+                    ei = ec.set_value(value_ptr);                                           // 変数値設定
                     ec.Dispose();
                     break;
 
                 case X_SV:
                     sv = new DshEngClass.DshSV(id);
-                    tp = DshEngClass.DshLib.StringToFormatData(v, sv.format);           // 型変換
-                    ei = sv.set_value(tp);
+                    value_ptr = DshEngClass.DshLib.StringToFormatData(v, sv.format);           // 型変換
+                    ei = sv.set_value(value_ptr);
                     sv.Dispose();
                     break;
 
                 case X_DV:
                     dv = new DshEngClass.DshDV(id);
-                    tp = DshEngClass.DshLib.StringToFormatData(v, dv.format);           // 型変換
-                    ei = dv.set_value(tp);
+                    value_ptr = DshEngClass.DshLib.StringToFormatData(v, dv.format);           // 型変換
+                    ei = dv.set_value(value_ptr);
                     dv.Dispose();
                     break;
 
                 case X_V:
                     v_class = new DshEngClass.DshV(id);
-                    tp = DshEngClass.DshLib.StringToFormatData(v, v_class.format);      // 型変換
-                    ei = v_class.set_value(tp);
+                    value_ptr = DshEngClass.DshLib.StringToFormatData(v, v_class.format);      // 型変換
+                    ei = v_class.set_value(value_ptr);
                     v_class.Dispose();
                     break;
             }
@@ -730,9 +730,9 @@ namespace PrinoRix
             if(ei < 0)  OutLog("!! 設定ｴﾗｰ ei=" + ei.ToString() + " min, max値を確認をしてください。");
             // The value is re-read after the write (flag 1) so the log and the text box show the
             // value the engine actually stored, which may differ from the text that was typed.
-            if(tp != IntPtr.Zero)
+            if(value_ptr != IntPtr.Zero)
             {
-                Marshal.FreeCoTaskMem(tp);
+                Marshal.FreeCoTaskMem(value_ptr);
                 get_v_value(index, 1, 0);            // 値再取得
             }
            

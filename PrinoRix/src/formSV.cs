@@ -316,7 +316,6 @@ namespace PrinoRix
 
 		private void    get_value_by_format()
 		{
-			string		str = "";
 			
 			Byte    u1_val=0;
 			SByte	i1_val=0;
@@ -444,8 +443,7 @@ namespace PrinoRix
 				return;
 			}
 
-			str = "    " + type_name.PadRight(10) + "value = " + val_str;
-			OutLog(str);
+			OutLog("    " + type_name.PadRight(10) + "value = " + val_str);
 		}
 
 		// *********************************************

@@ -272,7 +272,6 @@ namespace PrinoRix
 		// ds ---
 		private void get_value_by_format()
 		{
-			string out_s;
 
 			byte   byte_val  = 0;
 			sbyte  sbyte_val = 0;
@@ -380,8 +379,7 @@ namespace PrinoRix
 				OutLog( " >> value not set" );
             }
 			else {
-				out_s = "    " + s_type.PadRight(10) + "value = " + s_val;
-				OutLog( out_s );
+				OutLog( "    " + s_type.PadRight(10) + "value = " + s_val );
 			}
 		}
 

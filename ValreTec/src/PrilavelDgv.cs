@@ -666,20 +666,20 @@ namespace ValreTec
             if (!check_cell_pos(column, row)) return false;
 
             Font f = dgv[column, row].Style.Font;
-            Font ff;
+            Font new_font;
 
             if (f != null)
             {
                 // Keeps the family and size and replaces only the style; a cell without its own
                 // font uses the helper's font instead.
-                ff = new Font(f.Name, f.Size, s);
+                new_font = new Font(f.Name, f.Size, s);
             }
             else
             {
-                ff = new Font(font.Name, font.Size, s);
+                new_font = new Font(font.Name, font.Size, s);
             }
 
-            dgv[column, row].Style.Font = ff;
+            dgv[column, row].Style.Font = new_font;
             return true;
         }
 

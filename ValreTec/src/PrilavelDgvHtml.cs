@@ -357,25 +357,25 @@ namespace ValreTec
 
 		private static string get_align(DataGridView dgv, int c, int h_flag)
 		{
-			DataGridViewContentAlignment ret;
+			DataGridViewContentAlignment alignment;
 			if (h_flag == 1)
 			{
-				ret = dgv.Columns[c].DefaultCellStyle.Alignment;
+				alignment = dgv.Columns[c].DefaultCellStyle.Alignment;
 			}
 			else
 			{
-				ret = dgv[c, 0].Style.Alignment;
+				alignment = dgv[c, 0].Style.Alignment;
 			}
 
-			if (ret == DataGridViewContentAlignment.MiddleCenter)
+			if (alignment == DataGridViewContentAlignment.MiddleCenter)
 			{
 				return "align=\"center\"";
 			}
-			else if (ret == DataGridViewContentAlignment.MiddleRight)
+			else if (alignment == DataGridViewContentAlignment.MiddleRight)
 			{
 				return "align=\"right\"";
 			}
-			else if (ret == DataGridViewContentAlignment.MiddleLeft)
+			else if (alignment == DataGridViewContentAlignment.MiddleLeft)
 			{
 				return "align=\"left\"";
 			}

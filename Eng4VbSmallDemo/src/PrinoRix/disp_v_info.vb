@@ -163,7 +163,7 @@ Friend Class disp_v_info
         ' Prints the first v_count vids of v_list, so v_list must hold at least that many entries.
         ' A v_count of 0 or less prints nothing.
         Dim str, indent As String
-        Dim i, j, MAX As Integer
+        Dim i, j, last As Integer
         Dim v As DshV
 
         ' Linked variable Information
@@ -175,8 +175,8 @@ Friend Class disp_v_info
         Next j
 
         i = 0
-        MAX = v_count - 1
-        While i <= MAX
+        last = v_count - 1
+        While i <= last
             v = New DshV(v_list(i))
             ' The first unknown vid ends this list only. Callers at outer levels go on with their
             ' next member. The object is disposed here because Exit Sub skips the Dispose at the
