@@ -3,6 +3,10 @@ using System.Collections.Generic;
 
 namespace PrinoRix
 {
+    /// <summary>
+    /// These IDs must match the variable IDs the engine is configured with; the names here are
+    /// only labels on the app side.
+    /// </summary>
     class eng_id
     {
         //! @class eng_id
@@ -11,10 +15,6 @@ namespace PrinoRix
         #region const
         //! Equip Constant
         public const UInt32 EC_Mdln = 1;
-        /// <summary>
-        /// These IDs must match the variable IDs the engine is configured with; the names here are
-        /// only labels on the app side.
-        /// </summary>
         public const UInt32 EC_SoftRev = 2;
         public const UInt32 EC_InitCommState = 4;
         public const UInt32 EC_InitControlState = 5;
